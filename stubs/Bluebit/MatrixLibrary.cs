@@ -1,0 +1,151 @@
+// Stand-in for Bluebit.MatrixLibrary, which cannot be had here. It holds only the members that
+// RallaVik calls (Matrix, Vector, Eigen, Complex, ComplexVector) and hands the arithmetic on to
+// MathNet.Numerics. Unlike MathNet's fixed-size types, these matrices and vectors grow and shrink
+// in place (Rows, Cols, Resize, InsertColumn), keeping their contents, as the callers expect.
+using System;
+using System.Linq;
+using MathNet.Numerics.LinearAlgebra;
+
+namespace Bluebit.MatrixLibrary
+{
+    public class Matrix : IDisposable
+    {
+        private Matrix<double> m;
+
+        public Matrix() { }
+
+        public Matrix(int rows, int cols)
+        {
+            if (rows > 0 && cols > 0) m = Matrix<double>.Build.Dense(rows, cols);
+        }
+
+        private Matrix(Matrix<double> values) { m = values; }
+
+        public int Rows { get => m?.RowCount ?? 0; set => Resize(value, Cols); }
+
+        public int Cols { get => m?.ColumnCount ?? 0; set => Resize(Rows, value); }
+
+        public double this[int row, int col] { get => m[row, col]; set => m[row, col] = value; }
+
+        /// <summary>Sets the size, keeping the entries that still fit; new entries are 0.</summary>
+        public void Resize(int rows, int cols)
+        {
+            if (rows == Rows && cols == Cols) return;
+            var n = Matrix<double>.Build.Dense(Math.Max(rows, 0), Math.Max(cols, 0));
+            for (int i = 0; i < Math.Min(rows, Rows); i++)
+                for (int j = 0; j < Math.Min(cols, Cols); j++)
+                    n[i, j] = m[i, j];
+            m = rows > 0 && cols > 0 ? n : null;
+        }
+
+        public void Clear() => m?.Clear();
+
+        public Matrix Clone() => new Matrix(m?.Clone());
+
+        public Matrix Transpose() => new Matrix(m.Transpose());
+
+        public Matrix Inverse => new Matrix(m.Inverse());
+
+        public Matrix Times(Matrix b) => new Matrix(m * b.m);
+
+        public static Matrix Multiply(Matrix a, Matrix b) => a.Times(b);
+
+        public static Matrix Subtract(Matrix a, Matrix b) => new Matrix(a.m - b.m);
+
+        public void SwapRows(long i, long j)
+        {
+            var row = m.Row((int)i);
+            m.SetRow((int)i, m.Row((int)j));
+            m.SetRow((int)j, row);
+        }
+
+        public void SwapCols(long i, long j)
+        {
+            var col = m.Column((int)i);
+            m.SetColumn((int)i, m.Column((int)j));
+            m.SetColumn((int)j, col);
+        }
+
+        public Vector ColVector(int col) => new Vector(m.Column(col).ToArray());
+
+        /// <summary>Inserts a column of zeros before index col.</summary>
+        public void InsertColumn(int col)
+        {
+            if (m == null) { m = Matrix<double>.Build.Dense(Math.Max(Rows, 1), 1); return; }
+            m = m.InsertColumn(col, Vector<double>.Build.Dense(Rows));
+        }
+
+        public void SetColumn(int col, Vector v)
+        {
+            for (int i = 0; i < Rows; i++) m[i, col] = v[i];
+        }
+
+        internal Matrix<double> Values => m;
+
+        public void Dispose() { }
+    }
+
+    public class Vector
+    {
+        private double[] v = new double[0];
+
+        public Vector() { }
+
+        internal Vector(double[] values) { v = values; }
+
+        public int Length => v.Length;
+
+        public double this[int i] { get => v[i]; set => v[i] = value; }
+
+        /// <summary>Sets the length, keeping the entries that still fit; new entries are 0.</summary>
+        public void Resize(int length) => Array.Resize(ref v, length);
+
+        public Vector Clone() => new Vector((double[])v.Clone());
+
+        public static Vector operator *(Vector a, double f) => new Vector(a.v.Select(x => x * f).ToArray());
+
+        public static Vector operator /(Vector a, double f) => new Vector(a.v.Select(x => x / f).ToArray());
+
+        public static Vector operator +(Vector a, Vector b) => new Vector(a.v.Zip(b.v, (x, y) => x + y).ToArray());
+    }
+
+    public struct Complex
+    {
+        public Complex(double real, double imag) { Real = real; Imag = imag; }
+        public double Real { get; }
+        public double Imag { get; }
+    }
+
+    public class ComplexVector
+    {
+        private readonly Complex[] v;
+        internal ComplexVector(Complex[] values) { v = values; }
+        public int Length => v.Length;
+        public Complex this[int i] => v[i];
+    }
+
+    /// <summary>
+    /// Eigenvalues and eigenvectors of a general square matrix. The pairs are ordered by the real
+    /// part of the eigenvalue, largest first.
+    /// </summary>
+    public class Eigen : IDisposable
+    {
+        private readonly Complex[] values;
+        private readonly ComplexVector[] vectors;
+
+        public Eigen(Matrix a)
+        {
+            var evd = a.Values.Evd();
+            int n = a.Rows;
+            var order = Enumerable.Range(0, n).OrderByDescending(i => evd.EigenValues[i].Real).ToArray();
+            values = order.Select(i => new Complex(evd.EigenValues[i].Real, evd.EigenValues[i].Imaginary)).ToArray();
+            vectors = order.Select(i => new ComplexVector(evd.EigenVectors.Column(i).Select(x => new Complex(x, 0)).ToArray())).ToArray();
+        }
+
+        public Complex Eigenvalue(int i) => values[i];
+
+        public ComplexVector Eigenvector(int i) => vectors[i];
+
+        public void Dispose() { }
+    }
+}
