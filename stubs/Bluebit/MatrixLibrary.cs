@@ -10,37 +10,46 @@ namespace Bluebit.MatrixLibrary
 {
     public class Matrix : IDisposable
     {
+        // Entries are held only while both sizes are above zero; the sizes are kept either way.
         private Matrix<double> m;
+        private int rows, cols;
 
         public Matrix() { }
 
-        public Matrix(int rows, int cols)
+        public Matrix(int rows, int cols) { Resize(rows, cols); }
+
+        private Matrix(Matrix<double> values)
         {
-            if (rows > 0 && cols > 0) m = Matrix<double>.Build.Dense(rows, cols);
+            m = values;
+            if (m != null) { rows = m.RowCount; cols = m.ColumnCount; }
         }
 
-        private Matrix(Matrix<double> values) { m = values; }
+        public int Rows { get => rows; set => Resize(value, cols); }
 
-        public int Rows { get => m?.RowCount ?? 0; set => Resize(value, Cols); }
-
-        public int Cols { get => m?.ColumnCount ?? 0; set => Resize(Rows, value); }
+        public int Cols { get => cols; set => Resize(rows, value); }
 
         public double this[int row, int col] { get => m[row, col]; set => m[row, col] = value; }
 
         /// <summary>Sets the size, keeping the entries that still fit; new entries are 0.</summary>
         public void Resize(int rows, int cols)
         {
-            if (rows == Rows && cols == Cols) return;
-            var n = Matrix<double>.Build.Dense(Math.Max(rows, 0), Math.Max(cols, 0));
-            for (int i = 0; i < Math.Min(rows, Rows); i++)
-                for (int j = 0; j < Math.Min(cols, Cols); j++)
-                    n[i, j] = m[i, j];
-            m = rows > 0 && cols > 0 ? n : null;
+            if (rows == this.rows && cols == this.cols) return;
+            Matrix<double> n = null;
+            if (rows > 0 && cols > 0)
+            {
+                n = Matrix<double>.Build.Dense(rows, cols);
+                for (int i = 0; i < Math.Min(rows, this.rows); i++)
+                    for (int j = 0; j < Math.Min(cols, this.cols); j++)
+                        n[i, j] = m[i, j];
+            }
+            m = n;
+            this.rows = rows;
+            this.cols = cols;
         }
 
         public void Clear() => m?.Clear();
 
-        public Matrix Clone() => new Matrix(m?.Clone());
+        public Matrix Clone() => new Matrix(m?.Clone()) { rows = rows, cols = cols };
 
         public Matrix Transpose() => new Matrix(m.Transpose());
 
@@ -71,8 +80,12 @@ namespace Bluebit.MatrixLibrary
         /// <summary>Inserts a column of zeros before index col.</summary>
         public void InsertColumn(int col)
         {
-            if (m == null) { m = Matrix<double>.Build.Dense(Math.Max(Rows, 1), 1); return; }
-            m = m.InsertColumn(col, Vector<double>.Build.Dense(Rows));
+            var old = m;
+            Resize(rows, cols + 1);
+            if (old == null) return;
+            for (int j = cols - 1; j > col; j--)
+                for (int i = 0; i < rows; i++) m[i, j] = old[i, j - 1];
+            for (int i = 0; i < rows; i++) m[i, col] = 0;
         }
 
         public void SetColumn(int col, Vector v)
