@@ -141,7 +141,7 @@ Partial Public Module Module_Guys
             Dim j As Integer
             For j = 0 To Me.LenIdeal.Count - 1
                 Dim Num_Iter As Integer = Tensions.MaxIterations(GuySetNum, j, LoadNum)
-                Dim Memb As Valretro_FEA.clsMemb = Members.FindInst(get_MembNum_Dummy(j))
+                Dim Memb As Valretro_FEA.clsMemb = Members.FindInst(MembNum_Dummy(j))
                 Dim Ele As Riser_Elements.clsRisElem = New Riser_Elements.clsRisElem
                 Ele.OD = 2
                 Ele.Thk = 1
@@ -163,7 +163,7 @@ Partial Public Module Module_Guys
             For j = 0 To Me.LenIdeal.Count - 1
                 Dim Num_Iter As Integer = Tensions.MaxIterations(GuySetNum, j, LoadNum)
                 Dim GuyTension As clsGuyTension = Tensions.LastIteration(GuySetNum, j, LoadNum)
-                Dim Memb As Valretro_FEA.clsMemb = Members.FindInst(get_MembNum_Guy(j))
+                Dim Memb As Valretro_FEA.clsMemb = Members.FindInst(MembNum_Guy(j))
                 If GuyTension.ActualLength <= 0 Then GuyTension.ActualLength = LenIdeal(j) * 12
                 Dim AEOL As Xtd = Cable_Stiffness(j, Memb, GuyTension.Tension, GuyTension.ActualLength)
                 Memb.AEOL = AEOL : Memb.Ax = Me.Area : Memb.J = 0 : Memb.Iy = 0 : Memb.E = Me.Modulus * 1000 : Memb.r = 0 : Memb.GIOL = 0
@@ -173,7 +173,7 @@ Partial Public Module Module_Guys
         ''' Stack deflections move only the dummy (stack-side) joint. A missing deadman joint is
         ''' taken as (1,1,1) and a missing dummy joint as (0,0,0).
         ''' </summary>
-        Public Function Guy_Length(ByVal Orien_Num As Integer, ByVal Stack_Hot_Fac As Xtd, ByVal Stack_Cold_Fac As Xtd, ByVal Stack_X_Defl As Xtd, ByVal Stack_Y_Defl As Xtd, ByVal Stack_Z_Defl As Xtd) As Xtd
+        Public Function Guy_Length(ByVal Orien_Num As Integer, Optional ByVal Stack_Hot_Fac As Xtd = 0, Optional ByVal Stack_Cold_Fac As Xtd = 0, Optional ByVal Stack_X_Defl As Xtd = 0, Optional ByVal Stack_Y_Defl As Xtd = 0, Optional ByVal Stack_Z_Defl As Xtd = 0) As Xtd
             'This function returns the actual length of the guy given the FEA defl
             ' of a the joints as returned from the FEA model
             Dim DMJoint As Valretro_FEA.clsJoint = Me.Joints_DM(Orien_Num)

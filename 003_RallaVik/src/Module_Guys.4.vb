@@ -2,8 +2,6 @@ Partial Public Module Module_Guys
 
     Partial Public Class clsGuySys
 
-        Property GuysPerSet As Integer
-        Property GuySetNo As Integer
 
 
         ''' <summary>
@@ -717,7 +715,7 @@ Partial Public Module Module_Guys
                     ' A given node can be the dummy node for more than one element (m:1)
                     With CalcGuyLen 'replaces this.. CalcGuyLen.
                         ' Add_M_Collection.Add creates a memb  and then adds it to Add_M_Collection  
-                        Add_M_Collection.Add(MemberNum, .JointNum_Dummy(GuyNo), .Item(GuyNo), "GUY", Joints) '4th par is ValretroJoints
+                        Add_M_Collection.Add(MemberNum, .JointNum_Dummy(GuyNo), .JointNum_DM(GuyNo), "GUY", Joints) '4th par is ValretroJoints
                     End With
                     ' The member was just added under this number, from dummy joint
                     ' JointNum_Dummy(GuyNo) to the set's Item(GuyNo).

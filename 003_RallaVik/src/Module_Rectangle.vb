@@ -669,7 +669,7 @@ Public Module Module_Rectangle
         End Sub
 
         'Creates Table for external ones
-        Public Function Sect_Prop_Table(ByVal Units As String, ByVal TOC_Col As clsTOC_Collection, Optional ByVal Show_X_Props As Boolean = True, Optional ByVal Show_Y_Props As Boolean = True) As clsOutput_Collection
+        Public Function Sect_Prop_Table(ByVal Units As String, Optional ByVal TOC_Col As clsTOC_Collection = Nothing, Optional ByVal Show_X_Props As Boolean = True, Optional ByVal Show_Y_Props As Boolean = True) As clsOutput_Collection
             Try
                 Dim Tbl As New clsTableData
                 Dim out_col As New clsOutput_Collection

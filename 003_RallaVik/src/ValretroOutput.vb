@@ -685,7 +685,7 @@ Public Module ValretroOutput
         ''' to section keys, ht maps section keys to their text, and htValue holds the text of the
         ''' section still being filled.
         ''' </summary>
-        Public Sub HTMLLineAdd(_Units As String, ByRef TOC As clsTOC_Collection, ByRef sb As System.Text.StringBuilder, ByRef htIndex As Hashtable, ByRef ht As Hashtable, ByRef htSectionLineCount As Hashtable, ByRef htValue As Text.StringBuilder, Optional ByVal LeftSpaces As Integer = 0, Optional ByVal FontStyle As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular, Optional ByVal FontSize As Single = 12, Optional ByVal Alignment As System.Windows.Forms.HorizontalAlignment = System.Windows.Forms.HorizontalAlignment.Left, Optional ByVal Parameter_Equal_Sign As Boolean = True, Optional ByVal Parameter_Column_Num As Integer = 10, Optional ByVal Value_Column_Num As Integer = 64)
+        Public Sub HTMLLineAdd(_Units As String, ByRef TOC As clsTOC_Collection, ByRef sb As System.Text.StringBuilder, ByRef htIndex As Hashtable, ByRef ht As Hashtable, ByRef htSectionLineCount As Hashtable, ByRef htValue As System.Text.StringBuilder, Optional ByVal LeftSpaces As Integer = 0, Optional ByVal FontStyle As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular, Optional ByVal FontSize As Single = 12, Optional ByVal Alignment As System.Windows.Forms.HorizontalAlignment = System.Windows.Forms.HorizontalAlignment.Left, Optional ByVal Parameter_Equal_Sign As Boolean = True, Optional ByVal Parameter_Column_Num As Integer = 10, Optional ByVal Value_Column_Num As Integer = 64)
             Try
                 Dim Units As String
                 If UnitsOutputOverride = Nothing Then
@@ -776,7 +776,7 @@ Public Module ValretroOutput
         Private Result_ResDesc As String
 
 
-        Public Sub Add(Param As String, Desc As String, Value As Object, UnitsInput As String, Unit_Type As clsUnit, Optional UnitsOutputOverride As String = Nothing)
+        Public Sub Add(Param As String, Desc As String, Value As Object, Optional UnitsInput As String = "ENGLISH", Optional Unit_Type As clsUnit = Nothing, Optional UnitsOutputOverride As String = Nothing)
             Dim Output As New clsOutput
             Output.SetAll(Param, Desc, Value, UnitsInput, Unit_Type, UnitsOutputOverride)
             List.Add(Output)
@@ -1292,7 +1292,7 @@ Public Module ValretroOutput
         ''' <summary>
         ''' HTML version of Add_Header. It also always records a contents entry.
         ''' </summary>
-        Sub Add_Header(ByRef sb As Text.StringBuilder, TOCentry As String, ByVal Result As String, ByRef Title1 As String, ByRef Title2 As String, Justify As System.Windows.Forms.HorizontalAlignment, ByRef htIndex As Hashtable, ByRef ht As Hashtable, ByRef htSectionLineCount As Hashtable, ByRef htValue As System.Text.StringBuilder)
+        Sub Add_Header(ByRef sb As System.Text.StringBuilder, TOCentry As String, ByVal Result As String, ByRef Title1 As String, ByRef Title2 As String, Justify As System.Windows.Forms.HorizontalAlignment, ByRef htIndex As Hashtable, ByRef ht As Hashtable, ByRef htSectionLineCount As Hashtable, ByRef htValue As System.Text.StringBuilder)
             Try
 
 

@@ -193,7 +193,7 @@ Public Module ValretroRTB
             .SelectionLength = 0
         End With
     End Sub
-    Public Sub RTB_Hdr_Line2(ByRef RTBHdr As RichTextBox, ByVal TOCentry As String, ByVal Result As String, ByVal Title1 As String, ByVal Title2 As String, ByVal CharIndex As Integer, Optional ByVal textcolor As Color = Nothing, Optional ByVal FontSize As Single = 12)
+    Public Sub RTB_Hdr_Line2(ByRef RTBHdr As RichTextBox, ByVal TOCentry As String, ByVal Result As String, ByVal Title1 As String, ByVal Title2 As String, Optional ByVal CharIndex As Integer = 0, Optional ByVal textcolor As Color = Nothing, Optional ByVal FontSize As Single = 12)
         Try
             ' write title
             If Len(Title1) <> 0 Then Title1 = Title1
@@ -290,7 +290,7 @@ Public Module ValretroRTB
             Throw ex
         End Try
     End Sub
-    Public Function RTB_Append_String(ByVal RTB As RichTextBox, ByVal Text As String, ByVal Font As clsFont, ByVal Alignment As HorizontalAlignment) As RichTextBox
+    Public Function RTB_Append_String(ByVal RTB As RichTextBox, ByVal Text As String, ByVal Font As clsFont, Optional ByVal Alignment As HorizontalAlignment = HorizontalAlignment.Left) As RichTextBox
         RTB_Append_String = New RichTextBox
         ' On Error Resume Next
         Dim Pos As Integer
@@ -347,7 +347,7 @@ Public Module ValretroRTB
     Private fmt1, fmt As String
 
     ''' <summary>Display 7 significant figures. (Bef=total significant number, aft=significant after decimals)</summary>
-    Public Function FmtStr(ByVal Number As Single, ByVal bef As Single, ByVal aft As Single) As String
+    Public Function FmtStr(ByVal Number As Single, Optional ByVal bef As Single = 7, Optional ByVal aft As Single = 0) As String
         Try
             Dim nLength As Integer
             ' total number of integer, and floating point

@@ -336,8 +336,8 @@ Public Module ValretroTables
                             ByVal Unit_Sys As clsUnit, _
                             ByVal Justify_Num As HorizontalAlignment, _
                             ByVal Justify_Hdr As HorizontalAlignment,
-                          ByVal Rows As ArrayList, ByVal _Unit_Input As String, _
-                          ByVal _Unit_Output As String)
+                          ByVal Rows As ArrayList, Optional ByVal _Unit_Input As String = "ENGLISH", _
+                          Optional ByVal _Unit_Output As String = Nothing)
             '------------------------------------------------------------------------------
             'Adds a new Table_Col object to the collection.
             '------------------------------------------------------------------------------

@@ -298,6 +298,15 @@ Public Module ValretroUnits
             End Try
         End Function
 
+        ''' <summary>Units are the shared Unit_* instances, so two are equal when they are the same one.</summary>
+        Public Shared Operator =(ByVal A As clsUnit, ByVal B As clsUnit) As Boolean
+            Return A Is B
+        End Operator
+
+        Public Shared Operator <>(ByVal A As clsUnit, ByVal B As clsUnit) As Boolean
+            Return A IsNot B
+        End Operator
+
     End Class
 
     Public Unit_Len As New clsUnit("in", "mm", 1.0 / mm_per_in, "#,##0.0000", "#,##0.0")

@@ -1044,8 +1044,8 @@ Public Module Valretro_GuyLug
 
                     Out.Add(RectColl.Sect_Prop_Table(Units))
 
-                    Dim Sbb As Double = RectColl.Comb_Sx()
-                    Dim Abb As Double = RectColl.Comb_Area()
+                    Dim Sbb As Double = RectColl.Comb_Sx
+                    Dim Abb As Double = RectColl.Comb_Area
 
                     Dim Mbb As Double = HV * A
                     ' Bending about b-b comes from the vertical load on arm A. The combined value
@@ -1508,17 +1508,17 @@ Public Module Valretro_GuyLug
                     Rect_Coll.AddRect("Shell", Elem.Thick(True), H, -Elem.Thick(True) / 2, 0.0, 0.0, True)
 
                     'Determine R Ring as average of Outside Radius of Ring and Inside of Cylinder
-                    Dim R_Ring As Double = 0.5 * (Elem.OD) * 12 + Rect_Coll.Comb_Xc()
+                    Dim R_Ring As Double = 0.5 * (Elem.OD) * 12 + Rect_Coll.Comb_Xc
 
                     'Determine I, A, Y for combined shape 
-                    Dim Iy As Double = Rect_Coll.Comb_Iy()
+                    Dim Iy As Double = Rect_Coll.Comb_Iy
                     Dim Area As Double = Rect_Coll.Comb_Area
                     Dim Sy1 As Double = Rect_Coll.Comb_Sy
 
                     'Set D1 = Inside of Shell to center of Cross Section   =   Y
-                    Dim D1 As Double = Rect_Coll.Comb_Xc() + Elem.Thick(True)
+                    Dim D1 As Double = Rect_Coll.Comb_Xc + Elem.Thick(True)
                     ' D1 and D2 are only reported; the section modulus used comes from Comb_Sy.
-                    Dim D2 As Double = Hs - Rect_Coll.Comb_Xc()
+                    Dim D2 As Double = Hs - Rect_Coll.Comb_Xc
 
                     Out.Add(Rect_Coll.Sect_Prop_Table(Units, TOC, False))
 

@@ -239,7 +239,7 @@ Public Module Valretro_WindConversion
         ''' abscissas. It returns X1 at X5 = X4 and X3 at X5 = X6. All arguments are narrowed to
         ''' Single, and coincident ends return X3.
         ''' </summary>
-        Public Function Interpolate(ByRef X1 As Single, ByRef X3 As Single, ByRef X4 As Single, ByRef X5 As Single, ByRef X6 As Single)
+        Public Shared Function Interpolate(ByRef X1 As Single, ByRef X3 As Single, ByRef X4 As Single, ByRef X5 As Single, ByRef X6 As Single)
             Try
                 If X4 = X6 And X1 = X3 Then
                     Interpolate = X3

@@ -1,0 +1,131 @@
+Option Strict On
+Option Explicit On
+Option Infer Off
+
+Partial Public Module Valretro_StrucShapes
+
+    Partial Public Class clsShapes
+
+        ''' <summary>
+        ''' Fills Database with I-beam sections. Each row is country, shape, designation, depth,
+        ''' flange width, flange thickness and web thickness, all in inches. Setup_Tee cuts a tee
+        ''' from every row, so this must run before it.
+        ''' </summary>
+        Public Sub Setup_IBeam()
+            With Database
+                ' American wide-flange W shapes: the first figure is the nominal depth in inches
+                ' and the second the weight in lb/ft; dimensions are the AISC decimal values.
+                .Add(Country_American, Shape_IBeam, "W4X13", 4.16, 4.06, 0.345, 0.28)
+                .Add(Country_American, Shape_IBeam, "W5X16", 5.01, 5.0#, 0.36, 0.24)
+                .Add(Country_American, Shape_IBeam, "W5X19", 5.15, 5.03, 0.43, 0.27)
+                .Add(Country_American, Shape_IBeam, "W6X9", 5.9, 3.94, 0.215, 0.17)
+                .Add(Country_American, Shape_IBeam, "W6X12", 6.03, 4.0#, 0.28, 0.23)
+                .Add(Country_American, Shape_IBeam, "W6X15", 5.99, 5.99, 0.26, 0.23)
+                .Add(Country_American, Shape_IBeam, "W6X16", 6.28, 4.03, 0.405, 0.26)
+                .Add(Country_American, Shape_IBeam, "W6X20", 6.2, 6.02, 0.365, 0.26)
+                .Add(Country_American, Shape_IBeam, "W6X25", 6.38, 6.08, 0.455, 0.32)
+                .Add(Country_American, Shape_IBeam, "W8X10", 7.89, 3.94, 0.205, 0.17)
+                .Add(Country_American, Shape_IBeam, "W8X13", 7.99, 4.0#, 0.255, 0.23)
+                .Add(Country_American, Shape_IBeam, "W8X15", 8.11, 4.01, 0.315, 0.245)
+                .Add(Country_American, Shape_IBeam, "W8X18", 8.14, 5.25, 0.33, 0.23)
+                .Add(Country_American, Shape_IBeam, "W8X21", 8.28, 5.27, 0.4, 0.25)
+                .Add(Country_American, Shape_IBeam, "W8X24", 7.93, 6.5, 0.4, 0.245)
+                .Add(Country_American, Shape_IBeam, "W8X28", 8.06, 6.54, 0.465, 0.285)
+                .Add(Country_American, Shape_IBeam, "W8X31", 8.0#, 8.0#, 0.435, 0.285)
+                .Add(Country_American, Shape_IBeam, "W8X35", 8.12, 8.02, 0.495, 0.31)
+                .Add(Country_American, Shape_IBeam, "W8X40", 8.25, 8.07, 0.56, 0.36)
+                .Add(Country_American, Shape_IBeam, "W8X48", 8.5, 8.11, 0.685, 0.4)
+                .Add(Country_American, Shape_IBeam, "W10X12", 9.87, 3.96, 0.21, 0.19)
+                .Add(Country_American, Shape_IBeam, "W10X15", 9.99, 4.0#, 0.27, 0.23)
+                .Add(Country_American, Shape_IBeam, "W10X19", 10.2, 4.02, 0.395, 0.25)
+                .Add(Country_American, Shape_IBeam, "W10X22", 10.2, 5.75, 0.36, 0.24)
+                .Add(Country_American, Shape_IBeam, "W10X26", 10.3, 5.77, 0.44, 0.26)
+                .Add(Country_American, Shape_IBeam, "W10X30", 10.5, 5.81, 0.51, 0.3)
+                .Add(Country_American, Shape_IBeam, "W10X33", 9.73, 7.96, 0.435, 0.29)
+                .Add(Country_American, Shape_IBeam, "W10X39", 9.92, 7.99, 0.53, 0.315)
+                .Add(Country_American, Shape_IBeam, "W10X45", 10.1, 8.02, 0.62, 0.35)
+                .Add(Country_American, Shape_IBeam, "W10X49", 10.0#, 10.0#, 0.56, 0.34)
+                .Add(Country_American, Shape_IBeam, "W10X60", 10.2, 10.1, 0.68, 0.42)
+                .Add(Country_American, Shape_IBeam, "W12X14", 11.9, 3.97, 0.225, 0.2)
+                .Add(Country_American, Shape_IBeam, "W12X16", 12.0#, 3.99, 0.265, 0.22)
+                .Add(Country_American, Shape_IBeam, "W12X19", 12.2, 4.01, 0.35, 0.235)
+                .Add(Country_American, Shape_IBeam, "W12X22", 12.3, 4.03, 0.425, 0.26)
+                .Add(Country_American, Shape_IBeam, "W12X26", 12.2, 6.49, 0.38, 0.23)
+                .Add(Country_American, Shape_IBeam, "W12X30", 12.3, 6.52, 0.44, 0.26)
+                .Add(Country_American, Shape_IBeam, "W12X35", 12.5, 6.56, 0.52, 0.3)
+                .Add(Country_American, Shape_IBeam, "W12X40", 11.9, 8.01, 0.515, 0.295)
+                .Add(Country_American, Shape_IBeam, "W12X50", 12.2, 8.08, 0.64, 0.37)
+                .Add(Country_American, Shape_IBeam, "W12X53", 12.1, 10.0#, 0.575, 0.345)
+                .Add(Country_American, Shape_IBeam, "W12X65", 12.1, 12.0#, 0.605, 0.39)
+                .Add(Country_American, Shape_IBeam, "W14X22", 13.7, 5.0#, 0.335, 0.23)
+                .Add(Country_American, Shape_IBeam, "W14X26", 13.9, 5.03, 0.42, 0.255)
+                .Add(Country_American, Shape_IBeam, "W14X30", 13.8, 6.73, 0.385, 0.27)
+                .Add(Country_American, Shape_IBeam, "W14X34", 14.0#, 6.75, 0.455, 0.285)
+                .Add(Country_American, Shape_IBeam, "W14X38", 14.1, 6.77, 0.515, 0.31)
+                .Add(Country_American, Shape_IBeam, "W14X43", 13.7, 8.0#, 0.53, 0.305)
+                .Add(Country_American, Shape_IBeam, "W14X48", 13.8, 8.03, 0.595, 0.34)
+                .Add(Country_American, Shape_IBeam, "W14X53", 13.9, 8.06, 0.66, 0.37)
+                .Add(Country_American, Shape_IBeam, "W14X61", 13.9, 10.0#, 0.645, 0.375)
+                .Add(Country_American, Shape_IBeam, "W14X68", 14.0#, 10.0#, 0.72, 0.415)
+                .Add(Country_American, Shape_IBeam, "W14X90", 14.0#, 14.5, 0.71, 0.44)
+                .Add(Country_American, Shape_IBeam, "W16X26", 15.7, 5.5, 0.345, 0.25)
+                .Add(Country_American, Shape_IBeam, "W16X31", 15.9, 5.53, 0.44, 0.275)
+                .Add(Country_American, Shape_IBeam, "W16X36", 15.9, 6.99, 0.43, 0.295)
+                .Add(Country_American, Shape_IBeam, "W16X40", 16.0#, 7.0#, 0.505, 0.305)
+                .Add(Country_American, Shape_IBeam, "W16X50", 16.3, 7.07, 0.63, 0.38)
+                .Add(Country_American, Shape_IBeam, "W18X35", 17.7, 6.0#, 0.425, 0.3)
+                .Add(Country_American, Shape_IBeam, "W18X40", 17.9, 6.02, 0.525, 0.315)
+                .Add(Country_American, Shape_IBeam, "W18X50", 18.0#, 7.5, 0.57, 0.355)
+                .Add(Country_American, Shape_IBeam, "W21X44", 20.7, 6.5, 0.45, 0.35)
+                .Add(Country_American, Shape_IBeam, "W21X62", 21.0#, 8.24, 0.615, 0.4)
+                .Add(Country_American, Shape_IBeam, "W24X55", 23.6, 7.01, 0.505, 0.395)
+                .Add(Country_American, Shape_IBeam, "W24X68", 23.7, 8.97, 0.585, 0.415)
+                ' European IPE, HEA and HEB (EN 10365): the number is the nominal height in
+                ' millimetres, and the millimetre dimensions are divided by 25.4.
+                .Add("European", Shape_IBeam, "IPE80", 3.149606, 1.811024, 0.204724, 0.149606)
+                .Add("European", Shape_IBeam, "IPE100", 3.937008, 2.165354, 0.224409, 0.161417)
+                .Add("European", Shape_IBeam, "IPE120", 4.724409, 2.519685, 0.248031, 0.173228)
+                .Add("European", Shape_IBeam, "IPE140", 5.511811, 2.874016, 0.271654, 0.185039)
+                .Add("European", Shape_IBeam, "IPE160", 6.299213, 3.228346, 0.291339, 0.19685)
+                .Add("European", Shape_IBeam, "IPE180", 7.086614, 3.582677, 0.314961, 0.208661)
+                .Add("European", Shape_IBeam, "IPE200", 7.874016, 3.937008, 0.334646, 0.220472)
+                .Add("European", Shape_IBeam, "IPE220", 8.661417, 4.330709, 0.362205, 0.232283)
+                .Add("European", Shape_IBeam, "IPE240", 9.448819, 4.724409, 0.385827, 0.244094)
+                .Add("European", Shape_IBeam, "IPE270", 10.629921, 5.314961, 0.401575, 0.259843)
+                .Add("European", Shape_IBeam, "IPE300", 11.811024, 5.905512, 0.42126, 0.279528)
+                .Add("European", Shape_IBeam, "IPE330", 12.992126, 6.299213, 0.452756, 0.295276)
+                .Add("European", Shape_IBeam, "IPE360", 14.173228, 6.692913, 0.5, 0.314961)
+                .Add("European", Shape_IBeam, "IPE400", 15.748031, 7.086614, 0.531496, 0.338583)
+                .Add("European", Shape_IBeam, "IPE450", 17.716535, 7.480315, 0.574803, 0.370079)
+                .Add("European", Shape_IBeam, "IPE500", 19.685039, 7.874016, 0.629921, 0.401575)
+                .Add("European", Shape_IBeam, "IPE550", 21.653543, 8.267717, 0.677165, 0.437008)
+                .Add("European", Shape_IBeam, "IPE600", 23.622047, 8.661417, 0.748031, 0.472441)
+                .Add("European", Shape_IBeam, "HEA100", 3.779528, 3.937008, 0.314961, 0.19685)
+                .Add("European", Shape_IBeam, "HEA120", 4.488189, 4.724409, 0.314961, 0.19685)
+                .Add("European", Shape_IBeam, "HEA140", 5.23622, 5.511811, 0.334646, 0.216535)
+                .Add("European", Shape_IBeam, "HEA160", 5.984252, 6.299213, 0.354331, 0.23622)
+                .Add("European", Shape_IBeam, "HEA180", 6.732283, 7.086614, 0.374016, 0.23622)
+                .Add("European", Shape_IBeam, "HEA200", 7.480315, 7.874016, 0.393701, 0.255906)
+                .Add("European", Shape_IBeam, "HEA220", 8.267717, 8.661417, 0.433071, 0.275591)
+                .Add("European", Shape_IBeam, "HEA240", 9.055118, 9.448819, 0.472441, 0.295276)
+                .Add("European", Shape_IBeam, "HEA260", 9.84252, 10.23622, 0.492126, 0.295276)
+                .Add("European", Shape_IBeam, "HEA280", 10.629921, 11.023622, 0.511811, 0.314961)
+                .Add("European", Shape_IBeam, "HEA300", 11.417323, 11.811024, 0.551181, 0.334646)
+                .Add("European", Shape_IBeam, "HEB100", 3.937008, 3.937008, 0.393701, 0.23622)
+                .Add("European", Shape_IBeam, "HEB120", 4.724409, 4.724409, 0.433071, 0.255906)
+                .Add("European", Shape_IBeam, "HEB140", 5.511811, 5.511811, 0.472441, 0.275591)
+                .Add("European", Shape_IBeam, "HEB160", 6.299213, 6.299213, 0.511811, 0.314961)
+                .Add("European", Shape_IBeam, "HEB180", 7.086614, 7.086614, 0.551181, 0.334646)
+                .Add("European", Shape_IBeam, "HEB200", 7.874016, 7.874016, 0.590551, 0.354331)
+                .Add("European", Shape_IBeam, "HEB220", 8.661417, 8.661417, 0.629921, 0.374016)
+                .Add("European", Shape_IBeam, "HEB240", 9.448819, 9.448819, 0.669291, 0.393701)
+                .Add("European", Shape_IBeam, "HEB260", 10.23622, 10.23622, 0.688976, 0.393701)
+                .Add("European", Shape_IBeam, "HEB280", 11.023622, 11.023622, 0.708661, 0.413386)
+                .Add("European", Shape_IBeam, "HEB300", 11.811024, 11.811024, 0.748031, 0.433071)
+
+            End With
+        End Sub
+
+    End Class
+
+End Module

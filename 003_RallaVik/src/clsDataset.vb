@@ -1,0 +1,2 @@
+Public Class clsDataset
+End Class
