@@ -38,8 +38,8 @@ Public Module ValretroFunctions
     End Function
 
     ''' <summary>
-    ''' Number from a text field of an old file. Older versions wrote it with the machine's
-    ''' decimal separator, so a comma is read as the decimal point.
+    ''' Number from a text field of an old file. A comma is read as the decimal point, as a
+    ''' file written under a comma-decimal locale holds it.
     ''' </summary>
     Public Function StrVal(ByVal Str As String) As Single
         Return CSng(Val(Replace(Str, ",", ".")))

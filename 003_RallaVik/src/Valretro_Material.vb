@@ -32,7 +32,7 @@ Public Module Valretro_Material
             Do While T > Temps(i)
                 i += 1
             Loop
-            YieldStress = Factor * Interpolate(Sy(i - 1), Sy(i), Temps(i - 1), T, Temps(i))
+            YieldStress = Factor * (Sy(i - 1) + (T - Temps(i - 1)) * (Sy(i) - Sy(i - 1)) / (Temps(i) - Temps(i - 1)))
         End Sub
 
     End Class
