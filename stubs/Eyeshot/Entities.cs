@@ -1,0 +1,312 @@
+// Stand-in for the devDept Eyeshot CAD library, which cannot be had here: the entities of
+// devDept.Eyeshot.Entities. Each keeps the geometry it was built from in public properties and
+// applies Translate, Rotate and TransformBy to it; nothing is tessellated or drawn.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using devDept.Geometry;
+using devDept.Graphics;
+
+namespace devDept.Eyeshot.Entities
+{
+    public interface ICurve { }
+
+    public abstract class Entity
+    {
+        public int LayerIndex { get; set; }
+        public bool Visible { get; set; } = true;
+
+        public void Translate(double dx, double dy, double dz)
+        {
+            var t = new Transformation();
+            t.Translation(new Vector3D(dx, dy, dz));
+            Map(t);
+        }
+
+        /// <summary>Turns by angle (radians) about an axis through the origin.</summary>
+        public void Rotate(double angle, Vector3D axis) => Rotate(angle, axis, Point3D.Origin);
+
+        public void Rotate(double angle, Vector3D axis, Point3D center) => Map(Transformation.Rotation(angle, axis, center));
+
+        public void TransformBy(Transformation transformation) => Map(transformation);
+
+        /// <summary>A deep copy: no point, plane or curve is shared with the original.</summary>
+        public object Clone() => Transformed(new Transformation());
+
+        protected virtual void Draw(DrawParams data) { }
+        protected virtual void Render(RenderParams data) { }
+
+        /// <summary>
+        /// Replaces each piece of geometry the entity holds by its image under t. Points, planes and
+        /// curves are replaced, never changed, so geometry shared with other objects stays as it was.
+        /// </summary>
+        internal abstract void Map(Transformation t);
+
+        internal Entity Transformed(Transformation t)
+        {
+            var e = (Entity)MemberwiseClone();
+            e.Map(t);
+            return e;
+        }
+
+        internal static ICurve Transformed(ICurve curve, Transformation t) => (ICurve)((Entity)curve).Transformed(t);
+    }
+
+    public class Line : Entity, ICurve
+    {
+        public Line(Point3D start, Point3D end) { StartPoint = start.Copy(); EndPoint = end.Copy(); }
+        public Line(double x1, double y1, double x2, double y2) : this(new Point3D(x1, y1), new Point3D(x2, y2)) { }
+        public Line(Plane plane, Point2D start, Point2D end) : this(plane.PointAt(start.X, start.Y), plane.PointAt(end.X, end.Y)) { }
+
+        public Point3D StartPoint { get; private set; }
+        public Point3D EndPoint { get; private set; }
+
+        internal override void Map(Transformation t) { StartPoint = t.Apply(StartPoint); EndPoint = t.Apply(EndPoint); }
+    }
+
+    public class Arc : Entity, ICurve
+    {
+        public Arc(Point3D center, Point3D start, Point3D end)
+        {
+            Center = center.Copy(); StartPoint = start.Copy(); EndPoint = end.Copy();
+            Radius = new Vector3D(center, start).Length;
+        }
+
+        /// <summary>An arc in the XY plane through center; angles in radians from the X axis.</summary>
+        public Arc(Point3D center, double radius, double startAngle, double endAngle)
+            : this(center, new Point3D(center.X + radius * Math.Cos(startAngle), center.Y + radius * Math.Sin(startAngle), center.Z),
+                   new Point3D(center.X + radius * Math.Cos(endAngle), center.Y + radius * Math.Sin(endAngle), center.Z)) { }
+
+        public Point3D Center { get; private set; }
+        public Point3D StartPoint { get; private set; }
+        public Point3D EndPoint { get; private set; }
+        public double Radius { get; private set; }
+
+        internal override void Map(Transformation t)
+        {
+            Center = t.Apply(Center); StartPoint = t.Apply(StartPoint); EndPoint = t.Apply(EndPoint);
+        }
+    }
+
+    public class Circle : Entity, ICurve
+    {
+        public Circle(Point3D center, double radius) : this(Plane.XY, center, radius) { }
+
+        /// <summary>A circle in a plane parallel to the given one, through center.</summary>
+        public Circle(Plane plane, Point3D center, double radius)
+        {
+            Plane = new Plane(center.Copy(), plane.AxisX.Copy(), plane.AxisY.Copy(), plane.AxisZ.Copy());
+            Center = center.Copy();
+            Radius = radius;
+        }
+
+        public Plane Plane { get; private set; }
+        public Point3D Center { get; private set; }
+        public double Radius { get; private set; }
+
+        internal override void Map(Transformation t) { Plane = t.Apply(Plane); Center = t.Apply(Center); }
+    }
+
+    public class CompositeCurve : Entity, ICurve
+    {
+        /// <summary>Keeps the curves themselves, so a curve changed afterwards changes the composite too.</summary>
+        public CompositeCurve(IEnumerable<ICurve> curves) { CurveList = new List<ICurve>(curves); }
+        public CompositeCurve(params ICurve[] curves) : this((IEnumerable<ICurve>)curves) { }
+
+        public List<ICurve> CurveList { get; private set; }
+
+        internal override void Map(Transformation t) => CurveList = CurveList.ConvertAll(c => Transformed(c, t));
+    }
+
+    public class LinearPath : Entity, ICurve
+    {
+        public LinearPath(Point3D[] vertices) { Vertices = Array.ConvertAll(vertices, p => p.Copy()); }
+
+        public Point3D[] Vertices { get; private set; }
+
+        internal override void Map(Transformation t) => Vertices = Array.ConvertAll(Vertices, t.Apply);
+    }
+
+    /// <summary>A planar region bounded by one closed curve.</summary>
+    public class Region : Entity
+    {
+        public Region(ICurve contour) { Contour = contour; }
+
+        public ICurve Contour { get; private set; }
+
+        internal override void Map(Transformation t) => Contour = Transformed(Contour, t);
+
+        public Surface[] RevolveAsSurface(double startAngle, double endAngle, Vector3D axis, Point3D center) =>
+            new[] { Revolved(new Surface(this), startAngle, endAngle, axis, center) };
+
+        /// <summary>Revolves this region; contour is the outline it was made from and adds nothing to it.</summary>
+        public Solid RevolveAsSolid(ICurve contour, double tolerance, double startAngle, double endAngle,
+                                    Vector3D axis, Point3D center, int slices) =>
+            Revolved(new Solid(this), startAngle, endAngle, axis, center);
+
+        public Solid ExtrudeAsSolid(Vector3D direction, double tolerance) => new Solid(this) { Direction = direction.Copy() };
+
+        private static T Revolved<T>(T e, double startAngle, double endAngle, Vector3D axis, Point3D center) where T : SweptEntity
+        {
+            e.Axis = axis.Copy(); e.Center = center.Copy(); e.StartAngle = startAngle; e.EndAngle = endAngle;
+            return e;
+        }
+    }
+
+    public class RectangularRegion : Region
+    {
+        /// <summary>
+        /// A dx by dy rectangle in the plane, turned by angle (radians) about (x, y), which is its
+        /// centre when centered is True (as RallaVik passes it) and its lower-left corner otherwise.
+        /// </summary>
+        public RectangularRegion(Plane plane, double x, double y, double dx, double dy, double angle, bool centered)
+            : base(Outline(plane, x, y, dx, dy, angle, centered)) { }
+
+        private static LinearPath Outline(Plane plane, double x, double y, double dx, double dy, double angle, bool centered)
+        {
+            double x0 = centered ? -dx / 2 : 0, y0 = centered ? -dy / 2 : 0, c = Math.Cos(angle), s = Math.Sin(angle);
+            double[] u = { x0, x0 + dx, x0 + dx, x0, x0 }, v = { y0, y0, y0 + dy, y0 + dy, y0 };
+            var pts = new Point3D[5];
+            for (int i = 0; i < 5; i++) pts[i] = plane.PointAt(x + u[i] * c - v[i] * s, y + u[i] * s + v[i] * c);
+            return new LinearPath(pts);
+        }
+    }
+
+    /// <summary>
+    /// The stand-in's common base of Surface and Solid: a copy of the region they were made from
+    /// and how it was moved (revolved about Axis through Center, extruded along Direction, or swept
+    /// along Rail).
+    /// </summary>
+    public abstract class SweptEntity : Entity
+    {
+        internal SweptEntity(Region section) { Section = (Region)section.Clone(); }
+
+        public Region Section { get; private set; }
+        public ICurve Rail { get; internal set; }
+        public Vector3D Direction { get; internal set; }
+        public Vector3D Axis { get; internal set; }
+        public Point3D Center { get; internal set; }
+        public double StartAngle { get; internal set; }
+        public double EndAngle { get; internal set; }
+
+        internal override void Map(Transformation t)
+        {
+            Section = (Region)Section.Transformed(t);
+            if (Rail != null) Rail = Transformed(Rail, t);
+            Direction = t.Apply(Direction); Axis = t.Apply(Axis); Center = t.Apply(Center);
+        }
+    }
+
+    public class Surface : SweptEntity
+    {
+        internal Surface(Region section) : base(section) { }
+    }
+
+    public class Solid : SweptEntity
+    {
+        internal Solid(Region section) : base(section) { }
+
+        /// <summary>The solids cut away by ExtrudeRemove.</summary>
+        public List<Solid> Removed { get; private set; } = new List<Solid>();
+
+        public static Solid Sweep(ICurve rail, Region section, double tolerance, sweepMethodType method) =>
+            new Solid(section) { Rail = Transformed(rail, new Transformation()) };
+
+        public void ExtrudeRemove(Region region, Vector3D direction, double tolerance, bool flag) =>
+            Removed.Add(region.ExtrudeAsSolid(direction, tolerance));
+
+        internal override void Map(Transformation t)
+        {
+            base.Map(t);
+            Removed = Removed.ConvertAll(s => (Solid)s.Transformed(t));
+        }
+    }
+
+    public class Text : Entity
+    {
+        public Text(Plane plane, Point3D insertionPoint, string textString, double height)
+        {
+            Plane = plane.Copy(); InsertionPoint = insertionPoint.Copy(); TextString = textString; Height = height;
+        }
+
+        public Text(Text another) : this(another.Plane, another.InsertionPoint, another.TextString, another.Height)
+        {
+            LayerIndex = another.LayerIndex; Visible = another.Visible;
+        }
+
+        public Plane Plane { get; private set; }
+        public Point3D InsertionPoint { get; set; }
+        public virtual string TextString { get; set; }
+        public double Height { get; private set; }
+
+        internal override void Map(Transformation t) { Plane = t.Apply(Plane); InsertionPoint = t.Apply(InsertionPoint); }
+    }
+
+    public abstract class Dimension : Text
+    {
+        internal Dimension(Plane plane, Point3D dimLinePosition, double textHeight) : base(plane, dimLinePosition, null, textHeight)
+        {
+            DimLinePosition = dimLinePosition.Copy();
+        }
+
+        public Point3D DimLinePosition { get; set; }
+        public string TextOverride { get; set; }
+        public double ArrowheadSize { get; set; }
+
+        /// <summary>The text shown: TextOverride when one is set, else the measured value.</summary>
+        public override string TextString
+        {
+            get => string.IsNullOrEmpty(TextOverride) ? Measure().ToString(CultureInfo.InvariantCulture) : TextOverride;
+        }
+
+        internal abstract double Measure();
+
+        internal override void Map(Transformation t) { base.Map(t); DimLinePosition = t.Apply(DimLinePosition); }
+    }
+
+    public class LinearDim : Dimension
+    {
+        public LinearDim(Plane plane, Point3D extPt1, Point3D extPt2, Point3D dimLinePosition, double textHeight)
+            : base(plane, dimLinePosition, textHeight)
+        {
+            ExtPt1 = extPt1.Copy(); ExtPt2 = extPt2.Copy();
+        }
+
+        public Point3D ExtPt1 { get; private set; }
+        public Point3D ExtPt2 { get; private set; }
+
+        /// <summary>The distance between the extension points along the plane's X axis.</summary>
+        internal override double Measure()
+        {
+            var d = new Vector3D(ExtPt1, ExtPt2);
+            var a = Plane.AxisX;
+            return Math.Abs(d.X * a.X + d.Y * a.Y + d.Z * a.Z) / a.Length;
+        }
+
+        internal override void Map(Transformation t) { base.Map(t); ExtPt1 = t.Apply(ExtPt1); ExtPt2 = t.Apply(ExtPt2); }
+    }
+
+    public class DiametricDim : Dimension
+    {
+        public DiametricDim(Circle circle, Point3D dimLinePosition, double textHeight)
+            : base(circle.Plane, dimLinePosition, textHeight) { Circle = (Circle)circle.Clone(); }
+
+        public Circle Circle { get; private set; }
+
+        internal override double Measure() => 2 * Circle.Radius;
+
+        internal override void Map(Transformation t) { base.Map(t); Circle = (Circle)Circle.Transformed(t); }
+    }
+
+    public class RadialDim : Dimension
+    {
+        public RadialDim(Circle circle, Point3D dimLinePosition, double textHeight)
+            : base(circle.Plane, dimLinePosition, textHeight) { Circle = (Circle)circle.Clone(); }
+
+        public Circle Circle { get; private set; }
+
+        internal override double Measure() => Circle.Radius;
+
+        internal override void Map(Transformation t) { base.Map(t); Circle = (Circle)Circle.Transformed(t); }
+    }
+}
