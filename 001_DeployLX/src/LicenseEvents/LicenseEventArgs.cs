@@ -25,9 +25,9 @@ namespace LicenseEvents
 			this.context = context;
 		}
 
-		public bool IsHandled
+		public bool IsHandled()
 		{
-			get { return this.handled; }
+			return this.handled;
 		}
 	}
 }

@@ -140,9 +140,9 @@ namespace ns24
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]
-		public override string LimitName()
+		public override string LimitName
 		{
-			return "Registration";
+			get { return "Registration"; }
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]

@@ -30,9 +30,9 @@ namespace DeployLX.Licensing.v5
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]
-		public override string LimitName()
+		public override string LimitName
 		{
-			return "Service";
+			get { return "Service"; }
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]

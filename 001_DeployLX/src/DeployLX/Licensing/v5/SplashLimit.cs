@@ -37,9 +37,9 @@ namespace DeployLX.Licensing.v5
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]
-		public override string LimitName()
+		public override string LimitName
 		{
-			return "Splash";
+			get { return "Splash"; }
 		}
 
 		[System.Runtime.CompilerServices.SpecialName]

@@ -1,0 +1,6 @@
+/// <summary>
+/// Where an activity came from (ActivityRecord).
+/// </summary>
+internal enum ActivitySource
+{
+}

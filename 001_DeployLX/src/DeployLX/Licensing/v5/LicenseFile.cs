@@ -1,0 +1,49 @@
+using System.Xml;
+using ns5;
+
+namespace DeployLX.Licensing.v5
+{
+	/// <summary>
+	/// A licence file: a LicenseFile element holding License elements, in the order they are tried.
+	/// </summary>
+	internal sealed class LicenseFile
+	{
+		private readonly SecureLicenseCollection licenses = new SecureLicenseCollection();
+
+		/// <summary>
+		/// Reads the licence file at path; a file that is not one throws SecureLicenseException.
+		/// </summary>
+		public LicenseFile(string path)
+		{
+			using (XmlReader reader = XmlReader.Create(path, new XmlReaderSettings { IgnoreWhitespace = true, DtdProcessing = DtdProcessing.Prohibit }))
+			{
+				if (reader.MoveToContent() != XmlNodeType.Element || reader.Name != "LicenseFile") throw new SecureLicenseException("E_NotALicenseFile", new object[] { path });
+				if (reader.IsEmptyElement) return;
+				reader.Read();
+				while (reader.IsStartElement())
+				{
+					if (reader.Name != "License")
+					{
+						reader.Skip();
+						continue;
+					}
+					SecureLicense license = new SecureLicense();
+					license.ReadXml(reader);
+					this.licenses.Add(license);
+				}
+			}
+		}
+
+		public SecureLicenseCollection GetLicenses()
+		{
+			return this.licenses;
+		}
+
+		internal void WriteXml(XmlWriter writer, LicenseFormat format)
+		{
+			writer.WriteStartElement("LicenseFile");
+			foreach (SecureLicense license in this.licenses) license.WriteXml(writer, format);
+			writer.WriteEndElement();
+		}
+	}
+}

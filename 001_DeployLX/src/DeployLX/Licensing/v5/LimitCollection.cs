@@ -1,0 +1,66 @@
+using System;
+using System.Collections.ObjectModel;
+using System.Xml;
+using LicenseAttributes;
+using ns0;
+
+namespace DeployLX.Licensing.v5
+{
+	/// <summary>
+	/// The limits of a licence or of a parent limit, in the order they run; the collection a limit
+	/// is added to is its owner.
+	/// </summary>
+	[Serializable]
+	internal sealed class LimitCollection : Collection<Limit>
+	{
+		internal readonly SecureLicense license;
+		internal readonly Limit parent;
+
+		internal LimitCollection(SecureLicense license)
+		{
+			this.license = license;
+		}
+
+		internal LimitCollection(Limit parent)
+		{
+			this.parent = parent;
+		}
+
+		internal SecureLicense GetLicense()
+		{
+			return this.parent != null ? this.parent.GetLicense() : this.license;
+		}
+
+		protected override void InsertItem(int index, Limit item)
+		{
+			base.InsertItem(index, item);
+			item.collection = this;
+		}
+
+		/// <summary>
+		/// Runs Validate, or ValidateOnce when once is set, of each limit in order; the first result
+		/// that is not Valid ends it.
+		/// </summary>
+		internal ValidationResult Validate(LicenseContext context, bool once)
+		{
+			foreach (Limit limit in this)
+			{
+				ValidationResult result = once ? limit.ValidateOnce(context) : limit.Validate(context);
+				if (result != ValidationResult.Valid) return result;
+			}
+			return ValidationResult.Valid;
+		}
+
+		/// <summary>
+		/// Adds a limit of the type the Limit element the reader is on names, and reads it from the
+		/// element; an unknown type fails.
+		/// </summary>
+		internal bool ReadLimit(XmlReader reader)
+		{
+			Limit limit = LimitFactory.Create(reader.GetAttribute("type"));
+			if (limit == null) return false;
+			Add(limit);
+			return limit.ReadXml(reader);
+		}
+	}
+}

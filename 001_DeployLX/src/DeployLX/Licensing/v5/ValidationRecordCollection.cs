@@ -1,0 +1,25 @@
+using System;
+using System.Collections.ObjectModel;
+
+namespace DeployLX.Licensing.v5
+{
+	[Serializable]
+	internal sealed class ValidationRecordCollection : Collection<ValidationRecord>
+	{
+		/// <summary>
+		/// Makes the record the only one in the collection; null empties it.
+		/// </summary>
+		public void SetValue(ValidationRecord record)
+		{
+			Clear();
+			if (record != null) Add(record);
+		}
+
+		public override string ToString()
+		{
+			string[] lines = new string[Count];
+			for (int i = 0; i < Count; i++) lines[i] = this[i].ToString();
+			return string.Join(Environment.NewLine, lines);
+		}
+	}
+}

@@ -1,0 +1,2 @@
+// M6: files importing both System.ComponentModel and LicenseAttributes mean the licensing session.
+global using LicenseContext = LicenseAttributes.LicenseContext;

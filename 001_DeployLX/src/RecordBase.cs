@@ -1,0 +1,6 @@
+/// <summary>
+/// Base of the records of what happened (ActivityRecord).
+/// </summary>
+internal abstract class RecordBase
+{
+}

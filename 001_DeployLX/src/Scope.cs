@@ -1,0 +1,6 @@
+/// <summary>
+/// The scope a cursor is in.
+/// </summary>
+internal class Scope
+{
+}

@@ -1,0 +1,14 @@
+using System;
+
+namespace ns3
+{
+	internal static class Guard
+	{
+		public static void CheckFormalParameterNull(object value, string name)
+		{
+			if (value == null) throw new ArgumentNullException(name);
+		}
+
+		public static void smethod_1(object value, string name) { CheckFormalParameterNull(value, name); }
+	}
+}
