@@ -26,7 +26,6 @@ namespace LicenseAttributes
 		private readonly bool canShowForms;
 		private readonly ValidationRecord validationRecord;
 		private readonly Hashtable state = new Hashtable();
-		private readonly Hashtable items = new Hashtable();
 		private readonly ArrayList delayedLimits = new ArrayList();
 		private readonly ValidationRequest request = new ValidationRequest();
 		private readonly StringBuilder diagnostics = new StringBuilder();
@@ -52,10 +51,6 @@ namespace LicenseAttributes
 		public LicenseUsageMode UsageMode { get { return this.usageMode; } }
 
 		public bool CanShowForms() { return this.canShowForms; }
-
-		public DateTime GetCurrentDate() { return DateTime.Now; }
-
-		public IDictionary GetItems() { return this.items; }
 
 		/// <summary>
 		/// The per-run bag of the limits, such as the "key.Validated" marks of ClearValidated.
@@ -96,7 +91,7 @@ namespace LicenseAttributes
 		public ValidationResult ReportError(string errorId, object source, Exception exception, ErrorSeverity severity, params object[] args)
 		{
 			this.validationRecord.GetSubRecords().Add(new ValidationRecord(errorId, source, exception, severity, args));
-			Info("Refused: {0} ({1})", errorId, source);
+			Info("Refused: {0}", errorId);
 			return ValidationResult.Invalid;
 		}
 

@@ -26,7 +26,7 @@ namespace DeployLX.Licensing.v5
 	internal abstract class Limit : IDisposable
 	{
 		private readonly LimitCollection limits;
-		internal LimitCollection collection;
+		[NonSerialized] internal LimitCollection collection;
 		private string[] allowedStates;
 
 		[field: NonSerialized] public event PropertyChangedEventHandler PropertyChanged;
@@ -184,12 +184,11 @@ namespace DeployLX.Licensing.v5
 		}
 
 		/// <summary>
-		/// Reads the child limits, skipping other elements, to the end of this limit's element; once
-		/// that is read, a second call reads nothing.
+		/// Reads the child limits, skipping other elements, to the end of this limit's element; the
+		/// reader ends there, so once that is read a second call reads nothing.
 		/// </summary>
 		protected bool ReadXmlChildren(XmlReader reader)
 		{
-			if (reader.EOF) return true;
 			if (reader.IsEmptyElement)
 			{
 				reader.Read();

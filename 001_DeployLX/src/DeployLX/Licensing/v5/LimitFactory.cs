@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Runtime.Serialization;
 
 namespace DeployLX.Licensing.v5
 {
@@ -17,7 +18,8 @@ namespace DeployLX.Licensing.v5
 			foreach (Type type in typeof(Limit).Assembly.GetTypes())
 			{
 				if (!type.IsSubclassOf(typeof(Limit)) || type.IsAbstract) continue;
-				using (Limit sample = (Limit)Activator.CreateInstance(type, true)) found[sample.LimitName] = type;
+				// A bare instance, its constructor not run, is enough to ask the name.
+				found[((Limit)FormatterServices.GetUninitializedObject(type)).LimitName] = type;
 			}
 			return found;
 		}

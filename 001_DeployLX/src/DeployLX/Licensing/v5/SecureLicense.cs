@@ -14,7 +14,6 @@ namespace DeployLX.Licensing.v5
 	/// which its limits read and write themselves. Disposing it disposes its limits, which frees what
 	/// they hold, such as an ApplicationLimit's slot.
 	/// </summary>
-	[Serializable]
 	internal sealed class SecureLicense : License
 	{
 		/// <summary>

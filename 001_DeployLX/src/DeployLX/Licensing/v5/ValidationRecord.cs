@@ -21,7 +21,7 @@ namespace DeployLX.Licensing.v5
 
 		internal ValidationRecord(string errorId, object source, Exception exception, ErrorSeverity severity, object[] args)
 		{
-			this.error = new SecureLicenseException(errorId, exception, severity, args ?? new object[0]);
+			this.error = new SecureLicenseException(errorId, exception, severity, args);
 			Limit limit = source as Limit;
 			this.source = limit != null ? limit.DisplayName : (source == null ? null : source.ToString());
 		}
