@@ -11,6 +11,8 @@ namespace devDept.Eyeshot.Entities
 {
     public interface ICurve { }
 
+    public interface IFace { }
+
     public abstract class Entity
     {
         public int LayerIndex { get; set; }
@@ -40,7 +42,7 @@ namespace devDept.Eyeshot.Entities
         /// Replaces each piece of geometry the entity holds by its image under t. Points, planes and
         /// curves are replaced, never changed, so geometry shared with other objects stays as it was.
         /// </summary>
-        internal abstract void Map(Transformation t);
+        internal virtual void Map(Transformation t) { }
 
         internal Entity Transformed(Transformation t)
         {
@@ -308,5 +310,45 @@ namespace devDept.Eyeshot.Entities
         internal override double Measure() => Circle.Radius;
 
         internal override void Map(Transformation t) { base.Map(t); Circle = (Circle)Circle.Transformed(t); }
+    }
+
+    /// <summary>A triangle mesh: vertices and the triangles that index them.</summary>
+    public class Mesh : Entity, IFace
+    {
+        public Mesh(Point3D[] vertices, IndexTriangle[] triangles) { Vertices = vertices; Triangles = triangles; }
+
+        public Point3D[] Vertices { get; private set; }
+        public IndexTriangle[] Triangles { get; }
+
+        internal override void Map(Transformation t) => Vertices = Array.ConvertAll(Vertices, t.Apply);
+
+        /// <summary>
+        /// The segments in which the plane cuts the triangles, one Line a crossed triangle; a
+        /// vertex within tol of the plane counts as on it.
+        /// </summary>
+        public ICurve[] Section(Plane plane, double tol)
+        {
+            var n = plane.AxisZ;
+            double Dist(Point3D p) => (p.X - plane.Origin.X) * n.X + (p.Y - plane.Origin.Y) * n.Y + (p.Z - plane.Origin.Z) * n.Z;
+            var curves = new List<ICurve>();
+            foreach (var tri in Triangles)
+            {
+                var v = new[] { Vertices[tri.V1], Vertices[tri.V2], Vertices[tri.V3] };
+                var cut = new List<Point3D>();
+                for (int i = 0; i < 3; i++)
+                {
+                    Point3D a = v[i], b = v[(i + 1) % 3];
+                    double da = Dist(a), db = Dist(b);
+                    if (Math.Abs(da) <= tol) cut.Add(a);
+                    else if (Math.Abs(db) > tol && da * db < 0)
+                    {
+                        double f = da / (da - db);
+                        cut.Add(new Point3D(a.X + f * (b.X - a.X), a.Y + f * (b.Y - a.Y), a.Z + f * (b.Z - a.Z)));
+                    }
+                }
+                if (cut.Count == 2) curves.Add(new Line(cut[0], cut[1]));
+            }
+            return curves.ToArray();
+        }
     }
 }

@@ -219,4 +219,22 @@ namespace devDept.Geometry
             SetLinear(l, plane.Origin);
         }
     }
+
+    /// <summary>An edge given by the indices of its two vertices.</summary>
+    public class IndexLine
+    {
+        public IndexLine(int v1, int v2) { V1 = v1; V2 = v2; }
+        public IndexLine(IndexLine another) : this(another.V1, another.V2) { }
+        public int V1 { get; }
+        public int V2 { get; }
+    }
+
+    /// <summary>A triangle given by the indices of its three vertices.</summary>
+    public class IndexTriangle
+    {
+        public IndexTriangle(int v1, int v2, int v3) { V1 = v1; V2 = v2; V3 = v3; }
+        public int V1 { get; }
+        public int V2 { get; }
+        public int V3 { get; }
+    }
 }

@@ -1,5 +1,6 @@
 // Stand-in for the devDept Eyeshot CAD library, which cannot be had here: the viewport control
-// of devDept.Eyeshot with its entity list, and the render parameters of devDept.Graphics.
+// of devDept.Eyeshot with its entity list and render parameters, and the render context of
+// devDept.Graphics.
 // It renders nothing; it holds what is put into it and picks entities from a fixed view.
 using System;
 using System.Collections;
@@ -9,6 +10,7 @@ using System.Linq;
 using System.Windows.Forms;
 using devDept.Eyeshot.Entities;
 using devDept.Geometry;
+using devDept.Graphics;
 
 namespace devDept.Eyeshot
 {
@@ -112,6 +114,27 @@ namespace devDept.Eyeshot
     }
 }
 
+namespace devDept.Eyeshot
+{
+    public class DrawParams
+    {
+        public RenderContextBase RenderContext { get; } = new RenderContextBase();
+    }
+
+    public class RenderParams
+    {
+        public RenderParams(ViewportLayout viewportLayout, Viewport viewport) { }
+
+        public RenderContextBase RenderContext { get; } = new RenderContextBase();
+    }
+
+    /// <summary>One view of a ViewportLayout.</summary>
+    public class Viewport { }
+
+    /// <summary>The colour scale of a result plot.</summary>
+    public class Legend { }
+}
+
 namespace devDept.Graphics
 {
     public enum rasterizerStateType { }
@@ -126,14 +149,14 @@ namespace devDept.Graphics
         public void SetState(rasterizerStateType newState) => state = newState;
         public void PopRasterizerState() => state = saved.Pop();
     }
-
-    public class DrawParams
-    {
-        public RenderContextBase RenderContext { get; } = new RenderContextBase();
-    }
-
-    public class RenderParams
-    {
-        public RenderContextBase RenderContext { get; } = new RenderContextBase();
-    }
 }
+
+/// <summary>A request queued for the layout's background work, with its options.</summary>
+public abstract class RequestBase
+{
+    protected RequestBase(ServiceOptions options, bool queued) { Options = options; Queued = queued; }
+    public ServiceOptions Options { get; }
+    public bool Queued { get; }
+}
+
+public class ServiceOptions { }
