@@ -1463,7 +1463,7 @@ Public Module Module_Eyeshot
             Try
                 Dim LinearDim As New clsLinearDim
                 LinearDim.SetAll(_Dim_Plane, _Ext_Pt1, _Ext_Pt2, _Dim_Pt, _Text_String, _Layer _
-                                 , _Rotation_Vector, _Rotation_Angle, 0.25)
+                                 , _Rotation_Vector, _Rotation_Angle, _Text_Size)
                 Add(LinearDim)
             Catch ex As Exception
                 Throw ex
