@@ -177,4 +177,29 @@ Public Class J38_DrawingTests
         AssertAt(CType(VP2.Entities(0), Text).InsertionPoint, 13, -24, 0)
         Assert.False(VP2.Entities(0).Visible)
     End Sub
+
+    <Fact>
+    Public Sub Change_Text_Takes_The_Typed_Text_From_Its_Input_Box()
+        Dim VP As New ViewportLayout
+        VP.Entities.Add(New Text(Plane.XY, New Point3D(10, -20, 0), "EL 100", 2), 5)
+        Dim Changes As New clsEntityChange_Collection(VP)
+        ' The input box is modal: a timer on its message loop types the answer and presses OK.
+        Dim Answer As New Timer With {.Interval = 100}
+        AddHandler Answer.Tick,
+            Sub()
+                For Each Box As Form In Application.OpenForms
+                    Dim Input = Box.Controls.OfType(Of TextBox)().FirstOrDefault()
+                    If Input Is Nothing Then Continue For
+                    Answer.Stop()
+                    Input.Text = "EL 120"
+                    Box.AcceptButton.PerformClick()
+                    Exit For
+                Next
+            End Sub
+        Answer.Start()
+        Changes.Change_Text(0)
+        Answer.Dispose()
+        Assert.Equal("EL 120", CType(VP.Entities(0), Text).TextString)
+        Assert.Equal(1, Changes.Count)
+    End Sub
 End Class
