@@ -1673,7 +1673,7 @@ Public Module Baseplate_Module
                             End If
                             Dim Bm_P As Double = (BCD - diashell * 12) / 2
                             'KS 9/6/17 - 1.76 comes from equation 10.35 in Brownell's textbook
-                            ts = 1.76 * ((Tens_Rqd * L / (M * Hg * fbs_shell)) ^ (2 / 3)) * ((diashell * 12 / 2) ^ (1 / 3))
+                            ts = 1.76 * ((Tens_Rqd * Bm_P / (M * Hg * fbs_shell)) ^ (2 / 3)) * ((diashell * 12 / 2) ^ (1 / 3))
                             ' The weld runs along both sides of length M.
                             AW1 = M * 0.707 * Fw * 2 'Weld area for Chair with segments or continuous
                             sratio = Tens_Rqd / 1000 / AW1
@@ -1893,7 +1893,7 @@ Public Module Baseplate_Module
                         Calculation.AddLine("TOP PLATE:")
                         Calculation.Add("bl", "b / l", bl_ratio, "ENGLISH", Unit_None3)
                         Calculation.Add("G1", "Value from Table 10.6", G1, "ENGLISH", Unit_None3)
-                        Calculation.Add("at", "(Do - Dbc) / 2", At, "ENGLISH", Unit_Len)
+                        Calculation.Add("at", "(Do - Dbc) / 2", L, "ENGLISH", Unit_Len)
                         ' Uses the full nominal Dbolt, not the diameter less corrosion.
                         Calculation.Add("E", "Dist to Bolt ctr to Flat", BoltELookup(CSng(Dbolt)), "ENGLISH", Unit_Len)
                         Calculation.Add("My", "Moment on Baseplate per Eqn 10.40", JCurrent / 12 / 1000, "ENGLISH", Unit_Moment_Big)
@@ -1918,7 +1918,7 @@ Public Module Baseplate_Module
                             Calculation.Add("m", "PI * Dbc / Nbolt", M, "ENGLISH", Unit_Len)
                         Else
                             Calculation.Add("m", "2 * At", M, "ENGLISH", Unit_Len)
-                            Calculation.Add("a", "Radial Dist to Bolts:  (Dbc-Ds)/2", L, "ENGLISH", Unit_Len)
+                            Calculation.Add("a", "Radial Dist to Bolts:  (Dbc-Ds)/2", (BCD - diashell * 12) / 2, "ENGLISH", Unit_Len)
                         End If
                         Calculation.Add("Fb_shell", "Allowable bending stress of shell", fbs_shell / 1000, "ENGLISH", Unit_Stress_Big)
 

@@ -123,6 +123,7 @@ Public Module ValretroFunctions
 
     ''' <summary>Largest element; with Abs_Value, the largest absolute value.</summary>
     Public Function Arraylist_Max(ByVal AL As ArrayList, ByVal Abs_Value As Boolean) As Double
+        If AL.Count = 0 Then Return 0
         Arraylist_Max = If(Abs_Value, Math.Abs(CDbl(AL(0))), CDbl(AL(0)))
         For Each Item As Object In AL
             Arraylist_Max = Math.Max(Arraylist_Max, If(Abs_Value, Math.Abs(CDbl(Item)), CDbl(Item)))
