@@ -209,6 +209,12 @@ Public Module Valretro_FEA
         Public Property FzRelEnd As Boolean
         Public Property MyRelEnd As Boolean
         Public Property MzRelEnd As Boolean
+        ''' <summary>
+        ''' Set by Valretro_RisFEA for a member with end releases: its condensed stiffness in global
+        ''' axes turned by A, so it takes the global displacements of the two ends to the member's
+        ''' local end forces. Nothing for a member without releases.
+        ''' </summary>
+        Public Property Released_Stiff As Matrix
 
         ''' <summary>
         ''' Length, projections, direction cosines and the rotation terms from the two end joints.

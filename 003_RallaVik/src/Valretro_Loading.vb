@@ -177,7 +177,8 @@ Public Module Valretro_Loading
                 Matrix.Cols = List.Count
                 For i As Integer = 0 To List.Count - 1
                     Dim LoadPrimary As clsLoadPrimary = CType(List(i), clsLoadPrimary)
-                    Matrix.InsertColumn(i)
+                    Matrix.Rows = LoadPrimary.Forces.Length
+                    Matrix.SetColumn(i, LoadPrimary.Forces)
                 Next
             Catch ex As Exception
                 Throw ex
@@ -601,7 +602,9 @@ Public Module Valretro_Loading
                 Matrix.Cols = List.Count
                 For i As Integer = 0 To List.Count - 1
                     Dim LoadCombo As clsLoadCombo = CType(List(i), clsLoadCombo)
-                    Matrix.InsertColumn(i)
+                    Dim Column As Vector = LoadCombo.LoadMatrix.ColVector(0)
+                    Matrix.Rows = Column.Length
+                    Matrix.SetColumn(i, Column)
                 Next
             Catch ex As Exception
                 Throw ex

@@ -808,6 +808,8 @@ Public Module Valretro_RisFEA
 
                         End If
 
+                        ' A member with end releases keeps interface_m * mu for its end forces.
+                        Mb.Released_Stiff = If(Mb.FyRelStart Or Mb.FzRelStart Or Mb.FyRelEnd Or Mb.FzRelEnd Or Mb.MyRelStart Or Mb.MzRelStart Or Mb.MyRelEnd Or Mb.MzRelEnd, interface_m.Times(mu), Nothing)
                         'start joint - start joint
                         For RowNo = 1 To 6
                             ' Scatter-adds the four 6 x 6 blocks. The start joint owns rows
@@ -1148,6 +1150,13 @@ Public Module Valretro_RisFEA
                         pe(11) = -Ky6 * ((m_col(1) - m_col(7)) * a7 + (m_col(3) - m_col(9)) * a9) + Ky2 * ((m_col(4) + 2 * m_col(10)) * a4 + (m_col(5) + 2 * m_col(11)) * a5 + (m_col(6) + 2 * m_col(12)) * a6)
                         pe(12) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6) + Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
 
+                        ' A member with end releases takes its end forces from its released stiffness.
+                        If Memb.Released_Stiff IsNot Nothing Then
+                            For r As Integer = 1 To 12
+                                pe(r) = 0
+                                For c As Integer = 1 To 12 : pe(r) += Memb.Released_Stiff(r - 1, c - 1) * m_col(c) : Next c
+                            Next r
+                        End If
                         Dim locaMem(2) As Double  'this is to set up local array for Memb end forces
                         locaMem(1) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6)
                         locaMem(2) = Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
@@ -1391,6 +1400,13 @@ Public Module Valretro_RisFEA
                         pe(11) = -Ky6 * ((m_col(1) - m_col(7)) * a7 + (m_col(3) - m_col(9)) * a9) + Ky2 * ((m_col(4) + 2 * m_col(10)) * a4 + (m_col(5) + 2 * m_col(11)) * a5 + (m_col(6) + 2 * m_col(12)) * a6)
                         pe(12) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6) + Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
 
+                        ' A member with end releases takes its end forces from its released stiffness.
+                        If Memb.Released_Stiff IsNot Nothing Then
+                            For r As Integer = 1 To 12
+                                pe(r) = 0
+                                For c As Integer = 1 To 12 : pe(r) += Memb.Released_Stiff(r - 1, c - 1) * m_col(c) : Next c
+                            Next r
+                        End If
                         Dim locaMem(2) As Double  'this is to set up local array for Memb end forces
                         locaMem(1) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6)
                         locaMem(2) = Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
@@ -1760,10 +1776,10 @@ Public Module Valretro_RisFEA
         ''' <summary>
         ''' Turns a uniform load on member MembIndex into joint forces and moments. Each global
         ''' component of the load is multiplied by the member's projected length on the other axes,
-        ''' and half goes to each end. An end moment of 12 * w * L^2 / 12, that is w * L^2, is added
-        ''' with opposite signs at the two ends. Example: w = 10 along X on a vertical member 120
-        ''' long puts 600 on each end's X row, +144,000 on the start Mz row and -144,000 on the end
-        ''' Mz row.
+        ''' and half goes to each end. The fixed-end moment w * L^2 / 12 is added with opposite signs
+        ''' at the two ends, taking a vertical member to run from top to bottom. Example: w = 10
+        ''' along X on a vertical member 120 long puts 600 on each end's X row, +12,000 on the start
+        ''' Mz row and -12,000 on the end Mz row.
         ''' </summary>
         Public Sub Apply_Memb_Uni_Force(ByVal MembIndex As Integer, ByVal Dir_Vector As Vector, _
                                         ByRef Load As Vector, ByVal Force_Uni_lbperinch As Double)
@@ -1795,9 +1811,9 @@ Public Module Valretro_RisFEA
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedX * Member_Length_y
 
                 Row = MatrixRow(JtIndex1, 6)
-                Load(Row) = Load(Row) + 12 * Load_unichangedX * Member_Length_y ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedX * Member_Length_y ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 6)
-                Load(Row) = Load(Row) - 12 * Load_unichangedX * Member_Length_y ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedX * Member_Length_y ^ 2 / 12
 
 
                 ' now z axis for same x-direction
@@ -1810,9 +1826,9 @@ Public Module Valretro_RisFEA
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedX * Member_Length_z
 
                 Row = MatrixRow(JtIndex1, 5)
-                Load(Row) = Load(Row) + 12 * Load_unichangedX * Member_Length_z ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedX * Member_Length_z ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 5)
-                Load(Row) = Load(Row) - 12 * Load_unichangedX * Member_Length_z ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedX * Member_Length_z ^ 2 / 12
 
                 'y direction
                 'm_x1c
@@ -1821,9 +1837,9 @@ Public Module Valretro_RisFEA
                 Row = MatrixRow(JtIndex2, 2)
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedY * Member_Length_x
                 Row = MatrixRow(JtIndex1, 6)
-                Load(Row) = Load(Row) + 12 * Load_unichangedY * Member_Length_x ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedY * Member_Length_x ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 6)
-                Load(Row) = Load(Row) - 12 * Load_unichangedY * Member_Length_x ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedY * Member_Length_x ^ 2 / 12
 
                 'm_y1a
                 Row = MatrixRow(JtIndex1, 2)
@@ -1838,9 +1854,9 @@ Public Module Valretro_RisFEA
                 Row = MatrixRow(JtIndex2, 2)
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedY * Member_Length_z
                 Row = MatrixRow(JtIndex1, 4)
-                Load(Row) = Load(Row) - 12 * Load_unichangedY * Member_Length_z ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedY * Member_Length_z ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 4)
-                Load(Row) = Load(Row) + 12 * Load_unichangedY * Member_Length_z ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedY * Member_Length_z ^ 2 / 12
 
                 'for Z
                 'z1a
@@ -1849,9 +1865,9 @@ Public Module Valretro_RisFEA
                 Row = MatrixRow(JtIndex2, 3)
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedZ * Member_Length_x
                 Row = MatrixRow(JtIndex1, 5)
-                Load(Row) = Load(Row) - 12 * Load_unichangedZ * Member_Length_x ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedZ * Member_Length_x ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 5)
-                Load(Row) = Load(Row) + 12 * Load_unichangedZ * Member_Length_x ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedZ * Member_Length_x ^ 2 / 12
 
                 'z1b
                 Row = MatrixRow(JtIndex1, 3)
@@ -1860,9 +1876,9 @@ Public Module Valretro_RisFEA
                 Load(Row) = Load(Row) + 0.5 * Load_unichangedZ * Member_Length_y
                 'input these values into the global force vector
                 Row = MatrixRow(JtIndex1, 4)
-                Load(Row) = Load(Row) + 12 * Load_unichangedZ * Member_Length_y ^ 2 / 12
+                Load(Row) = Load(Row) - Load_unichangedZ * Member_Length_y ^ 2 / 12
                 Row = MatrixRow(JtIndex2, 4)
-                Load(Row) = Load(Row) - 12 * Load_unichangedZ * Member_Length_y ^ 2 / 12
+                Load(Row) = Load(Row) + Load_unichangedZ * Member_Length_y ^ 2 / 12
             Catch ex As Exception
                 Throw ex
             End Try
@@ -1949,7 +1965,7 @@ Public Module Valretro_RisFEA
                             Dim MembIndex As Integer = Members.FindIndex(.Number)
                             Me.Apply_Memb_Uni_Force(MembIndex, Dir_Vector, Load, .Load * Factor)
                         ElseIf .LoadingType = "Joint Load" Then
-                            Me.Apply_Joint_Force(.Number, Dir_Vector, Load, .Load * Factor)
+                            Me.Apply_Joint_Force(Joints.FindIndex(.Number), Dir_Vector, Load, .Load * Factor)
                         End If
                     End With
                 Next i
