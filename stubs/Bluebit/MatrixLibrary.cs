@@ -1,7 +1,7 @@
 // Stand-in for Bluebit.MatrixLibrary, which cannot be had here. It holds only the members that
 // RallaVik calls (Matrix, Vector, Eigen, Complex, ComplexVector) and hands the arithmetic on to
 // MathNet.Numerics. Unlike MathNet's fixed-size types, these matrices and vectors grow and shrink
-// in place (Rows, Cols, Resize, InsertColumn), keeping their contents, as the callers expect.
+// in place (Rows, Cols, Resize), keeping their contents, as the callers expect.
 using System;
 using System.Linq;
 using MathNet.Numerics.LinearAlgebra;
@@ -76,17 +76,6 @@ namespace Bluebit.MatrixLibrary
         }
 
         public Vector ColVector(int col) => new Vector(m.Column(col).ToArray());
-
-        /// <summary>Inserts a column of zeros before index col.</summary>
-        public void InsertColumn(int col)
-        {
-            var old = m;
-            Resize(rows, cols + 1);
-            if (old == null) return;
-            for (int j = cols - 1; j > col; j--)
-                for (int i = 0; i < rows; i++) m[i, j] = old[i, j - 1];
-            for (int i = 0; i < rows; i++) m[i, col] = 0;
-        }
 
         public void SetColumn(int col, Vector v)
         {
