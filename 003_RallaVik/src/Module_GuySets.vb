@@ -244,9 +244,9 @@ Partial Public Module Module_Guys
             ' PT is missing, 1 kip is used. For example, Gd_Len=1200, Wt=1, θ=0, PT=1 gives Dc =
             ' 1*100^2/8000 = 1.25.
             Dim Dc As Xtd = Me.Wt * ((Gd_Len / 12) ^ 2) * Math.Cos(ThetaR) / (8 * If(Me.PT.Count > 0 AndAlso OrienNum < Me.PT.Count, Me.PT(OrienNum), 1) * 1000)
-            ' Parabolic arc length, chord + 8d²/(3L). With the numbers above: 1200 + 8*1.5625/3600
-            ' ≈ 1200.0035.
-            Dim Lp1 As Xtd = Gd_Len + 8 * Dc ^ 2 / (3 * Gd_Len)
+            ' Parabolic arc length, chord + 8d²/(3L), d in inches. With the numbers above: 1200 + 8*15^2/3600
+            ' = 1200.5.
+            Dim Lp1 As Xtd = Gd_Len + 8 * (Dc * 12) ^ 2 / (3 * Gd_Len)
 
             Return Lp1
         End Function

@@ -39,6 +39,8 @@ Partial Public Module Module_Guys
                                 Hd.Add(.Hd)
                                 Rt.Add(.Rt)
                                 Rt1.Add(.Rt1)
+                                Rs.Add(.Rs)
+                                Pt.Add(.Pt)
                                 Pd.Add(.Pd)
                                 Tw.Add(.Tw)
                             End With
@@ -514,7 +516,7 @@ Partial Public Module Module_Guys
                     ' 12. Xs is the horizontal distance from the stack center to the attachment.
                     StackDiaFt = Diameters.FindDia(CalcGuyLen.Elev, Thickness, False) ' FindDia calculates the diameter
                     'of the stack (There are no circumferential joints at guy elevations)
-                    Xs = StackDiaFt / 2 + CalcGuyLen.Stack_Offset_Rad(Diameters, Thickness) / 12
+                    Xs = CalcGuyLen.Stack_Offset_Rad(Diameters, Thickness) / 12
 
                     'set Ys = Stack elevation 
                     Ys = CalcGuyLen.Elev
@@ -545,7 +547,7 @@ Partial Public Module Module_Guys
                 With cGuySet
                     For i = 0 To GuysPerSet - 1  '08/22/16
                         Wt = New MembJointLoads.clsMembJointLoad
-                        Wt.AddMembUni("Guy Selfweight", .MembNum_Guy(i), .Wt, "Dead")
+                        Wt.AddMembUni("Guy Selfweight", .MembNum_Guy(i), .Wt / 12, "Dead")
                         Wts.Add(Wt)
                     Next
                 End With

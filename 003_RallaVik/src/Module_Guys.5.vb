@@ -100,7 +100,7 @@ Partial Public Module Module_Guys
                             ' from the last analysis iteration.
                             Dim GuyForce = MemberEndForces.GetForce(GuySets.Item(i).MembNum_Guy(j), MemberLocation_Cols.LoadNum, EndsOfElement.AxialForce, ResultsStorage.StartForce, Max_Iterations)
 
-                            Dim Tension_Guy As Double = LastTension_Guy.Tension + GuyForce
+                            Dim Tension_Guy As Double = LastTension_Guy.Tension - GuyForce 'the start axial force is positive in compression
                             ' Only combination loads are raised to zero. Primary loads keep
                             ' negative values, which the report shows as reductions in tension.
                             If PrimaryLoad = False Then

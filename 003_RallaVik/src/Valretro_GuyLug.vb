@@ -686,6 +686,7 @@ Public Module Valretro_GuyLug
                                 ByVal _Hd As Double, ByVal _Tp As Double, ByVal _Pd As Double, _
                                 ByVal _Hs As Double, ByVal _Ts As Double, ByVal _Tw As Double, _
                                 ByVal _Bt As Double)
+            GuyLugType = "Double"
             H = _H
             Hl = _Hl
             R = _R
@@ -696,7 +697,6 @@ Public Module Valretro_GuyLug
             Ts = _Ts
             LugThickness = _Bt
             FilletWeldLegSize = _Tw
-            GuyLugType = "Double"
         End Sub
 
         ''' <summary>
@@ -715,8 +715,8 @@ Public Module Valretro_GuyLug
             Hd = _Hd
             Pd = _Pd
             Pt = _Pt
-            LugThickness = _Bt
-            FilletWeldLegSize = _Tw
+            SingleLugThickness = _Bt
+            SingleFilletWeldLegSize = _Tw
             GuyLugType = "Single"
         End Sub
 
@@ -998,7 +998,7 @@ Public Module Valretro_GuyLug
                     Out.Add("Ft", "Allowable Tensile Stress: " & ValretroRTB.FmtStr(Ft / Fy, , 3) & "* Fy", Ft, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fv", "Allowable Shear Stress: " & ValretroRTB.FmtStr(Fv / Fy, , 3) & "* Fy", Fv, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fb", "Allowable Bending Stress: " & ValretroRTB.FmtStr(Fb / Fy, , 3) & "* Fy", Fb, "ENGLISH", UNIT_STRESS_BIG)
-                    Out.Add("Fbr", "Allowable Bearing Stress: " & ValretroRTB.FmtStr(FbrMain / Fy, , 3) & "* Fy", FbrMain / 1000, "ENGLISH", UNIT_STRESS_BIG)
+                    Out.Add("Fbr", "Allowable Bearing Stress: " & ValretroRTB.FmtStr(FbrMain / Fy, , 3) & "* Fy", FbrMain, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fw", "Allowable Weld stress: " & ValretroRTB.FmtStr(Fw / 70, , 3) & " * 70 ksi [482 MPa]", Fw, "ENGLISH", UNIT_STRESS_BIG)
 
                     'If Material of Stack at Elev is different than Material of GuyLug, print the note below.
@@ -1127,7 +1127,7 @@ Public Module Valretro_GuyLug
                     Dim Iown As Double = Iyr1 + Iyr2 + Iyr3
 
                     'Get Radius of Stiffening ring of combined shape
-                    Dim StackOD As Double = Elem.OD()
+                    Dim StackOD As Double = Elem.OD() * 12
 
                     ' Avg_R, Avg_w and the no-ring width and height are Single, so those values
                     ' keep only about seven significant digits.
@@ -1403,7 +1403,7 @@ Public Module Valretro_GuyLug
                     Out.Add("Ft", "Allowable Tensile Stress: " & ValretroRTB.FmtStr(Ft / Fy, , 3) & "* Fy", Ft, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fv", "Allowable Shear Stress: " & ValretroRTB.FmtStr(Fv / Fy, , 3) & "* Fy", Fv, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fb", "Allowable Bending Stress: " & ValretroRTB.FmtStr(Fb / Fy, , 3) & "* Fy", Fb, "ENGLISH", UNIT_STRESS_BIG)
-                    Out.Add("Fbr", "Allowable Bearing Stress: " & ValretroRTB.FmtStr(FbrMain / Fy, , 3) & "* Fy", FbrMain / 1000, "ENGLISH", UNIT_STRESS_BIG)
+                    Out.Add("Fbr", "Allowable Bearing Stress: " & ValretroRTB.FmtStr(FbrMain / Fy, , 3) & "* Fy", FbrMain, "ENGLISH", UNIT_STRESS_BIG)
                     Out.Add("Fw", "Allowable Weld stress: " & ValretroRTB.FmtStr(Fw / 70, , 3) & " * 70 ksi [482 MPa]", Fw, "ENGLISH", UNIT_STRESS_BIG)
 
                     If FEA.RisElems.GetMaterial(Elevation) <> Material Then

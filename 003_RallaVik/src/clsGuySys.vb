@@ -40,7 +40,7 @@ Partial Public Module Module_Guys
                     Ri_y = dmset.Elev(o)
                     'Calculate the offset factor of the riser based on the average guy offset in the location
                     D_bot = Diameters.FindDia(gset.Elev, Thickness, False)
-                    Xriser = D_bot / 2 + gset.Stack_Offset_Rad(Diameters, Thickness) / 12
+                    Xriser = gset.Stack_Offset_Rad(Diameters, Thickness) / 12
                     H = gset.Elev
 
                     'Calculate the attachment points for the guys
