@@ -347,7 +347,7 @@ Public Module Module_Rectangle
 
                 End With
                 For qq As Integer = 0 To Allow_Strong_Bend_Stress.Count - 1
-                    Dim bb As clsOutput = Allow_Strong_Bend_Stress(qq)
+                    Dim bb As clsOutput = Allow_Strong_Bend_Stress.Item(qq)
                     Output_Block.AddOut(bb)
                 Next
                 Return Allow_Strong_Bend_Stress

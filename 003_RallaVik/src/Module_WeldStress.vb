@@ -224,16 +224,16 @@ Module Module_WeldStress
             With LM
                 .Length = Depth + Width
                 Dim A As Double = (4 * Width * Depth + Depth ^ 2) / 6
-                Dim B As Double = Depth ^ 2 * (2 * Width + Depth) / (3 * (Width + Depth))
+                Dim B As Double = Depth ^ 2 * (4 * Width + Depth) / (6 * (2 * Width + Depth))
                 ' Of the two expressions the smaller modulus is kept, which gives the higher
-                ' stress. Example: Width 2 and Depth 4 give A = 8 and B ≈ 7.11, so 7.11 is kept.
+                ' stress. Example: Width 2 and Depth 4 give A = 8 and B = 4, so 4 is kept.
                 .Section_Modulus_Strong = System.Math.Min(A, B)
 
                 A = (4 * Depth * Width + Width ^ 2) / 6
-                B = Width ^ 2 * (2 * Depth + Width) / (3 * (Depth + Width))
+                B = Width ^ 2 * (4 * Depth + Width) / (6 * (2 * Depth + Width))
                 .Section_Modulus_Weak = System.Math.Min(A, B)
 
-                .Polar_Modulus = ((Width + Depth) ^ 4 - 6 * Depth ^ 2 * Depth ^ 2) / (12 * (Width + Depth))
+                .Polar_Modulus = ((Width + Depth) ^ 4 - 6 * Width ^ 2 * Depth ^ 2) / (12 * (Width + Depth))
 
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
@@ -241,7 +241,7 @@ Module Module_WeldStress
                     .Polar_Modulus /= 100
                 End If
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
-                .Vertical_Centroid = Depth - Depth ^ 3 / (2 * (Width + Depth))
+                .Vertical_Centroid = Depth - Depth ^ 2 / (2 * (Width + Depth))
 
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)

@@ -169,6 +169,7 @@ Public Module Module_WindAreas
                     .AddNote("All areas include appropriate shape factors")
                     .AddNote("Any wind area due to external insulation/refractory included in Riser")
                     .AddNote("Area for Helical Strakes is included in Riser column")
+                    RTBOutput = .Table_Create(TOC)
                 End With
 
 

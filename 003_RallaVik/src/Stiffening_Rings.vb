@@ -537,7 +537,7 @@ Public Module Stiffening_Rings
                     Dim Ring_Elevs As ArrayList = stiff_ring.Elevations
                     For m = 0 To Ring_Elevs.Count - 1
                         Dim temp = CDbl(Ring_Elevs.Item(m))
-                        If Elev_Exists(temp) Then
+                        If Elevs.Contains(temp) Then
                             MsgBox("Warning:  Elevation = " & temp.ToString & " is shown for more than one stiffening ring.")
                         End If
                         Elevs.Add(temp)
@@ -568,8 +568,8 @@ Public Module Stiffening_Rings
                         Dim Elev_Temp As Double = Ring_Elevs.Item(m)
                         If Elev_Temp = Find_Elev Then
                             Elev_Exists = True
+                            Exit Function
                         End If
-                        Exit Function
                     Next
                 Next
                 Exit Function
