@@ -1,12 +1,17 @@
 using System;
 using System.Collections;
+using System.Collections.Specialized;
 using System.ComponentModel;
 using System.Diagnostics;
 using System.Text;
 using DeployLX.Licensing.v5;
 using Details2;
+using App.Collections;
 using LicenseEvents;
 using ns0;
+using ns1;
+using ns2;
+using ns29;
 
 namespace LicenseAttributes
 {
@@ -14,7 +19,8 @@ namespace LicenseAttributes
 	/// One validation session for a licensed type: the licences of a file are tried in it, their
 	/// limits report refusals into its validation record, keep per-run state in it and queue
 	/// postponed checks on it, and the vendor's settings are read from it. Info traces go to the
-	/// newest session of the thread, whose Diagnostics returns them.
+	/// newest session of the thread, whose Diagnostics returns them. Limits that show a form queue
+	/// it here or open the wizard on the session, whose pages run their actions through it.
 	/// </summary>
 	internal sealed class LicenseContext
 	{
@@ -31,6 +37,14 @@ namespace LicenseAttributes
 		private readonly StringBuilder diagnostics = new StringBuilder();
 		private LicenseInfo settings;
 		private SecureLicense validLicense;
+		private LicenseFile licenseFile;
+		private bool trialFormShown;
+		private readonly ListDictionary pendingForms = new ListDictionary();
+
+		/// <summary>
+		/// The wizard open on the session, while a limit shows it.
+		/// </summary>
+		internal SuperForm form;
 
 		public LicenseContext(Type productType, object instance, LicenseUsageMode usageMode, bool canShowForms)
 		{
@@ -52,6 +66,25 @@ namespace LicenseAttributes
 
 		public bool CanShowForms() { return this.canShowForms; }
 
+		public bool CanShowForm() { return CanShowForms(); }
+
+		public bool method_6() { return CanShowForms(); }
+
+		public DateTime GetCurrentDate() { return DateTime.Now; }
+
+		/// <summary>
+		/// A trial's form was dealt with in this session; trials that show theirs only once per
+		/// session then keep it hidden.
+		/// </summary>
+		public void method_11(bool shown) { this.trialFormShown = shown; }
+
+		public bool method_12() { return this.trialFormShown; }
+
+		/// <summary>
+		/// Help is there when someone listens for it (EventBroker.HelpRequested).
+		/// </summary>
+		public bool method_8() { return EventBroker.HasHelp; }
+
 		/// <summary>
 		/// The per-run bag of the limits, such as the "key.Validated" marks of ClearValidated.
 		/// </summary>
@@ -59,10 +92,23 @@ namespace LicenseAttributes
 
 		public ValidationRequest GetValidationRequest() { return this.request; }
 
+		public ValidationRequest GetRequestInfo() { return GetValidationRequest(); }
+
+		/// <summary>
+		/// Turned off, the results kept from earlier checks (ClearValidated) are dropped, so every
+		/// limit checks afresh.
+		/// </summary>
+		public void SetUseCache(bool useCache)
+		{
+			if (!useCache) ClearValidated();
+		}
+
 		/// <summary>
 		/// The root record of the session; every report is a record under it.
 		/// </summary>
 		public ValidationRecord ValidationRecord { get { return this.validationRecord; } }
+
+		public ValidationRecord method_22() { return ValidationRecord; }
 
 		public NoLicenseException NoLicenseException { get; set; }
 
@@ -72,6 +118,8 @@ namespace LicenseAttributes
 		}
 
 		public LicenseInfo ToolboxProvider { get { return Settings; } }
+
+		public LicenseInfo method_21() { return Settings; }
 
 		public string Diagnostics { get { return this.diagnostics.ToString(); } }
 
@@ -99,7 +147,11 @@ namespace LicenseAttributes
 
 		public ValidationResult Report(string errorId, object source) { return ReportError(errorId, source, null, ErrorSeverity.Normal); }
 
+		public ValidationResult Report(string errorId, object source, ErrorSeverity severity) { return ReportError(errorId, source, null, severity); }
+
 		public ValidationResult method_51(string errorId, object source, Exception exception, ErrorSeverity severity, params object[] args) { return ReportError(errorId, source, exception, severity, args); }
+
+		public ValidationResult method_52(string errorId, Limit source) { return Report(errorId, source); }
 
 		/// <summary>
 		/// On Linux a process systemd started as a unit (INVOCATION_ID set), elsewhere one with no
@@ -114,20 +166,73 @@ namespace LicenseAttributes
 		/// <summary>
 		/// Tries the licences of the file in order until one is valid, which GetValidLicense then
 		/// returns. Each refusal stays in the validation record; a missing or empty file is reported.
+		/// A licence asking for Retry starts it again, on the file LoadLicenseFile set meanwhile.
 		/// </summary>
 		public ValidationResult ValidateLicenseFile(LicenseFile file)
 		{
-			if (file == null || file.GetLicenses().Count == 0) return ReportError("E_NoLicensesFound", this.productType);
-			foreach (SecureLicense license in file.GetLicenses())
+			this.licenseFile = file;
+			for (;;)
 			{
-				Info("Validating licence {0}", license.LicenseKey);
-				if (license.Validate(this) == ValidationResult.Valid)
+				if (this.licenseFile == null || this.licenseFile.GetLicenses().Count == 0) return ReportError("E_NoLicensesFound", this.productType);
+				ValidationResult result = ValidationResult.Invalid;
+				foreach (SecureLicense license in this.licenseFile.GetLicenses())
 				{
-					this.validLicense = license;
-					return ValidationResult.Valid;
+					Info("Validating licence {0}", license.LicenseKey);
+					result = license.Validate(this);
+					if (result == ValidationResult.Valid)
+					{
+						this.validLicense = license;
+						return ValidationResult.Valid;
+					}
+					if (result == ValidationResult.Retry) break;
 				}
+				if (result != ValidationResult.Retry) return ValidationResult.Invalid;
 			}
-			return ValidationResult.Invalid;
+		}
+
+		/// <summary>
+		/// Makes file the one a retried validation reads.
+		/// </summary>
+		public void LoadLicenseFile(LicenseFile file, object requestInfo)
+		{
+			this.licenseFile = file;
+		}
+
+		/// <summary>
+		/// Queues limit's panel for ProcessForms; IsFormQueued tells it is waiting.
+		/// </summary>
+		internal void QueueForm(SuperFormLimit limit, string panelName)
+		{
+			this.pendingForms[limit] = panelName;
+		}
+
+		internal bool IsFormQueued(SuperFormLimit limit)
+		{
+			return this.pendingForms.Contains(limit);
+		}
+
+		/// <summary>
+		/// Shows the queued forms in order, each in its wizard; clear then empties the queue.
+		/// </summary>
+		public void ProcessForms(bool clear)
+		{
+			DictionaryEntry[] forms = new DictionaryEntry[this.pendingForms.Count];
+			this.pendingForms.CopyTo(forms, 0);
+			foreach (DictionaryEntry entry in forms) ((SuperFormLimit)entry.Key).ShowForm(this, (string)entry.Value);
+			if (clear) this.pendingForms.Clear();
+		}
+
+		/// <summary>
+		/// Opens the page target makes for action over the page open in the wizard; when it closes,
+		/// callback gets its result and the page comes back, unless closeAfter and the result is
+		/// Success.
+		/// </summary>
+		public void ExecuteAction(ILicenseTarget target, string action, ActivationCallback callback, bool closeAfter)
+		{
+			Control3 page = ((SuperFormLimit)target).GetPanel(action, this);
+			this.form.CurrentPage.PendingCallback = callback;
+			this.form.CurrentPage.CloseAfterCallback = closeAfter;
+			this.form.ShowPage(page, true);
 		}
 
 		public void AddDelayedLimit(DelayedLimit limit)

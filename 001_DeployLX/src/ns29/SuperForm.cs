@@ -594,7 +594,7 @@ namespace ns29
 		{
 			// With effects, hiding sets control state through reflection and skips the base call.
 			// If that throws, the error is shown and base hiding runs instead.
-			if (licenseSession.method_21().UseFormEffects)
+			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.smethod_4()))
 			{
 				if (!value)
 				{

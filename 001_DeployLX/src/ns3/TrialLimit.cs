@@ -69,6 +69,8 @@ namespace ns3
       get { return this.purchaseUrl; }
     }
 
+    public string GetProductUrl() { return this.purchaseUrl; }
+
     public string Terms
     {
       get { return this.terms; }

@@ -1,12 +1,18 @@
 namespace ns30
 {
 	/// <summary>
-	/// How a limit stands for display: in force (Valid), refused, or expired.
+	/// How a limit stands for display: in force (Valid), refused, expired, maybe expired (the limit
+	/// cannot tell), or about to show its form.
 	/// </summary>
 	internal enum DisplayMode
 	{
 		Valid,
 		Invalid,
-		Expired
+		Expired,
+		MaybeExpired,
+		ShowForm,
+		const_1 = Expired,
+		const_2 = ShowForm,
+		const_3 = Valid
 	}
 }

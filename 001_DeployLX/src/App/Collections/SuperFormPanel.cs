@@ -280,7 +280,7 @@ namespace App.Collections
 		{
 			PendingCallback = callback;
 			CloseAfterCallback = closeAfter;
-			HostForm.ShowPage(panel, true);
+			HostForm.ShowPage((Control3)panel, true);
 		}
 
 		protected void NavigateTo(SuperFormPanel panel, ActivationCallback callback)

@@ -1,3 +1,4 @@
+using System.IO;
 using System.Xml;
 using ns5;
 
@@ -28,6 +29,7 @@ namespace DeployLX.Licensing.v5
 						continue;
 					}
 					SecureLicense license = new SecureLicense();
+					license.file = this;
 					license.ReadXml(reader);
 					this.licenses.Add(license);
 				}
@@ -37,6 +39,18 @@ namespace DeployLX.Licensing.v5
 		public SecureLicenseCollection GetLicenses()
 		{
 			return this.licenses;
+		}
+
+		/// <summary>
+		/// Writes the file to path in format, indented or not, with or without the XML declaration;
+		/// an existing file is replaced only when overwrite is set.
+		/// </summary>
+		public void SaveTo(string path, bool indent, LicenseFormat format, bool omitDeclaration, bool overwrite)
+		{
+			using (XmlWriter writer = XmlWriter.Create(new FileStream(path, overwrite ? FileMode.Create : FileMode.CreateNew), new XmlWriterSettings { Indent = indent, OmitXmlDeclaration = omitDeclaration, CloseOutput = true }))
+			{
+				WriteXml(writer, format);
+			}
 		}
 
 		internal void WriteXml(XmlWriter writer, LicenseFormat format)

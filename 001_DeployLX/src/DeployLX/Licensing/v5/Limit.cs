@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Globalization;
 using System.Xml;
 using App.Collections;
 using LicenseAttributes;
@@ -13,8 +14,9 @@ namespace DeployLX.Licensing.v5
 {
 	/// <summary>
 	/// A rule of a licence, with the limits under it.
-	/// Validation is one chain, Validate → EvaluateLicense → ValidateState → ValidateVersion → the
-	/// child limits, and GetDisplayMode → GetUsageState → the child limits: whichever of these a
+	/// Validation is one chain, Validate → EvaluateLicense → ValidateState → ValidateVersion →
+	/// ValidateTrial → the child limits, and GetDisplayMode → GetShowFormState → GetUsageState → the
+	/// child limits: whichever of these a
 	/// limit overrides, it runs once and hands on with base. ValidateOnce runs once per validation,
 	/// after every limit of the licence has passed Validate.
 	/// XML is one chain too: ReadXml reads the attributes of the base, then ReadConfiguration →
@@ -70,6 +72,13 @@ namespace DeployLX.Licensing.v5
 
 		public virtual IList<string> ValidStates { get { return null; } }
 
+		public virtual bool IsTrialPeriod { get { return false; } }
+
+		/// <summary>
+		/// The limits under this one.
+		/// </summary>
+		public LimitCollection method_9() { return this.limits; }
+
 		public SecureLicense GetLicense()
 		{
 			return this.collection == null ? null : this.collection.GetLicense();
@@ -124,6 +133,11 @@ namespace DeployLX.Licensing.v5
 
 		public virtual ValidationResult ValidateVersion(LicenseContext context)
 		{
+			return ValidateTrial(context);
+		}
+
+		public virtual ValidationResult ValidateTrial(LicenseContext context)
+		{
 			return this.limits.Validate(context, false);
 		}
 
@@ -133,6 +147,11 @@ namespace DeployLX.Licensing.v5
 		}
 
 		public virtual DisplayMode GetDisplayMode(LicenseContext context)
+		{
+			return GetShowFormState(context);
+		}
+
+		public virtual DisplayMode GetShowFormState(LicenseContext context)
 		{
 			return GetUsageState(context);
 		}
@@ -206,6 +225,8 @@ namespace DeployLX.Licensing.v5
 
 		protected bool method_22(XmlReader reader) { return ReadXmlChildren(reader); }
 
+		protected bool ReadChildLimits(XmlReader reader) { return ReadXmlChildren(reader); }
+
 		/// <summary>
 		/// Reads the child Limit element the reader is on.
 		/// </summary>
@@ -252,6 +273,25 @@ namespace DeployLX.Licensing.v5
 		{
 			if (GetLicense() != null) GetLicense().RequireVersion(version);
 		}
+
+		/// <summary>
+		/// The value stored under name for this limit (its GetUniqueKey) in the persistent store, as
+		/// the type of defaultValue; defaultValue when none is stored. Values outlive the process.
+		/// </summary>
+		public object GetPersistentData(string name, object defaultValue, PersistentDataLocationType location)
+		{
+			string text = PersistentStore.Read(GetUniqueKey(), name);
+			return text == null ? defaultValue : Convert.ChangeType(text, defaultValue == null ? typeof(string) : defaultValue.GetType(), CultureInfo.InvariantCulture);
+		}
+
+		public object method_24(string name, object defaultValue, PersistentDataLocationType location) { return GetPersistentData(name, defaultValue, location); }
+
+		public void SetPersistentData(string name, object value, PersistentDataLocationType location)
+		{
+			PersistentStore.Write(GetUniqueKey(), name, Convert.ToString(value, CultureInfo.InvariantCulture));
+		}
+
+		public void method_27(string name, object value, PersistentDataLocationType location) { SetPersistentData(name, value, location); }
 
 		/// <summary>
 		/// Drops the settings and child limits, before the limit is read again.

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Xml;
 using LicenseAttributes;
@@ -49,6 +50,21 @@ namespace DeployLX.Licensing.v5
 				if (result != ValidationResult.Valid) return result;
 			}
 			return ValidationResult.Valid;
+		}
+
+		/// <summary>
+		/// The limits that are of type, in order; with recursive, each followed by those of type
+		/// under it.
+		/// </summary>
+		public Limit[] method_12(Type type, bool recursive)
+		{
+			List<Limit> found = new List<Limit>();
+			foreach (Limit limit in this)
+			{
+				if (type.IsInstanceOfType(limit)) found.Add(limit);
+				if (recursive) found.AddRange(limit.method_9().method_12(type, true));
+			}
+			return found.ToArray();
 		}
 
 		/// <summary>

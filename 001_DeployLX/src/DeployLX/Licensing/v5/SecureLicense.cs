@@ -27,6 +27,8 @@ namespace DeployLX.Licensing.v5
 		private string productId;
 		private string componentId;
 		private Version requiredVersion;
+		private string agreement;
+		internal LicenseFile file;
 
 		public SecureLicense()
 		{
@@ -40,6 +42,18 @@ namespace DeployLX.Licensing.v5
 		public string GetComponentId() { return this.componentId; }
 
 		public LimitCollection GetLimits() { return this.limits; }
+
+		public LicenseFile GetLicenseFile() { return this.file; }
+
+		/// <summary>
+		/// A licence read from a file can be checked afresh from it.
+		/// </summary>
+		public bool CanForceOnline() { return this.file != null; }
+
+		/// <summary>
+		/// The text of the licence agreement, or null when the licence has none.
+		/// </summary>
+		public object GetLicenseAgreement() { return this.agreement; }
 
 		/// <summary>
 		/// Requests to a licence server that have not been answered yet.
@@ -76,7 +90,8 @@ namespace DeployLX.Licensing.v5
 
 		/// <summary>
 		/// Reads the licence from the License element the reader is on and moves past it; elements
-		/// other than Limit are skipped, and a limit that cannot be read fails the licence.
+		/// other than Limit and LicenseAgreement are skipped, and a limit that cannot be read fails
+		/// the licence.
 		/// </summary>
 		internal void ReadXml(XmlReader reader)
 		{
@@ -84,6 +99,7 @@ namespace DeployLX.Licensing.v5
 			this.productId = reader.GetAttribute("productId");
 			this.componentId = reader.GetAttribute("componentId");
 			this.limits.Clear();
+			this.agreement = null;
 			if (reader.IsEmptyElement)
 			{
 				reader.Read();
@@ -92,7 +108,8 @@ namespace DeployLX.Licensing.v5
 			reader.Read();
 			while (reader.IsStartElement())
 			{
-				if (reader.Name != "Limit") reader.Skip();
+				if (reader.Name == "LicenseAgreement") this.agreement = reader.ReadElementContentAsString();
+				else if (reader.Name != "Limit") reader.Skip();
 				else if (!this.limits.ReadLimit(reader)) throw new SecureLicenseException("E_InvalidLimit", new object[] { this.id });
 			}
 			reader.Read();
@@ -109,6 +126,7 @@ namespace DeployLX.Licensing.v5
 			if (this.id != null) writer.WriteAttributeString("id", this.id);
 			if (this.productId != null) writer.WriteAttributeString("productId", this.productId);
 			if (this.componentId != null) writer.WriteAttributeString("componentId", this.componentId);
+			if (this.agreement != null) writer.WriteElementString("LicenseAgreement", this.agreement);
 			foreach (Limit limit in this.limits)
 			{
 				if (!limit.WriteXml(writer, format)) throw new SecureLicenseException("E_CouldNotWriteLimit", new object[] { limit.DisplayName });

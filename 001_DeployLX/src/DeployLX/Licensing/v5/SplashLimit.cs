@@ -72,7 +72,7 @@ namespace DeployLX.Licensing.v5
 			return base.EvaluateLicense(context);
 		}
 
-		protected override bool ShouldShow(LicenseContext context)
+		protected override bool ShouldShowForm(LicenseContext context)
 		{
 			// By default the splash is shown once per run. With showOnce off and first-time-only
 			// off, it appears on every evaluation. First-time-only also checks the persisted mark

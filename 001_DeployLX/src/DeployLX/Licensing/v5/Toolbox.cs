@@ -1,7 +1,11 @@
 using System;
+using System.Drawing;
 using System.Globalization;
+using System.IO;
 using System.Reflection;
 using System.Text;
+using System.Threading;
+using System.Windows.Forms;
 using LicenseAttributes;
 
 namespace DeployLX.Licensing.v5
@@ -17,6 +21,103 @@ namespace DeployLX.Licensing.v5
 		}
 
 		public static int ToInt32(string value) { return ParseInt(value); }
+
+		public static int smethod_33(string value) { return ParseInt(value); }
+
+		/// <summary>
+		/// The image named resource: a resource of the licensed type's assembly, or else an image
+		/// file, a relative path taken from that assembly's folder; null when there is neither.
+		/// </summary>
+		public static Image GetExternalImage(string resource, LicenseContext context)
+		{
+			if (resource == null) return null;
+			Assembly assembly = context.ProductType.Assembly;
+			using (Stream stream = assembly.GetManifestResourceStream(resource))
+			{
+				if (stream != null) return new Bitmap(stream);
+			}
+			string path = Path.Combine(Path.GetDirectoryName(assembly.Location), resource);
+			if (!File.Exists(path)) return null;
+			using (Image image = Image.FromFile(path))
+			{
+				return new Bitmap(image);
+			}
+		}
+
+		/// <summary>
+		/// The address url names: absolute as it is, relative from the vendor's website; null for
+		/// null.
+		/// </summary>
+		public static Uri ResolveUrl(string url, LicenseContext context)
+		{
+			if (url == null) return null;
+			Uri uri = new Uri(url, UriKind.RelativeOrAbsolute);
+			return uri.IsAbsoluteUri || context.Settings.Website == null ? uri : new Uri(new Uri(context.Settings.Website), uri);
+		}
+
+		public static Uri CreateWebProcess(string url, LicenseContext context) { return ResolveUrl(url, context); }
+
+		public static Uri smethod_22(string url, LicenseContext context) { return ResolveUrl(url, context); }
+
+		/// <summary>
+		/// What the control shows, as a bitmap; null when it cannot be drawn.
+		/// </summary>
+		public static Bitmap smethod_23(Control control)
+		{
+			if (control.Width <= 0 || control.Height <= 0) return null;
+			Bitmap bitmap = new Bitmap(control.Width, control.Height);
+			try
+			{
+				control.DrawToBitmap(bitmap, new Rectangle(Point.Empty, control.Size));
+				return bitmap;
+			}
+			catch (Exception)
+			{
+				bitmap.Dispose();
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// True where form effects cannot run: in a remote session, or on Mono, whose controls lack
+		/// the state the effects set.
+		/// </summary>
+		public static bool smethod_4()
+		{
+			return SystemInformation.TerminalServerSession || Type.GetType("Mono.Runtime") != null;
+		}
+
+		/// <summary>
+		/// Runs the current thread at priority until the result is disposed.
+		/// </summary>
+		public static IDisposable smethod_39(ThreadPriority priority)
+		{
+			return new PriorityScope(priority);
+		}
+
+		/// <summary>
+		/// The support text of a session, as F8 copies it: the header, the record, the traces, then
+		/// the details of the licensed type.
+		/// </summary>
+		public static string smethod_37(string header, object record, LicenseContext context)
+		{
+			return header + record + Environment.NewLine + context.Diagnostics + GetProviderReturnInfo(null, null, context);
+		}
+
+		private sealed class PriorityScope : IDisposable
+		{
+			private readonly ThreadPriority before = Thread.CurrentThread.Priority;
+
+			public PriorityScope(ThreadPriority priority)
+			{
+				Thread.CurrentThread.Priority = priority;
+			}
+
+			public void Dispose()
+			{
+				Thread.CurrentThread.Priority = this.before;
+			}
+		}
 
 		/// <summary>
 		/// The enum value in the given enum format ("G", "D", "X" or "F"); null means "G", the names of

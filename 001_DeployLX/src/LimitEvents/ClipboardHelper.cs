@@ -1,0 +1,36 @@
+using System;
+using System.Diagnostics;
+using System.Windows.Forms;
+using ns16;
+
+namespace LimitEvents
+{
+	/// <summary>
+	/// Hands addresses to the user's browser or mail program, and text to the clipboard.
+	/// </summary>
+	internal static class ClipboardHelper
+	{
+		/// <summary>
+		/// Opens address (a web page or a mailto:) with the program the system has for it; when that
+		/// fails, the error is shown if showErrors is set.
+		/// </summary>
+		public static void OpenUrl(string address, bool showErrors)
+		{
+			try
+			{
+				Process.Start(address);
+			}
+			catch (Exception ex)
+			{
+				if (showErrors) MessageBoxEx.ShowExceptionOnly(ex);
+			}
+		}
+
+		public static void smethod_15(string address, bool showErrors) { OpenUrl(address, showErrors); }
+
+		public static void smethod_16(string format, string text)
+		{
+			Clipboard.SetData(format, text);
+		}
+	}
+}

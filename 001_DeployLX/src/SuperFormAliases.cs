@@ -1,0 +1,19 @@
+using System.Drawing;
+using DeployLX.Licensing.v5;
+using LicenseAttributes;
+using ns29;
+
+/// <summary>
+/// The wizard's members under the other names its pages call them by.
+/// </summary>
+internal static class SuperFormAliases
+{
+	extension(SuperForm form)
+	{
+		public LicenseContext Context => form.LicenseSession;
+
+		public SuperFormTheme method_3() => form.Theme;
+
+		public Image method_34(Image image, Image current) => form.SelectImage(image, current);
+	}
+}

@@ -1,0 +1,24 @@
+using System.Drawing;
+
+namespace ns20
+{
+	/// <summary>
+	/// The images of the wizard's pages and windows (ImageResources).
+	/// </summary>
+	internal static class IconLibrary
+	{
+		public static Icon smethod_13() { return ImageResources.FormIcon; }
+
+		public static Image smethod_8() { return ImageResources.HelpIcon; }
+
+		public static Image GetLicenseAgreementIcon() { return ImageResources.PageIcon; }
+
+		public static Image GetErrorIcon() { return ImageResources.ErrorIcon; }
+
+		public static Image smethod_2() { return ImageResources.InfoIcon; }
+
+		public static Image smethod_3() { return ImageResources.DefaultIcon; }
+
+		public static Image smethod_4() { return ImageResources.WarningIcon; }
+	}
+}

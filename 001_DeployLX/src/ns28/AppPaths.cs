@@ -1,0 +1,17 @@
+using System.IO;
+using DeployLX.Licensing.v5;
+
+namespace ns28
+{
+	internal static class AppPaths
+	{
+		/// <summary>
+		/// The folder licence files are imported into, in the library's store; it is made when
+		/// missing.
+		/// </summary>
+		public static string GetLicenseFolder()
+		{
+			return Directory.CreateDirectory(Path.Combine(PersistentStore.Folder, "Licenses")).FullName;
+		}
+	}
+}
