@@ -1,0 +1,136 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using DeployLX.Licensing.v5;
+using LicenseAttributes;
+using ns29;
+using Xunit;
+
+namespace DeployLX.Tests
+{
+	/// <summary>
+	/// The wizard tests run one at a time: they share the screen and the persistent store, which
+	/// each points at a folder of its own, deleted after. Each test class joins the "Wizard"
+	/// collection.
+	/// </summary>
+	public abstract class WizardTest : IDisposable
+	{
+		private readonly string before = PersistentStore.Folder;
+		private readonly string store = Path.Combine(Path.GetTempPath(), "dlx-store-" + Guid.NewGuid().ToString("N"));
+
+		protected WizardTest()
+		{
+			PersistentStore.Folder = this.store;
+		}
+
+		public void Dispose()
+		{
+			PersistentStore.Folder = this.before;
+			if (Directory.Exists(this.store)) Directory.Delete(this.store, true);
+		}
+
+		/// <summary>
+		/// A licence with its own id, so the flags of one test are not another's.
+		/// </summary>
+		internal static string License(string limitsXml)
+		{
+			return "<License id=\"T-" + Guid.NewGuid().ToString("N") + "\">" + limitsXml + "</License>";
+		}
+
+		internal static T Limit<T>(string limitXml) where T : Limit
+		{
+			return (T)Licences.ReadLicense(License(limitXml)).GetLicenses()[0].GetLimits()[0];
+		}
+
+		internal static LicenseContext Session()
+		{
+			return new LicenseContext(typeof(LicensedWidget), null, LicenseUsageMode.Runtime, true);
+		}
+
+		/// <summary>
+		/// Dates the first use of a period limit days back.
+		/// </summary>
+		internal static void Start(Limit period, int daysAgo)
+		{
+			period.SetPersistentData("FirstUse", DateTime.Now.AddDays(-daysAgo).Ticks, PersistentDataLocationType.SharedOrUser);
+		}
+
+		internal static T Find<T>(Control root, Func<T, bool> match) where T : Control
+		{
+			foreach (Control child in root.Controls)
+			{
+				T found = child as T;
+				if (found != null && match(found)) return found;
+				found = Find(child, match);
+				if (found != null) return found;
+			}
+			return null;
+		}
+
+		internal static Button Button(Control root, string key)
+		{
+			return Find<Button>(root, button => button.Name == key);
+		}
+
+		/// <summary>
+		/// Calls a protected On... method of a control, as its window would.
+		/// </summary>
+		internal static void Raise(Control control, string method, EventArgs e)
+		{
+			typeof(Control).GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic, null, new[] { e.GetType() }, null).Invoke(control, new object[] { e });
+		}
+	}
+
+	/// <summary>
+	/// Plays the user in the wizard the session opens: a timer of the thread that shows it runs the
+	/// steps in turn while the wizard is up, each until it returns true. A step that throws, or a
+	/// wizard still open after 20 s, closes it; Check then fails the test.
+	/// </summary>
+	internal sealed class User : IDisposable
+	{
+		private readonly Timer timer = new Timer { Interval = 150 };
+		private readonly LicenseContext session;
+		private readonly Queue<Func<SuperForm, bool>> steps;
+		private readonly DateTime deadline = DateTime.Now.AddSeconds(20);
+		private Exception failure;
+
+		public User(LicenseContext session, params Func<SuperForm, bool>[] steps)
+		{
+			this.session = session;
+			this.steps = new Queue<Func<SuperForm, bool>>(steps);
+			this.timer.Tick += new EventHandler(OnTick);
+			this.timer.Start();
+		}
+
+		private void OnTick(object sender, EventArgs e)
+		{
+			SuperForm form = this.session.form;
+			if (form == null || !form.Visible || this.failure != null) return;
+			try
+			{
+				if (DateTime.Now > this.deadline) throw new TimeoutException("The wizard stayed open.");
+				if (this.steps.Count > 0 && this.steps.Peek()(form)) this.steps.Dequeue();
+			}
+			catch (Exception ex)
+			{
+				this.failure = ex;
+				form.CurrentPage.AutoClose = true;
+				form.Close();
+			}
+		}
+
+		public void Check()
+		{
+			if (this.failure != null) throw new Exception("The user's step failed.", this.failure);
+			Assert.Empty(this.steps);
+		}
+
+		public void Dispose()
+		{
+			this.timer.Dispose();
+		}
+	}
+}
