@@ -312,11 +312,13 @@ Partial Public Module Module_Guys
 
             SlotStr = Variable & ".Shackle."
 
+            If ReadOrWrite = "WRITE" Then SectorNum = List.Count
             LineIO(objSR, objSW, ReadOrWrite, SlotStr & "Num", SectorNum, 0)
             ' A count of zero or less means no shackle entries are processed.
             If SectorNum > 0 Then
                 For J As Integer = 0 To SectorNum - 1
                     Dim NewSection As New clsShackle
+                    If ReadOrWrite = "WRITE" Then NewSection = List(J)
                     With NewSection
                         ' Str puts a leading space before a non-negative number. Trimming keeps
                         ' the key as "Shackle.0." rather than "Shackle. 0.".
@@ -340,6 +342,7 @@ Partial Public Module Module_Guys
                         LineIO(objSR, objSW, ReadOrWrite, SlotStr & "PINHEAD_FILLET", .Pinhead_fillet, 0)
                         LineIO(objSR, objSW, ReadOrWrite, SlotStr & "CLEVIS_PIN_LENGTH", .Clevis_pin_length, 0)
                     End With
+                    If ReadOrWrite = "READ" Then List.Add(NewSection)
                 Next
             End If
         End Sub

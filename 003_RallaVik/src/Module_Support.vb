@@ -230,7 +230,7 @@ Public Module Module_Support
                             ContentIndex = ContentIndex + 1
                             Index = Variable & "_Support_" & ValretroGeneral.StrInt(ContentIndex) & "_"
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Desc", .Desc, "")
-                            ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Elev", .Elev, 0)
+                            If Extract Then ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Elev", .Elev - BotEl, 0) Else ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Elev", .Elev, 0)
 
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Fx", .Fx, 0)
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, Index & "Fy", .Fy, 0)

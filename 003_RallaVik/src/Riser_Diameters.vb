@@ -121,7 +121,7 @@ Public Module Riser_Diameters
                     ' Lines starting with "*" are comments. The first other line holds the number
                     ' of points.
                     Do
-                        lineinput = LineInput(filenumber)
+                        lineinput = FileSystem.LineInput(filenumber)
                         lineinput = LTrim(RTrim(lineinput))
                     Loop Until Left(lineinput, 1) <> "*"
                     dianum = Val(lineinput)
@@ -169,7 +169,7 @@ Public Module Riser_Diameters
                 ' the case or surrounding spaces. On a match the file is left just after that
                 ' line, so the caller's next read gets the first data line.
                 Do
-                    lineinput = LineInput(index)
+                    lineinput = FileSystem.LineInput(index)
                     keyword_dtm = StripQuotesEnds(lineinput)
                     FirstNonBLank = Left(LTrim(keyword_dtm), 1)
                     If FirstNonBLank = "=" Then

@@ -861,7 +861,7 @@ Public Module StrucFlanges
                     Next
                 End If
 
-                LineIO(objSR, objSW, ReadOrWrite, KW, SF_Num, 0)
+                If Extract Then LineIO(objSR, objSW, ReadOrWrite, KW, boolarr.Cast(Of Boolean).Count(Function(b) b), 0) Else LineIO(objSR, objSW, ReadOrWrite, KW, SF_Num, 0)
 
                 ' Every slot is marked for transfer when reading or doing a full write.
                 If ReadOrWrite = "READ" Or (ReadOrWrite = "WRITE" And Extract = False) Then

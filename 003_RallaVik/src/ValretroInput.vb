@@ -603,9 +603,10 @@ Public Module ValretroInput
                     FileNum = 99
                 End If
                 Call LineIO(FileNum, ReadOrWrite, "VersionNum", VersionNum, "0000")
+                If FileNum <> 99 Then FileClose(FileNum)
 
             Catch ex As Exception
-                ' The file is closed only on failure. The version number is the only field this
+                ' The file is also closed on failure. The version number is the only field this
                 ' routine passes to LineIO.
                 FileClose(FileNum)
                 Throw ex
@@ -698,6 +699,7 @@ Public Module ValretroInput
             ' Rows are cleared before the try, so a failure later leaves a partly filled grid.
             dgv.SelectAll()
             dgv.Rows.Clear()
+            dgv.AllowUserToAddRows = False
             Try
                 Dim Row As Integer
                 Dim Cell0 As System.Windows.Forms.DataGridViewButtonCell

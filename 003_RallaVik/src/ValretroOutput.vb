@@ -137,10 +137,12 @@ Public Module ValretroOutput
 
                 Dim Num As Integer = 0
                 Dim VarString As String = Variable + ".OutSummary."
+                If ReadOrWrite = "WRITE" Then Num = List.Count
                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, VarString + "Num", Num, 0)
                 If Num > 0 Then
                     For i = 0 To Num - 1
                         Dim Out As New clsOutSummary
+                        If ReadOrWrite = "WRITE" Then Out = List(i)
                         With Out
                             ' Str puts a leading space before non-negative numbers, hence the
                             ' trims. For example, Variable "Job" and i = 2 give keys such as
@@ -150,6 +152,7 @@ Public Module ValretroOutput
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, VarString + "DESCRIPTION", .Description, "")
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, VarString + "UNITY_RATIO", .Unity_Ratio, 0)
                         End With
+                        If ReadOrWrite = "READ" Then List.Add(Out)
                     Next
                 End If
             Catch ex As Exception

@@ -94,6 +94,7 @@ Public Module Valretro_CheckOutput
                 End If
 
                 LineIO(objSR, objSW, ReadOrWrite, Prefix & "|" & CheckOut.Variable, Val_Out, "")
+                If ReadOrWrite = "READ" Then CheckOut.Value = Val_Out
 
             Next
 

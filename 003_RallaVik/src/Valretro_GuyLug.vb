@@ -1960,9 +1960,9 @@ Public Module Valretro_GuyLug
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "FilletWeldLegSize", .FilletWeldLegSize, 0)
                             End If
 
-                            ' Elevation is written as stored, without the BotEl offset that
-                            ' clsGuyLugDetail.FileIO applies.
-                            ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "Elevation", .Elevation, 0)
+                            ' With Extract the elevation is written relative to BotEl, as
+                            ' clsGuyLugDetail.FileIO does.
+                            If Extract Then ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "Elevation", .Elevation - BotEl, 0) Else ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "Elevation", .Elevation, 0)
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "GuyWireDia", .GuyWireDia, 0)
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "GuyLugDescription", .GuyLugDescription, 0)
                             ' Only Chg_Viewport follows; Chg_Viewport_DrawPart is not stored in

@@ -30,7 +30,7 @@ Public Module Valretro_Version
         Public Function VerStringFull() As String
             Try
                 ' Str puts a leading space on non-negative numbers, which LTrim removes.
-                VerStringFull = "v" & RTrim(Str(Ver1)) & "." & LTrim(Str(Ver2)) & "." & LTrim(Str(Ver3)) & "." & LTrim(Str(Ver4))
+                VerStringFull = "v" & LTrim(Str(Ver1)) & "." & LTrim(Str(Ver2)) & "." & LTrim(Str(Ver3)) & "." & LTrim(Str(Ver4))
                 Return VerStringFull
             Catch ex As Exception
                 Throw ex
