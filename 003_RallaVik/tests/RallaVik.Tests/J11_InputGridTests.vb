@@ -1,5 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
 Imports RallaVik.Module_Guys
 Imports RallaVik.ValretroInput
 Imports RallaVik.ValretroUnits

@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports RallaVik.Valretro_CheckOutput
 Imports RallaVik.Valretro_DesignTips
 Imports RallaVik.Valretro_Warnings

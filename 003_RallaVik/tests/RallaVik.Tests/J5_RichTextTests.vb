@@ -1,5 +1,3 @@
-Imports System.Drawing
-Imports System.Windows.Forms
 Imports RallaVik.ValretroGeneral
 Imports RallaVik.ValretroOutput
 Imports RallaVik.ValretroRTB

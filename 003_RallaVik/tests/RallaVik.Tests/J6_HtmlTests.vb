@@ -1,5 +1,3 @@
-Imports System.Text
-Imports System.Windows.Forms
 Imports RallaVik.ValretroHtml
 Imports RallaVik.ValretroOutput
 Imports RallaVik.ValretroUnits

@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 Imports RallaVik.ValretroTables
 Imports RallaVik.ValretroUnits
 

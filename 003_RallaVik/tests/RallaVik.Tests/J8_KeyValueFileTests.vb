@@ -1,5 +1,3 @@
-Imports System.Globalization
-Imports System.Threading
 Imports RallaVik.ValretroFileIO
 
 <Collection("RallaVik UI and files")>
@@ -38,12 +36,12 @@ Public Class J8_KeyValueFileTests
     <InlineData("""ELEV"",#TRUE#", "en-US", False, True)>
     Public Sub Reads_Values_For_The_Callers_Culture_And_Type(Line As String, Culture As String, DefaultVal As Object, Expected As Object)
         File.WriteAllText(Path, Line)
-        Dim Before = Thread.CurrentThread.CurrentCulture
+        Dim Before = System.Threading.Thread.CurrentThread.CurrentCulture
         Try
-            Thread.CurrentThread.CurrentCulture = New CultureInfo(Culture)
+            System.Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(Culture)
             Assert.Equal(Expected, Load("Elev", DefaultVal))
         Finally
-            Thread.CurrentThread.CurrentCulture = Before
+            System.Threading.Thread.CurrentThread.CurrentCulture = Before
         End Try
     End Sub
 

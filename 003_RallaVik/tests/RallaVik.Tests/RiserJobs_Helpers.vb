@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 
 ' Mono 6.8 can fail to load xunit.assert's generic members when test classes run in parallel
 ' (TypeLoadException "Could not resolve type with token 01000010"), and message boxes need one
