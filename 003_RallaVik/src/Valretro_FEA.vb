@@ -217,6 +217,17 @@ Public Module Valretro_FEA
         Public Property Released_Stiff As Matrix
 
         ''' <summary>
+        ''' Fills the 1-based end forces pe(1 To 12) from the 1-based end displacements D(1 To 12)
+        ''' through Released_Stiff.
+        ''' </summary>
+        Public Sub Released_End_Forces(ByVal D() As Double, ByVal pe() As Double)
+            For r As Integer = 1 To 12
+                pe(r) = 0
+                For c As Integer = 1 To 12 : pe(r) += Released_Stiff(r - 1, c - 1) * D(c) : Next c
+            Next r
+        End Sub
+
+        ''' <summary>
         ''' Length, projections, direction cosines and the rotation terms from the two end joints.
         ''' Example: start (0, 120, 0) to end (0, 0, 0) gives Length 120, Cy = -1, A4 = -1, A9 = -1.
         ''' </summary>

@@ -1151,12 +1151,7 @@ Public Module Valretro_RisFEA
                         pe(12) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6) + Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
 
                         ' A member with end releases takes its end forces from its released stiffness.
-                        If Memb.Released_Stiff IsNot Nothing Then
-                            For r As Integer = 1 To 12
-                                pe(r) = 0
-                                For c As Integer = 1 To 12 : pe(r) += Memb.Released_Stiff(r - 1, c - 1) * m_col(c) : Next c
-                            Next r
-                        End If
+                        If Memb.Released_Stiff IsNot Nothing Then Memb.Released_End_Forces(m_col, pe)
                         Dim locaMem(2) As Double  'this is to set up local array for Memb end forces
                         locaMem(1) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6)
                         locaMem(2) = Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
@@ -1401,12 +1396,7 @@ Public Module Valretro_RisFEA
                         pe(12) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6) + Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
 
                         ' A member with end releases takes its end forces from its released stiffness.
-                        If Memb.Released_Stiff IsNot Nothing Then
-                            For r As Integer = 1 To 12
-                                pe(r) = 0
-                                For c As Integer = 1 To 12 : pe(r) += Memb.Released_Stiff(r - 1, c - 1) * m_col(c) : Next c
-                            Next r
-                        End If
+                        If Memb.Released_Stiff IsNot Nothing Then Memb.Released_End_Forces(m_col, pe)
                         Dim locaMem(2) As Double  'this is to set up local array for Memb end forces
                         locaMem(1) = Kz6 * ((m_col(1) - m_col(7)) * a4 + (m_col(2) - m_col(8)) * a5 + (m_col(3) - m_col(9)) * a6)
                         locaMem(2) = Kz2 * ((m_col(4) + 2 * m_col(10)) * a7 + (m_col(6) + 2 * m_col(12)) * a9)
