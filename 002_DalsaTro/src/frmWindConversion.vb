@@ -60,7 +60,7 @@ Public Class frmWindConversion
     End Sub
 
 
-    Private Sub btnPrintForm_Click(sender As Object, e As EventArgs)
+    Private Sub btnPrintForm_Click(sender As Object, e As EventArgs) Handles btnPrintForm.Click
         Dim dlgPageSetupDialog1 As New PageSetupDialog
         Try
 

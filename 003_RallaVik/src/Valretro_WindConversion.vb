@@ -43,12 +43,12 @@ Public Module Valretro_WindConversion
         ''' Scales Velocity in two steps: first by the ratio of gust factors, then by the ratio of
         ''' return-period factors.
         ''' </summary>
-        Public Function Convert_Wind_Speed(ByVal New_Gust_Sec As Double, ByVal New_Recurrence As Double, _
-                                           Optional ByVal Units As String = "ENGLISH", Optional ByRef Output As clsOutput_Collection = Nothing) As Double
+        Public Function Convert_Wind_Speed(ByVal Goal_Gust_Sec As Double, ByVal Goal_Recurrence As Double, _
+                                           Optional ByVal Unit_Selection As String = "ENGLISH", Optional ByRef Output_Col As clsOutput_Collection = Nothing) As Double
             Try
                 'convert the wind to the orig period
                 Dim Vt3600 As Double = Me.Vt_V3600(Gust_Sec)
-                Dim Vt3600_New As Double = Vt_V3600(New_Gust_Sec)
+                Dim Vt3600_New As Double = Vt_V3600(Goal_Gust_Sec)
                 ' Dividing by the original gust factor gives the hourly-mean speed. Multiplying by
                 ' the new factor re-expresses it at the new gust. Example: 115 at 3 s to 10 s
                 ' gives 115 / 1.525 × 1.43 ≈ 107.8.
@@ -57,16 +57,16 @@ Public Module Valretro_WindConversion
 
                 'convert the wind to the converted recurrence period
                 Dim Vrec_50 As Double = Vt_V50(Me.Recurrence)
-                Dim Vrec_50_New As Double = Vt_V50(New_Recurrence)
+                Dim Vrec_50_New As Double = Vt_V50(Goal_Recurrence)
                 ' Example: going from 50 to 100 years multiplies by Vt_V50(100) / Vt_V50(50) ≈
                 ' 1.0690 / 0.9997 ≈ 1.069.
                 Dim V_Rec_Fac As Double = V_rec_speed / Vrec_50
                 Dim Vunit As Double = Vrec_50_New * V_Rec_Fac
 
-                If Output IsNot Nothing Then
-                    Output.AddLine("Convert Wind Speed Basis per ASCE 7-10 Figure 26.5-1:", Nothing, HorizontalAlignment.Left, 12)
-                    Output.AddLine("    Original: " & Vstr(Units, Velocity, Recurrence, Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
-                    Output.AddLine("    New     : " & Vstr(Units, V_rec_speed, New_Recurrence, New_Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
+                If Output_Col IsNot Nothing Then
+                    Output_Col.AddLine("Convert Wind Speed Basis per ASCE 7-10 Figure 26.5-1:", Nothing, HorizontalAlignment.Left, 12)
+                    Output_Col.AddLine("    Original: " & Vstr(Unit_Selection, Velocity, Recurrence, Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
+                    Output_Col.AddLine("    New     : " & Vstr(Unit_Selection, V_rec_speed, Goal_Recurrence, Goal_Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
                 End If
 
                 Return Vunit
@@ -256,14 +256,14 @@ Public Module Valretro_WindConversion
         Public Sub Add(ByVal WindConversion As clsWindConversion)
             List.Add(WindConversion)
         End Sub
-        Public Sub Add(ByVal Description As String, ByVal Velocity As Double, ByVal Gust_Sec As Double, ByVal Recurrence As Double, ByVal ASD As Boolean)
+        Public Sub Add(ByVal passedDescription As String, ByVal passedVelocity As Double, ByVal passedGust_Sec As Double, ByVal passedRecurrence As Double, ByVal passedstandard As Boolean)
             Dim S As New clsWindConversion
             With S
-                .Description = Description
-                .Velocity = Velocity
-                .Gust_Sec = Gust_Sec
-                .Recurrence = Recurrence
-                .ASD = ASD
+                .Description = passedDescription
+                .Velocity = passedVelocity
+                .Gust_Sec = passedGust_Sec
+                .Recurrence = passedRecurrence
+                .ASD = passedstandard
             End With
             Add(S)
         End Sub

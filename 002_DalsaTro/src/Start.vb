@@ -1,0 +1,5 @@
+Module Start
+    Sub Main()
+        Application.Run(New Conversion)
+    End Sub
+End Module

@@ -1,0 +1,119 @@
+Imports System.Reflection
+
+Public Class ConversionTests
+
+    ' Starts the program as its Sub Main does, runs the job on its window once it shows, then
+    ' clicks Close, which ends the program.
+    Private Shared Sub RunProgram(job As Action(Of Conversion))
+        Dim failure As Exception = Nothing
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               Dim f = Application.OpenForms.OfType(Of Conversion).Single
+                               Try
+                                   job(f)
+                               Catch ex As Exception
+                                   failure = ex
+                               End Try
+                               f.btnClose.PerformClick()
+                           End Sub
+        t.Start()
+        Start.Main()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ' Types into a box as the keyboard does, one WM_CHAR message a key.
+    Private Shared Sub Type(box As TextBox, keys As String)
+        Dim wndProc = GetType(TextBox).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each c In keys
+            wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
+        Next
+    End Sub
+
+    ' Closes each other window that shows (a modal dialog would block the job) and lists them.
+    Private Shared Function WatchWindows(main As Form, seen As List(Of Form)) As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each w In Application.OpenForms.Cast(Of Form).Where(Function(o) o IsNot main AndAlso o.Visible).ToList
+                                   If Not seen.Contains(w) Then seen.Add(w)
+                                   w.Close()
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub Converts_between_standards_on_start_and_on_each_change()
+        RunProgram(Sub(f)
+                       Assert.Equal("ASCE 7-05 (All Categories)", f.cmbFrom.Text)
+                       Assert.Equal("ASCE 7-10 (Category III & IV)", f.cmbTo.Text)
+                       Assert.Equal("135.27", f.txtNewSpeed.Text)
+                       f.cmbTo.SelectedItem = "ASCE 7-10 (Category II)"
+                       Assert.Equal("126.4", f.txtNewSpeed.Text)
+                       f.txtOrigSpeed.Clear()
+                       Type(f.txtOrigSpeed, "90")
+                       Assert.Equal("113.76", f.txtNewSpeed.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Converts_on_a_custom_basis_typed_by_hand()
+        RunProgram(Sub(f)
+                       f.rdCustom.PerformClick()
+                       Assert.True(f.txtNewGust.Enabled)
+                       Assert.False(f.cmbTo.Enabled)
+                       f.txtNewGust.Clear()
+                       Type(f.txtNewGust, "3600")
+                       f.txtNewRec.Clear()
+                       Type(f.txtNewRec, "50")
+                       Assert.Equal("66.17", f.txtNewSpeed.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Boxes_take_only_digits_backspace_and_point()
+        RunProgram(Sub(f)
+                       f.txtOrigSpeed.Clear()
+                       Type(f.txtOrigSpeed, "1a2-,.57" & Chr(8))
+                       Assert.Equal("12.5", f.txtOrigSpeed.Text)
+                       Assert.Equal("16.91", f.txtNewSpeed.Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Print_form_asks_for_the_page_setup_then_previews_the_form()
+        RunProgram(Sub(f)
+                       Dim seen As New List(Of Form)
+                       Using WatchWindows(f, seen)
+                           f.btnPrintForm.PerformClick()
+                       End Using
+                       ' The page setup comes first (with no printer installed, Mono shows its notice instead).
+                       Dim preview = Assert.IsType(Of PrintPreviewDialog)(seen(1))
+                       Assert.Equal("document", preview.Document.DocumentName)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Close_ends_the_program()
+        Dim shown As Conversion = Nothing
+        RunProgram(Sub(f) shown = f)
+        Assert.True(shown.IsDisposed)
+        Assert.Empty(Application.OpenForms)
+    End Sub
+
+    <Fact>
+    Public Sub Empty_speed_box_blanks_the_result_without_an_error_dialog()
+        RunProgram(Sub(f)
+                       Dim seen As New List(Of Form)
+                       Using WatchWindows(f, seen)
+                           f.txtOrigSpeed.SelectAll()
+                           Type(f.txtOrigSpeed, Chr(8))
+                           Application.DoEvents()
+                       End Using
+                       Assert.Equal("", f.txtOrigSpeed.Text)
+                       Assert.Equal("", f.txtNewSpeed.Text)
+                       Assert.Empty(seen)
+                   End Sub)
+    End Sub
+End Class
