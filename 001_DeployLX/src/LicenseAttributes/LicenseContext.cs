@@ -40,6 +40,7 @@ namespace LicenseAttributes
 		private LicenseFile licenseFile;
 		private bool trialFormShown;
 		private readonly ListDictionary pendingForms = new ListDictionary();
+		private ValidationRecord lastRegisterRecord;
 
 		/// <summary>
 		/// The wizard open on the session, while a limit shows it.
@@ -109,6 +110,35 @@ namespace LicenseAttributes
 		public ValidationRecord ValidationRecord { get { return this.validationRecord; } }
 
 		public ValidationRecord method_22() { return ValidationRecord; }
+
+		/// <summary>
+		/// Adds record under the session's record.
+		/// </summary>
+		public void AddValidationRecord(ValidationRecord record)
+		{
+			this.validationRecord.GetSubRecords().Add(record);
+		}
+
+		/// <summary>
+		/// Why the latest call to a licence server failed; null after one that succeeded.
+		/// </summary>
+		public ValidationRecord LastRegisterRecord { get { return this.lastRegisterRecord; } }
+
+		public ValidationRecord method_23() { return LastRegisterRecord; }
+
+		/// <summary>
+		/// Calls the licence server for action (e.g. REGISTER, ACTIVATE, EXTEND) on behalf of limit
+		/// and license, with values (an IDictionary of fields) when given. The server called is the
+		/// one the setting names (LicenseServerClient), not url, the address the licence gives. A
+		/// failure becomes LastRegisterRecord, and with reportErrors a record of the session too.
+		/// </summary>
+		public ServerResult CallServer(string action, string url, Limit limit, SecureLicense license, object values, bool reportErrors)
+		{
+			ServerResult result = LicenseServerClient.Call(action, url, limit, license, values as IDictionary);
+			this.lastRegisterRecord = result.Succeeded() ? null : new ValidationRecord(result.CouldNotConnect() ? "E_CouldNotReachServer" : "E_ServerCallFailed", limit, result.GetException(), ErrorSeverity.Normal, new object[] { action });
+			if (reportErrors && this.lastRegisterRecord != null) AddValidationRecord(this.lastRegisterRecord);
+			return result;
+		}
 
 		public NoLicenseException NoLicenseException { get; set; }
 

@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using LicenseEvents;
 using LimitEvents;
 
 namespace ns1
@@ -25,6 +26,19 @@ namespace ns1
 		{
 			return LicenseManager.UsageMode == LicenseUsageMode.Designtime;
 		}
+
+		/// <summary>
+		/// Told before a page shows the errors of a failed call, e.g. to a licence server.
+		/// </summary>
+		public static event EventHandler<LicenseEventArgs> BeforeErrorMessageShow;
+
+		public static void OnBeforeErrorMessageShow(LicenseEventArgs e)
+		{
+			EventHandler<LicenseEventArgs> show = BeforeErrorMessageShow;
+			if (show != null) show(null, e);
+		}
+
+		public static void smethod_4(LicenseEventArgs e) { OnBeforeErrorMessageShow(e); }
 
 		public static void smethod_6(LimitEventArgs e)
 		{

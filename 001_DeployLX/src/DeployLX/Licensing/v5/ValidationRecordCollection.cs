@@ -6,6 +6,14 @@ namespace DeployLX.Licensing.v5
 	[Serializable]
 	internal sealed class ValidationRecordCollection : Collection<ValidationRecord>
 	{
+		public ValidationRecordCollection()
+		{
+		}
+
+		public ValidationRecordCollection(ValidationRecord[] records) : base(new System.Collections.Generic.List<ValidationRecord>(records))
+		{
+		}
+
 		/// <summary>
 		/// Makes the record the only one in the collection; null empties it.
 		/// </summary>
