@@ -21,6 +21,14 @@ internal sealed partial class ImageResources
 
 	internal static Icon FormIcon { get { return icon16 ?? (icon16 = Icon.FromHandle(((Bitmap)Disc(32, Color.SteelBlue, "L")).GetHicon())); } }
 
+	internal static Image BackIcon { get { return image7 ?? (image7 = Disc(16, Color.DimGray, "<")); } }
+
+	internal static Image SmallInfoIcon { get { return image8 ?? (image8 = Disc(16, Color.SteelBlue, "i")); } }
+
+	internal static Image BulletIcon { get { return image9 ?? (image9 = Disc(10, Color.SteelBlue, "")); } }
+
+	internal static Image ActivateIcon { get { return image10 ?? (image10 = Disc(24, Color.SeaGreen, ">")); } }
+
 	private static Image Disc(int size, Color color, string sign)
 	{
 		Bitmap bitmap = new Bitmap(size, size);

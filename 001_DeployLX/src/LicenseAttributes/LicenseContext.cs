@@ -32,6 +32,7 @@ namespace LicenseAttributes
 		private readonly bool canShowForms;
 		private readonly ValidationRecord validationRecord;
 		private readonly Hashtable state = new Hashtable();
+		private readonly Hashtable items = new Hashtable();
 		private readonly ArrayList delayedLimits = new ArrayList();
 		private readonly ValidationRequest request = new ValidationRequest();
 		private readonly StringBuilder diagnostics = new StringBuilder();
@@ -90,6 +91,21 @@ namespace LicenseAttributes
 		/// The per-run bag of the limits, such as the "key.Validated" marks of ClearValidated.
 		/// </summary>
 		public IDictionary GetState() { return this.state; }
+
+		/// <summary>
+		/// What the wizard's pages hand on to one another, such as the "MachineName" the user gave.
+		/// </summary>
+		public IDictionary GetItems() { return this.items; }
+
+		public IDictionary method_7() { return GetItems(); }
+
+		/// <summary>
+		/// The activation code kept for profile on the machine of machineCode, or null.
+		/// </summary>
+		public string method_87(ActivationProfile profile, string machineCode)
+		{
+			return profile.Limit.GetSavedCode(machineCode);
+		}
 
 		public ValidationRequest GetValidationRequest() { return this.request; }
 

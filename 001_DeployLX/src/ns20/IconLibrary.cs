@@ -20,5 +20,17 @@ namespace ns20
 		public static Image smethod_3() { return ImageResources.DefaultIcon; }
 
 		public static Image smethod_4() { return ImageResources.WarningIcon; }
+
+		public static Image smethod_1() { return ImageResources.ErrorIcon; }
+
+		public static Image GetLeftArrow() { return ImageResources.BackIcon; }
+
+		public static Image smethod_0() { return GetLeftArrow(); }
+
+		public static Image smethod_10() { return ImageResources.SmallInfoIcon; }
+
+		public static Image smethod_5() { return ImageResources.BulletIcon; }
+
+		public static Image smethod_7() { return ImageResources.ActivateIcon; }
 	}
 }

@@ -18,7 +18,7 @@ namespace ns24
 	/// success layouts. _timer is non-null only when the marquee style could not be set, and later
 	/// code uses that to pick how the bar animates.
 	/// </summary>
-	internal class ActivateOnlinePanel : SuperFormPanel
+	internal class ActivateOnlinePanel : Control3
 	{
 		OnlineActivationJob _requestJob;
 		System.Windows.Forms.Timer _timer;

@@ -84,6 +84,8 @@ namespace DeployLX.Licensing.v5
 			return this.collection == null ? null : this.collection.GetLicense();
 		}
 
+		public SecureLicense imethod_4() { return GetLicense(); }
+
 		/// <summary>
 		/// Names this limit by its place, the same in every process: the parent's key, or the licence
 		/// id, then the limit's index, e.g. "L-1.0.2". A limit outside a licence has its LimitName.

@@ -68,6 +68,22 @@ namespace DeployLX.Licensing.v5
 		}
 
 		/// <summary>
+		/// The limits that run out (IExtendableLimit), each followed by those under it; with
+		/// extendableOnly, those of them that can be extended.
+		/// </summary>
+		public Limit[] method_24(bool extendableOnly)
+		{
+			List<Limit> found = new List<Limit>();
+			foreach (Limit limit in method_12(typeof(IExtendableLimit), true))
+			{
+				if (!extendableOnly || ((IExtendableLimit)limit).imethod_9()) found.Add(limit);
+			}
+			return found.ToArray();
+		}
+
+		public Limit[] method_25() { return method_24(false); }
+
+		/// <summary>
 		/// Adds a limit of the type the Limit element the reader is on names, and reads it from the
 		/// element; an unknown type fails.
 		/// </summary>

@@ -1,9 +1,12 @@
 using System;
+using System.Collections;
 using System.Xml;
+using App.Collections;
 using LicenseAttributes;
 using Localization;
 using ns0;
 using ns30;
+using ns33;
 using ns5;
 
 namespace DeployLX.Licensing.v5
@@ -13,11 +16,14 @@ namespace DeployLX.Licensing.v5
 	/// in the persistent store, and is refused, and displays Expired, once they have passed. A clock
 	/// set back before the latest use it saw makes it MaybeExpired and refused, unless the product
 	/// says not to check the clock. A trial or beta above it reads its expiry from its display mode.
+	/// Its servers, when it names any, can extend it online; the period of the licence itself (not
+	/// under another limit) is renewed rather than extended.
 	/// </summary>
 	[Serializable]
 	internal class PeriodLimit : Limit, IExtendableLimit
 	{
 		private int days;
+		private StringCollection servers = new StringCollection();
 
 		public override ValidationResult Validate(LicenseContext context)
 		{
@@ -46,6 +52,33 @@ namespace DeployLX.Licensing.v5
 			minimum = 0;
 			maximum = this.days;
 			remaining = Math.Max(0, DaysLeft(context));
+		}
+
+		public ICollection imethod_2() { return this.servers; }
+
+		public bool imethod_9() { return this.servers.Count > 0; }
+
+		public bool imethod_12() { return this.collection != null && this.collection.parent == null; }
+
+		public ExtensionOperation imethod_15(LicenseContext context, bool reportErrors, EventHandler completed)
+		{
+			return new ExtensionOperation(new ValidationDelegate(Extend), context, reportErrors, null, completed);
+		}
+
+		/// <summary>
+		/// Asks the servers in turn to extend the period. One that grants it has changed the licence
+		/// it serves, so the licence is validated again (Retry); nothing here changes, so the period
+		/// counts as before until a licence with more time is there. When none grants it, Invalid,
+		/// with the refusals in LastRegisterRecord and, with reportErrors, in the session's record.
+		/// </summary>
+		private ValidationResult Extend(LicenseContext context, bool reportErrors, object[] args)
+		{
+			foreach (string server in this.servers)
+			{
+				ServerResult result = context.CallServer("EXTEND", server, this, GetLicense(), null, reportErrors);
+				if (result.Succeeded() || result.ShouldRetry()) return ValidationResult.Retry;
+			}
+			return ValidationResult.Invalid;
 		}
 
 		/// <summary>
@@ -82,12 +115,14 @@ namespace DeployLX.Licensing.v5
 		protected override bool ReadSettings(XmlReader reader)
 		{
 			this.days = Toolbox.ParseInt(reader.GetAttribute("days"));
+			this.servers = Toolbox.ParseList(reader.GetAttribute("servers"));
 			return base.ReadSettings(reader);
 		}
 
 		protected override bool WriteSettings(XmlWriter writer, LicenseFormat format)
 		{
 			writer.WriteAttributeString("days", this.days.ToString());
+			if (this.servers.Count > 0) writer.WriteAttributeString("servers", string.Join(",", this.servers));
 			return base.WriteSettings(writer, format);
 		}
 	}

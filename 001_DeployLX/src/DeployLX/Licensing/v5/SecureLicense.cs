@@ -28,6 +28,7 @@ namespace DeployLX.Licensing.v5
 		private string componentId;
 		private Version requiredVersion;
 		private string agreement;
+		private string serialNumber;
 		internal LicenseFile file;
 
 		public SecureLicense()
@@ -49,6 +50,20 @@ namespace DeployLX.Licensing.v5
 		/// A licence read from a file can be checked afresh from it.
 		/// </summary>
 		public bool CanForceOnline() { return this.file != null; }
+
+		public bool method_33() { return CanForceOnline(); }
+
+		/// <summary>
+		/// The serial number the licence was issued under, or null.
+		/// </summary>
+		public string method_31() { return this.serialNumber; }
+
+		/// <summary>
+		/// What names the licence to the user when it has no serial number: its id.
+		/// </summary>
+		public string method_21() { return LicenseKey; }
+
+		public SerialInfo method_30() { return new SerialInfo(); }
 
 		/// <summary>
 		/// The text of the licence agreement, or null when the licence has none.
@@ -98,6 +113,7 @@ namespace DeployLX.Licensing.v5
 			this.id = reader.GetAttribute("id");
 			this.productId = reader.GetAttribute("productId");
 			this.componentId = reader.GetAttribute("componentId");
+			this.serialNumber = reader.GetAttribute("serialNumber");
 			this.limits.Clear();
 			this.agreement = null;
 			if (reader.IsEmptyElement)
@@ -126,6 +142,7 @@ namespace DeployLX.Licensing.v5
 			if (this.id != null) writer.WriteAttributeString("id", this.id);
 			if (this.productId != null) writer.WriteAttributeString("productId", this.productId);
 			if (this.componentId != null) writer.WriteAttributeString("componentId", this.componentId);
+			if (this.serialNumber != null) writer.WriteAttributeString("serialNumber", this.serialNumber);
 			if (this.agreement != null) writer.WriteElementString("LicenseAgreement", this.agreement);
 			foreach (Limit limit in this.limits)
 			{

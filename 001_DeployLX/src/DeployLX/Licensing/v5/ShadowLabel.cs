@@ -4,15 +4,21 @@ using System.Windows.Forms;
 namespace DeployLX.Licensing.v5
 {
 	/// <summary>
-	/// A ThemeLabel whose text casts a DropShadow.
+	/// A ThemeLabel whose text casts a DropShadow, its own or one it shares (the wizard's), moved by
+	/// the label's shadow offset.
 	/// </summary>
 	internal class ShadowLabel : ThemeLabel
 	{
-		private readonly DropShadow shadow = new DropShadow();
+		private DropShadow shadow = new DropShadow();
+		private Point shadowOffset;
 
 		public DropShadow GetShadow() { return this.shadow; }
 
 		public DropShadow method_15() { return GetShadow(); }
+
+		public void method_16(DropShadow shadow) { this.shadow = shadow; }
+
+		public void method_6(Point offset) { this.shadowOffset = offset; }
 
 		protected override void OnPaint(PaintEventArgs e)
 		{
@@ -21,7 +27,7 @@ namespace DeployLX.Licensing.v5
 				int align = (int)TextAlign;
 				format.Alignment = (align & 0x444) != 0 ? StringAlignment.Far : (align & 0x222) != 0 ? StringAlignment.Center : StringAlignment.Near;
 				format.LineAlignment = align >= 0x100 ? StringAlignment.Far : align >= 0x10 ? StringAlignment.Center : StringAlignment.Near;
-				this.shadow.Draw(e.Graphics, Text, Font, new RectangleF(Padding.Left, Padding.Top, Width - Padding.Horizontal, Height - Padding.Vertical), format);
+				this.shadow.Draw(e.Graphics, Text, Font, new RectangleF(Padding.Left + this.shadowOffset.X, Padding.Top + this.shadowOffset.Y, Width - Padding.Horizontal, Height - Padding.Vertical), format);
 			}
 			base.OnPaint(e);
 		}

@@ -44,6 +44,18 @@ namespace DeployLX.Licensing.v5
 			}
 		}
 
+		public static Image smethod_16(string resource, LicenseContext context) { return GetExternalImage(resource, context); }
+
+		/// <summary>
+		/// The items of a comma-separated list in licence XML; none for null.
+		/// </summary>
+		public static App.Collections.StringCollection ParseList(string value)
+		{
+			App.Collections.StringCollection list = new App.Collections.StringCollection();
+			if (value != null) foreach (string item in value.Split(',')) list.Add(item.Trim());
+			return list;
+		}
+
 		/// <summary>
 		/// The address url names: absolute as it is, relative from the vendor's website; null for
 		/// null.
