@@ -21,13 +21,13 @@ internal sealed partial class ImageResources
 
 	internal static Icon FormIcon { get { return icon16 ?? (icon16 = Icon.FromHandle(((Bitmap)Disc(32, Color.SteelBlue, "L")).GetHicon())); } }
 
-	internal static Image BackIcon { get { return image7 ?? (image7 = Disc(16, Color.DimGray, "<")); } }
+	internal static Image BackIcon { get { return image12 ?? (image12 = Disc(16, Color.DimGray, "<")); } }
 
-	internal static Image SmallInfoIcon { get { return image8 ?? (image8 = Disc(16, Color.SteelBlue, "i")); } }
+	internal static Image SmallInfoIcon { get { return image13 ?? (image13 = Disc(16, Color.SteelBlue, "i")); } }
 
-	internal static Image BulletIcon { get { return image9 ?? (image9 = Disc(10, Color.SteelBlue, "")); } }
+	internal static Image BulletIcon { get { return image14 ?? (image14 = Disc(10, Color.SteelBlue, "")); } }
 
-	internal static Image ActivateIcon { get { return image10 ?? (image10 = Disc(24, Color.SeaGreen, ">")); } }
+	internal static Image ActivateIcon { get { return image15 ?? (image15 = Disc(24, Color.SeaGreen, ">")); } }
 
 	private static Image Disc(int size, Color color, string sign)
 	{

@@ -319,7 +319,8 @@ namespace DeployLX.Tests
 			ActivationLimit again = (ActivationLimit)Licences.ReadLicense(license).GetLicenses()[0].GetLimits()[0];
 			string code = first.method_37()[0].method_22().method_1();
 
-			Assert.Matches("^[A-HJ-NP-Z2-9]{6}(-[A-HJ-NP-Z2-9]{6}){3}$", code);
+			string character = "[" + SerialInfo.Characters + "]";
+			Assert.Matches("^" + character + "{6}(-" + character + "{6}){3}$", code);
 			Assert.Equal(code, first.method_37()[0].method_22().method_1());
 			Assert.Equal(code, again.method_66()[0].method_22().method_1());
 			Assert.NotEqual(code, first.method_37()[1].method_22().method_1());
