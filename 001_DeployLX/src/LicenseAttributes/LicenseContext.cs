@@ -32,6 +32,7 @@ namespace LicenseAttributes
 		private readonly bool canShowForms;
 		private readonly ValidationRecord validationRecord;
 		private readonly Hashtable state = new Hashtable();
+		private readonly Hashtable items = new Hashtable();
 		private readonly ArrayList delayedLimits = new ArrayList();
 		private readonly ValidationRequest request = new ValidationRequest();
 		private readonly StringBuilder diagnostics = new StringBuilder();
@@ -40,6 +41,7 @@ namespace LicenseAttributes
 		private LicenseFile licenseFile;
 		private bool trialFormShown;
 		private readonly ListDictionary pendingForms = new ListDictionary();
+		private ValidationRecord lastRegisterRecord;
 
 		/// <summary>
 		/// The wizard open on the session, while a limit shows it.
@@ -90,6 +92,21 @@ namespace LicenseAttributes
 		/// </summary>
 		public IDictionary GetState() { return this.state; }
 
+		/// <summary>
+		/// What the wizard's pages hand on to one another, such as the "MachineName" the user gave.
+		/// </summary>
+		public IDictionary GetItems() { return this.items; }
+
+		public IDictionary method_7() { return GetItems(); }
+
+		/// <summary>
+		/// The activation code kept for profile on the machine of machineCode, or null.
+		/// </summary>
+		public string method_87(ActivationProfile profile, string machineCode)
+		{
+			return profile.Limit.GetSavedCode(machineCode);
+		}
+
 		public ValidationRequest GetValidationRequest() { return this.request; }
 
 		public ValidationRequest GetRequestInfo() { return GetValidationRequest(); }
@@ -109,6 +126,35 @@ namespace LicenseAttributes
 		public ValidationRecord ValidationRecord { get { return this.validationRecord; } }
 
 		public ValidationRecord method_22() { return ValidationRecord; }
+
+		/// <summary>
+		/// Adds record under the session's record.
+		/// </summary>
+		public void AddValidationRecord(ValidationRecord record)
+		{
+			this.validationRecord.GetSubRecords().Add(record);
+		}
+
+		/// <summary>
+		/// Why the latest call to a licence server failed; null after one that succeeded.
+		/// </summary>
+		public ValidationRecord LastRegisterRecord { get { return this.lastRegisterRecord; } }
+
+		public ValidationRecord method_23() { return LastRegisterRecord; }
+
+		/// <summary>
+		/// Calls the licence server for action (e.g. REGISTER, ACTIVATE, EXTEND) on behalf of limit
+		/// and license, with values (an IDictionary of fields) when given. The server called is the
+		/// one the setting names (LicenseServerClient), not url, the address the licence gives. A
+		/// failure becomes LastRegisterRecord, and with reportErrors a record of the session too.
+		/// </summary>
+		public ServerResult CallServer(string action, string url, Limit limit, SecureLicense license, object values, bool reportErrors)
+		{
+			ServerResult result = LicenseServerClient.Call(action, url, limit, license, values as IDictionary);
+			this.lastRegisterRecord = result.Succeeded() ? null : new ValidationRecord(result.CouldNotConnect() ? "E_CouldNotReachServer" : "E_ServerCallFailed", limit, result.GetException(), ErrorSeverity.Normal, new object[] { action });
+			if (reportErrors && this.lastRegisterRecord != null) AddValidationRecord(this.lastRegisterRecord);
+			return result;
+		}
 
 		public NoLicenseException NoLicenseException { get; set; }
 
