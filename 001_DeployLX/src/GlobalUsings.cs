@@ -2,3 +2,5 @@
 global using LicenseContext = LicenseAttributes.LicenseContext;
 // BetaLimit names the wizard page base by its other name.
 global using LicensePanel = App.Collections.Control3;
+// RegistrationPanel names the trial limit by its other name.
+global using Form2 = ns3.TrialLimit;

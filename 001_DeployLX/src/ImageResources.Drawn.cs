@@ -19,6 +19,8 @@ internal sealed partial class ImageResources
 
 	internal static Image PageIcon { get { return image6 ?? (image6 = Page()); } }
 
+	internal static Image RequiredIcon { get { return image7 ?? (image7 = Disc(8, Color.Firebrick, "")); } }
+
 	internal static Icon FormIcon { get { return icon16 ?? (icon16 = Icon.FromHandle(((Bitmap)Disc(32, Color.SteelBlue, "L")).GetHicon())); } }
 
 	private static Image Disc(int size, Color color, string sign)

@@ -35,6 +35,8 @@ namespace LicenseAttributes
 		private readonly ArrayList delayedLimits = new ArrayList();
 		private readonly ValidationRequest request = new ValidationRequest();
 		private readonly StringBuilder diagnostics = new StringBuilder();
+		private readonly Hashtable items = new Hashtable();
+		private RegistrationValues registrationValues;
 		private LicenseInfo settings;
 		private SecureLicense validLicense;
 		private LicenseFile licenseFile;
@@ -60,6 +62,8 @@ namespace LicenseAttributes
 		public Type ProductType { get { return this.productType; } }
 
 		public Type method_19() { return ProductType; }
+
+		public Type GetLicensedType() { return ProductType; }
 
 		public object Instance { get { return this.instance; } }
 
@@ -90,6 +94,66 @@ namespace LicenseAttributes
 		/// The per-run bag of the limits, such as the "key.Validated" marks of ClearValidated.
 		/// </summary>
 		public IDictionary GetState() { return this.state; }
+
+		/// <summary>
+		/// The session's items, such as "TargetLicense", the licence a registration is for.
+		/// </summary>
+		public IDictionary GetItems() { return this.items; }
+
+		public IDictionary method_7() { return GetItems(); }
+
+		/// <summary>
+		/// The values of the registration in this session.
+		/// </summary>
+		public RegistrationValues method_20()
+		{
+			return this.registrationValues ?? (this.registrationValues = new RegistrationValues(FindLicense(license => license.GetValues().Count > 0)));
+		}
+
+		/// <summary>
+		/// A serial number registered before with a licence of the session's file, to offer again.
+		/// </summary>
+		public string method_86()
+		{
+			SecureLicense license = FindLicense(candidate => candidate.method_31() != null);
+			return license == null ? null : license.method_31();
+		}
+
+		private SecureLicense FindLicense(Predicate<SecureLicense> match)
+		{
+			if (this.licenseFile == null) return null;
+			foreach (SecureLicense license in this.licenseFile.GetLicenses())
+			{
+				if (match(license)) return license;
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// Checks serial by the serial rule of seed (SerialInfo); number and data are those the serial
+		/// carries when it passes.
+		/// </summary>
+		public bool CheckSerialNumber(string serial, int seed, out int number, out byte[] data)
+		{
+			return SerialInfo.Check(serial, seed, out number, out data);
+		}
+
+		/// <summary>
+		/// The variables a web address of a licence may name as {Name}: the vendor's details, the
+		/// licence's id and product, and the values registered with it.
+		/// </summary>
+		public static object CreateVariableSource(SecureLicense license, LicenseContext context)
+		{
+			Hashtable variables = new Hashtable(StringComparer.OrdinalIgnoreCase);
+			variables["Product"] = context.Settings.Product;
+			variables["ProductVersion"] = context.Settings.ProductVersion;
+			variables["Company"] = context.Settings.Company;
+			if (license == null) return variables;
+			variables["LicenseId"] = license.LicenseKey;
+			variables["ProductId"] = license.GetProductId();
+			foreach (DictionaryEntry value in license.GetValues()) variables[value.Key] = value.Value;
+			return variables;
+		}
 
 		public ValidationRequest GetValidationRequest() { return this.request; }
 
@@ -218,6 +282,19 @@ namespace LicenseAttributes
 				}
 				if (result != ValidationResult.Retry) return ValidationResult.Invalid;
 			}
+		}
+
+		/// <summary>
+		/// Validates file again for licenseInfo, the licence a registration picked: that licence alone
+		/// (SecureLicense.GetLicenseInfo), which GetValidLicense then returns when it is valid.
+		/// </summary>
+		public ValidationResult ValidateLicenseFile(LicenseFile file, object licenseInfo)
+		{
+			this.licenseFile = file;
+			SecureLicense license = (SecureLicense)licenseInfo;
+			ValidationResult result = license.Validate(this);
+			if (result == ValidationResult.Valid) this.validLicense = license;
+			return result;
 		}
 
 		/// <summary>

@@ -11,14 +11,16 @@ namespace LimitEvents
 	internal static class ClipboardHelper
 	{
 		/// <summary>
-		/// Opens address (a web page or a mailto:) with the program the system has for it; when that
-		/// fails, the error is shown if showErrors is set.
+		/// Opens address (a web page or a mailto:) with the program the system has for it, on Unix the
+		/// desktop's handler xdg-open (Mono's own shell start does not find it); when that fails, the
+		/// error is shown if showErrors is set.
 		/// </summary>
 		public static void OpenUrl(string address, bool showErrors)
 		{
 			try
 			{
-				Process.Start(address);
+				if (Environment.OSVersion.Platform == PlatformID.Unix) Process.Start(new ProcessStartInfo("xdg-open", "\"" + address + "\"") { UseShellExecute = false });
+				else Process.Start(address);
 			}
 			catch (Exception ex)
 			{
@@ -27,6 +29,8 @@ namespace LimitEvents
 		}
 
 		public static void smethod_15(string address, bool showErrors) { OpenUrl(address, showErrors); }
+
+		public static void OpenAddress(string address, bool showErrors) { OpenUrl(address, showErrors); }
 
 		public static void smethod_16(string format, string text)
 		{

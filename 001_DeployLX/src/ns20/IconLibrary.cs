@@ -20,5 +20,9 @@ namespace ns20
 		public static Image smethod_3() { return ImageResources.DefaultIcon; }
 
 		public static Image smethod_4() { return ImageResources.WarningIcon; }
+
+		public static Image smethod_12() { return ImageResources.RequiredIcon; }
+
+		public static Image smethod_15() { return ImageResources.PageIcon; }
 	}
 }

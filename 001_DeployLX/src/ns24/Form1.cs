@@ -98,6 +98,8 @@ namespace ns24
 			return _purchaseUrl;
 		}
 
+		public string GetProductUrl() { return _purchaseUrl; }
+
 		private void OnServersChanged(object sender, CollectionChangedEventArgs e)
 		{
 			OnCollectionChanged(sender, "Servers", e);
@@ -191,7 +193,7 @@ namespace ns24
 			return base.EvaluateLicense(context);
 		}
 
-		protected override bool ShouldShow(LicenseContext context)
+		protected override bool ShouldShowForm(LicenseContext context)
 		{
 			if (_isMandatory)
 			{

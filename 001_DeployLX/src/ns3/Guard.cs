@@ -11,6 +11,8 @@ namespace ns3
 
 		public static void smethod_1(object value, string name) { CheckFormalParameterNull(value, name); }
 
+		public static void NotNull(object value, string name) { CheckFormalParameterNull(value, name); }
+
 		public static void AssertArgumentNotNull(object value, string name) { CheckFormalParameterNull(value, name); }
 	}
 }

@@ -1,8 +1,5 @@
 using System;
-using System.Collections.ObjectModel;
-using System.ComponentModel;
 using System.Xml;
-using ns13;
 
 namespace App.Collections
 {
@@ -11,38 +8,18 @@ namespace App.Collections
 	/// writes itself as one element per string, the string in an attribute.
 	/// </summary>
 	[Serializable]
-	internal class StringCollection : Collection<string>
+	internal class StringCollection : NotifyingCollection<string>
 	{
-		[NonSerialized] private CollectionChangedHandler changed;
-		private bool raiseEvents = true;
-
-		public void SubscribeChanged(CollectionChangedHandler handler)
+		/// <summary>
+		/// Holds value, whatever its case: "Name" finds "name".
+		/// </summary>
+		public bool method_8(string value)
 		{
-			this.changed += handler;
-		}
-
-		public void AddChangedHandler(CollectionChangedHandler handler) { SubscribeChanged(handler); }
-
-		protected override void InsertItem(int index, string item)
-		{
-			base.InsertItem(index, item);
-			OnChanged(CollectionChangeAction.Add, item);
-		}
-
-		protected override void ClearItems()
-		{
-			base.ClearItems();
-			OnChanged(CollectionChangeAction.Refresh, this);
-		}
-
-		public void ClearWithoutEvents()
-		{
-			base.ClearItems();
-		}
-
-		private void OnChanged(CollectionChangeAction action, object item)
-		{
-			if (this.raiseEvents && this.changed != null) this.changed(this, new CollectionChangedEventArgs(action, item));
+			foreach (string item in this)
+			{
+				if (string.Equals(item, value, StringComparison.OrdinalIgnoreCase)) return true;
+			}
+			return false;
 		}
 
 		/// <summary>
@@ -52,7 +29,7 @@ namespace App.Collections
 		/// </summary>
 		public bool ReadXml(XmlReader reader, string ns, string elementName, string attributeName, bool raiseEvents)
 		{
-			this.raiseEvents = raiseEvents;
+			bool before = SetRaiseEvents(raiseEvents);
 			try
 			{
 				while (ns == null ? reader.IsStartElement(elementName) : reader.IsStartElement(elementName, ns))
@@ -66,7 +43,7 @@ namespace App.Collections
 			}
 			finally
 			{
-				this.raiseEvents = true;
+				SetRaiseEvents(before);
 			}
 		}
 

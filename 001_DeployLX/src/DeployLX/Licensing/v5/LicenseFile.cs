@@ -41,6 +41,8 @@ namespace DeployLX.Licensing.v5
 			return this.licenses;
 		}
 
+		public SecureLicenseCollection method_15() { return GetLicenses(); }
+
 		/// <summary>
 		/// Writes the file to path in format, indented or not, with or without the XML declaration;
 		/// an existing file is replaced only when overwrite is set.

@@ -270,7 +270,6 @@ namespace DeployLX.Licensing.v5
 						{
 							reader.Read();
 							value = reader.ReadString();
-							reader.Read();
 							// With no attribute and empty text, no entry is added.
 							if (value == null || value.Length == 0) continue;
 						}

@@ -84,6 +84,8 @@ namespace DeployLX.Licensing.v5
 			return this.collection == null ? null : this.collection.GetLicense();
 		}
 
+		public SecureLicense imethod_4() { return GetLicense(); }
+
 		/// <summary>
 		/// Names this limit by its place, the same in every process: the parent's key, or the licence
 		/// id, then the limit's index, e.g. "L-1.0.2". A limit outside a licence has its LimitName.
@@ -111,6 +113,8 @@ namespace DeployLX.Licensing.v5
 		}
 
 		protected void OnCollectionChanged(object sender, string propertyName, CollectionChangedEventArgs e) { OnPropertyChanged(sender, propertyName, e); }
+
+		protected void OnPropertyChanged(string propertyName) { OnPropertyChanged(this, propertyName, null); }
 
 		public virtual ValidationResult Validate(LicenseContext context)
 		{
@@ -300,6 +304,14 @@ namespace DeployLX.Licensing.v5
 		{
 			this.allowedStates = null;
 			this.limits.Clear();
+		}
+
+		/// <summary>
+		/// Drops the state gathered in use, here and in the limits under this one.
+		/// </summary>
+		protected internal virtual void ResetState()
+		{
+			foreach (Limit limit in this.limits) limit.ResetState();
 		}
 
 		public void Dispose()

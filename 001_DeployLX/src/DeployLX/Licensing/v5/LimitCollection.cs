@@ -67,6 +67,19 @@ namespace DeployLX.Licensing.v5
 			return found.ToArray();
 		}
 
+		public Limit[] FindLimits(Type type, bool recursive) { return method_12(type, recursive); }
+
+		/// <summary>
+		/// The first limit that is of type (with recursive, at any depth), or null.
+		/// </summary>
+		public Limit FindLimit(Type type, bool recursive)
+		{
+			Limit[] found = method_12(type, recursive);
+			return found.Length == 0 ? null : found[0];
+		}
+
+		public Limit method_14(Type type, bool recursive) { return FindLimit(type, recursive); }
+
 		/// <summary>
 		/// Adds a limit of the type the Limit element the reader is on names, and reads it from the
 		/// element; an unknown type fails.

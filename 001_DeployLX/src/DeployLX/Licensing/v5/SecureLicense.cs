@@ -28,6 +28,9 @@ namespace DeployLX.Licensing.v5
 		private string componentId;
 		private Version requiredVersion;
 		private string agreement;
+		private SerialInfo serialInfo = new SerialInfo(null);
+		private readonly LicenseValuesDictionary values = new LicenseValuesDictionary();
+		private readonly LicenseValuesDictionary metaValues = new LicenseValuesDictionary();
 		internal LicenseFile file;
 
 		public SecureLicense()
@@ -44,6 +47,99 @@ namespace DeployLX.Licensing.v5
 		public LimitCollection GetLimits() { return this.limits; }
 
 		public LicenseFile GetLicenseFile() { return this.file; }
+
+		public LicenseFile method_18() { return GetLicenseFile(); }
+
+		public LimitCollection method_22() { return GetLimits(); }
+
+		/// <summary>
+		/// The values registered with the licence, such as name, organization and serialNumber.
+		/// </summary>
+		public LicenseValuesDictionary GetValues() { return this.values; }
+
+		/// <summary>
+		/// The vendor's settings written in the licence (MetaValues) hold name.
+		/// </summary>
+		public bool HasMetaValue(string name) { return this.metaValues.ContainsKey(name); }
+
+		/// <summary>
+		/// The licence names no component, or typeName as its component.
+		/// </summary>
+		public bool CanLicenseType(string typeName) { return this.componentId == null || this.componentId == typeName; }
+
+		/// <summary>
+		/// What the licence file is validated for when registration picked this licence: the
+		/// licence itself (LicenseContext.ValidateLicenseFile).
+		/// </summary>
+		public object GetLicenseInfo() { return this; }
+
+		/// <summary>
+		/// The licence takes serial numbers: it has a serial rule (a serialNumberSeed).
+		/// </summary>
+		public bool HasSerialNumbers() { return this.serialInfo.Seed.HasValue; }
+
+		public bool method_33() { return HasSerialNumbers(); }
+
+		public SerialInfo method_30() { return this.serialInfo; }
+
+		/// <summary>
+		/// The serial number registered with the licence, or null.
+		/// </summary>
+		public string method_31() { return this.values["serialNumber"]; }
+
+		/// <summary>
+		/// What names the licence where it has no serial number: its id.
+		/// </summary>
+		public string method_21() { return LicenseKey; }
+
+		/// <summary>
+		/// The licence holds a serial number that passes its rule, so it needs no registration.
+		/// </summary>
+		public bool method_35()
+		{
+			int number;
+			byte[] data;
+			return HasSerialNumbers() && method_31() != null && SerialInfo.Check(method_31(), this.serialInfo.Seed.Value, out number, out data);
+		}
+
+		/// <summary>
+		/// One of the licence's limits, at any depth, is a trial period.
+		/// </summary>
+		public bool method_42()
+		{
+			foreach (Limit limit in this.limits.method_12(typeof(Limit), true))
+			{
+				if (limit.IsTrialPeriod) return true;
+			}
+			return false;
+		}
+
+		/// <summary>
+		/// serial passes the licence's serial rule.
+		/// </summary>
+		public bool IsValidSerialNumber(LicenseAttributes.LicenseContext context, string serial)
+		{
+			int number;
+			byte[] data;
+			return HasSerialNumbers() && serial != null && context.CheckSerialNumber(serial, this.serialInfo.Seed.Value, out number, out data);
+		}
+
+		/// <summary>
+		/// Registers serial with the licence when it passes the serial rule; a serial that does not
+		/// is reported, masked, and left out.
+		/// </summary>
+		public bool ApplySerialNumber(LicenseAttributes.LicenseContext context, string serial)
+		{
+			if (!IsValidSerialNumber(context, serial))
+			{
+				context.ReportError("E_InvalidSerialNumber", this, MaskSerialNumber(serial));
+				return false;
+			}
+			this.values["serialNumber"] = serial;
+			return true;
+		}
+
+		public static string MaskSerialNumber(string serial) { return SerialInfo.Mask(serial); }
 
 		/// <summary>
 		/// A licence read from a file can be checked afresh from it.
@@ -80,25 +176,32 @@ namespace DeployLX.Licensing.v5
 		}
 
 		/// <summary>
-		/// Runs the limits' Validate in order, then their ValidateOnce; the first refusal ends it.
+		/// Runs the limits' Validate in order, then their ValidateOnce; the first refusal ends it. A
+		/// licence that takes serial numbers is refused, after its limits (such as a registration
+		/// form) had their turn, unless it holds a serial that passes its rule.
 		/// </summary>
 		internal ValidationResult Validate(LicenseAttributes.LicenseContext context)
 		{
 			ValidationResult result = this.limits.Validate(context, false);
+			if (result == ValidationResult.Valid && HasSerialNumbers() && !IsValidSerialNumber(context, method_31())) result = context.ReportError(method_31() == null ? "E_NoSerialNumber" : "E_InvalidSerialNumber", this, MaskSerialNumber(method_31()));
 			return result != ValidationResult.Valid ? result : this.limits.Validate(context, true);
 		}
 
 		/// <summary>
 		/// Reads the licence from the License element the reader is on and moves past it; elements
-		/// other than Limit and LicenseAgreement are skipped, and a limit that cannot be read fails
-		/// the licence.
+		/// other than Limit, LicenseAgreement, Values and MetaValues are skipped, and a limit that
+		/// cannot be read fails the licence.
 		/// </summary>
 		internal void ReadXml(XmlReader reader)
 		{
 			this.id = reader.GetAttribute("id");
 			this.productId = reader.GetAttribute("productId");
 			this.componentId = reader.GetAttribute("componentId");
+			string seed = reader.GetAttribute("serialNumberSeed");
+			this.serialInfo = new SerialInfo(seed == null ? (int?)null : Toolbox.ParseInt(seed));
 			this.limits.Clear();
+			this.values.ClearWithoutEvents();
+			this.metaValues.ClearWithoutEvents();
 			this.agreement = null;
 			if (reader.IsEmptyElement)
 			{
@@ -109,6 +212,8 @@ namespace DeployLX.Licensing.v5
 			while (reader.IsStartElement())
 			{
 				if (reader.Name == "LicenseAgreement") this.agreement = reader.ReadElementContentAsString();
+				else if (reader.Name == "Values" && !reader.IsEmptyElement) this.values.ReadXml(reader);
+				else if (reader.Name == "MetaValues" && !reader.IsEmptyElement) this.metaValues.ReadXml(reader);
 				else if (reader.Name != "Limit") reader.Skip();
 				else if (!this.limits.ReadLimit(reader)) throw new SecureLicenseException("E_InvalidLimit", new object[] { this.id });
 			}
@@ -116,8 +221,9 @@ namespace DeployLX.Licensing.v5
 		}
 
 		/// <summary>
-		/// Writes the licence as a License element; after its limits comes the runtime version they
-		/// need, when they ask for one (LicenseFormat.const_1).
+		/// Writes the licence as a License element; the registered values only in Normal format, as
+		/// the state gathered in use. After its limits comes the runtime version they need, when they
+		/// ask for one (LicenseFormat.const_1).
 		/// </summary>
 		internal void WriteXml(XmlWriter writer, LicenseFormat format)
 		{
@@ -126,7 +232,10 @@ namespace DeployLX.Licensing.v5
 			if (this.id != null) writer.WriteAttributeString("id", this.id);
 			if (this.productId != null) writer.WriteAttributeString("productId", this.productId);
 			if (this.componentId != null) writer.WriteAttributeString("componentId", this.componentId);
+			if (HasSerialNumbers()) writer.WriteAttributeString("serialNumberSeed", this.serialInfo.Seed.Value.ToString(System.Globalization.CultureInfo.InvariantCulture));
 			if (this.agreement != null) writer.WriteElementString("LicenseAgreement", this.agreement);
+			this.metaValues.WriteXml(writer, "MetaValues");
+			if (format == LicenseFormat.Normal) this.values.WriteXml(writer, "Values");
 			foreach (Limit limit in this.limits)
 			{
 				if (!limit.WriteXml(writer, format)) throw new SecureLicenseException("E_CouldNotWriteLimit", new object[] { limit.DisplayName });

@@ -1,11 +1,15 @@
 using System;
+using System.Collections;
 using System.Drawing;
 using System.Globalization;
 using System.IO;
+using System.Net.NetworkInformation;
 using System.Reflection;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
+using System.Xml;
 using LicenseAttributes;
 
 namespace DeployLX.Licensing.v5
@@ -23,6 +27,40 @@ namespace DeployLX.Licensing.v5
 		public static int ToInt32(string value) { return ParseInt(value); }
 
 		public static int smethod_33(string value) { return ParseInt(value); }
+
+		/// <summary>
+		/// A date written in licence XML (XML schema form, culture-invariant).
+		/// </summary>
+		public static DateTime ParseDate(string value)
+		{
+			return XmlConvert.ToDateTime(value, XmlDateTimeSerializationMode.RoundtripKind);
+		}
+
+		public static string FormatDate(DateTime date)
+		{
+			return XmlConvert.ToString(date, XmlDateTimeSerializationMode.RoundtripKind);
+		}
+
+		/// <summary>
+		/// The address text with each {Name} replaced by that variable of source, escaped for a web
+		/// address: a LicenseContext's variables, or those of LicenseContext.CreateVariableSource. A
+		/// name source lacks stays as it is.
+		/// </summary>
+		public static Uri ExpandVariables(string text, object source)
+		{
+			LicenseContext context = source as LicenseContext;
+			IDictionary variables = context != null ? (IDictionary)LicenseContext.CreateVariableSource(null, context) : (IDictionary)source;
+			string expanded = Regex.Replace(text, @"\{(\w+)\}", match => variables[match.Groups[1].Value] == null ? match.Value : Uri.EscapeDataString(variables[match.Groups[1].Value].ToString()));
+			return new Uri(expanded, UriKind.RelativeOrAbsolute);
+		}
+
+		/// <summary>
+		/// A network connection is up.
+		/// </summary>
+		public static bool IsNetworkAvailable(object proxy)
+		{
+			return NetworkInterface.GetIsNetworkAvailable();
+		}
 
 		/// <summary>
 		/// The image named resource: a resource of the licensed type's assembly, or else an image
@@ -43,6 +81,8 @@ namespace DeployLX.Licensing.v5
 				return new Bitmap(image);
 			}
 		}
+
+		public static Image smethod_16(string resource, LicenseContext context) { return GetExternalImage(resource, context); }
 
 		/// <summary>
 		/// The address url names: absolute as it is, relative from the vendor's website; null for

@@ -23,6 +23,11 @@ namespace DeployLX.Licensing.v5
 			if (record != null) Add(record);
 		}
 
+		public void AddRecord(string errorId, object source, Exception exception, ErrorSeverity severity)
+		{
+			Add(new ValidationRecord(errorId, source, exception, severity));
+		}
+
 		public override string ToString()
 		{
 			string[] lines = new string[Count];
