@@ -26,6 +26,8 @@ internal static class SuperFormAliases
 
 		public Font method_10() => form.BoldFont;
 
+		public DropShadow method_11() => form.Shadow;
+
 		public SuperFormTheme method_3() => form.Theme;
 
 		public Image method_34(Image image, Image current) => form.SelectImage(image, current);

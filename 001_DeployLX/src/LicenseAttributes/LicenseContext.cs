@@ -32,10 +32,10 @@ namespace LicenseAttributes
 		private readonly bool canShowForms;
 		private readonly ValidationRecord validationRecord;
 		private readonly Hashtable state = new Hashtable();
+		private readonly Hashtable items = new Hashtable();
 		private readonly ArrayList delayedLimits = new ArrayList();
 		private readonly ValidationRequest request = new ValidationRequest();
 		private readonly StringBuilder diagnostics = new StringBuilder();
-		private readonly Hashtable items = new Hashtable();
 		private RegistrationValues registrationValues;
 		private LicenseInfo settings;
 		private SecureLicense validLicense;
@@ -96,7 +96,8 @@ namespace LicenseAttributes
 		public IDictionary GetState() { return this.state; }
 
 		/// <summary>
-		/// The session's items, such as "TargetLicense", the licence a registration is for.
+		/// What the wizard's pages hand on to one another, such as the "MachineName" the user gave or
+		/// the "TargetLicense" a registration is for.
 		/// </summary>
 		public IDictionary GetItems() { return this.items; }
 
@@ -153,6 +154,14 @@ namespace LicenseAttributes
 			variables["ProductId"] = license.GetProductId();
 			foreach (DictionaryEntry value in license.GetValues()) variables[value.Key] = value.Value;
 			return variables;
+		}
+
+		/// <summary>
+		/// The activation code kept for profile on the machine of machineCode, or null.
+		/// </summary>
+		public string method_87(ActivationProfile profile, string machineCode)
+		{
+			return profile.Limit.GetSavedCode(machineCode);
 		}
 
 		public ValidationRequest GetValidationRequest() { return this.request; }

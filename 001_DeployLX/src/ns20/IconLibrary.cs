@@ -24,5 +24,17 @@ namespace ns20
 		public static Image smethod_12() { return ImageResources.RequiredIcon; }
 
 		public static Image smethod_15() { return ImageResources.PageIcon; }
+
+		public static Image smethod_1() { return ImageResources.ErrorIcon; }
+
+		public static Image GetLeftArrow() { return ImageResources.BackIcon; }
+
+		public static Image smethod_0() { return GetLeftArrow(); }
+
+		public static Image smethod_10() { return ImageResources.SmallInfoIcon; }
+
+		public static Image smethod_5() { return ImageResources.BulletIcon; }
+
+		public static Image smethod_7() { return ImageResources.ActivateIcon; }
 	}
 }

@@ -1,100 +1,140 @@
 using System;
+using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 
 namespace DeployLX.Licensing.v5
 {
 	/// <summary>
-	/// A box for a serial number or code typed to a mask: each 'C' of the mask takes one character
-	/// of the code's alphabet, every other character of the mask is written in as it stands, and
-	/// what does not fit is refused as it is typed. Without a mask it takes any text.
+	/// A box for a code typed to a mask: each 'C' of the mask takes one character of the code's
+	/// set (upper-cased unless told not to; typed characters outside it are dropped), and the mask's other characters
+	/// are put in by themselves. Empty and without focus it shows its prompt (the mask, unless one is
+	/// given) in the prompt colour. Text set to a code that does not fit the mask throws
+	/// ArgumentOutOfRangeException.
 	/// </summary>
 	internal class LicenseCodeTextBox : TextBox
 	{
-		private string mask;
+		private string mask = "";
 		private string characters = SerialInfo.Characters;
+		private string prompt;
+		private Color promptColor = SystemColors.GrayText;
+		private Color textColor;
+		private bool prompting;
+		private bool formatting;
+		private bool upperCase = true;
 
-		/// <summary>
-		/// The mask, or null for free text.
-		/// </summary>
 		public void method_5(string mask)
 		{
-			this.mask = mask;
-			MaxLength = mask == null ? 32767 : mask.Length;
+			HidePrompt();
+			this.mask = mask ?? "";
+			MaxLength = this.mask.Length == 0 ? 32767 : this.mask.Length;
+			ShowPrompt();
 		}
 
+		public void method_23(string characters) { this.characters = characters ?? SerialInfo.Characters; }
+
 		/// <summary>
-		/// The characters the code is written in; null for those of serial numbers.
+		/// Whether typed letters are taken in upper case (so by default), for a code set without
+		/// lower-case letters.
 		/// </summary>
-		public void method_23(string characters)
+		public void method_7(bool upperCase) { this.upperCase = upperCase; }
+
+		public void method_3(string prompt)
 		{
-			this.characters = characters ?? SerialInfo.Characters;
+			HidePrompt();
+			this.prompt = prompt;
+			ShowPrompt();
 		}
 
-		/// <summary>
-		/// Letters are taken in upper case.
-		/// </summary>
-		public void method_7(bool upperCase)
+		public void method_6(Color color)
 		{
-			CharacterCasing = upperCase ? CharacterCasing.Upper : CharacterCasing.Normal;
+			HidePrompt();
+			this.promptColor = color;
+			ShowPrompt();
 		}
 
-		/// <summary>
-		/// Set, the text is fitted to the mask; text that does not fit it throws
-		/// ArgumentOutOfRangeException.
-		/// </summary>
 		public override string Text
 		{
-			get { return base.Text; }
-			set { base.Text = Conform(value); }
+			get { return this.prompting ? string.Empty : base.Text; }
+			set
+			{
+				string code = Fit(value ?? "", true);
+				if (code == null) throw new ArgumentOutOfRangeException("value", value, "The code does not fit the mask.");
+				HidePrompt();
+				this.formatting = true;
+				base.Text = code;
+				this.formatting = false;
+				ShowPrompt();
+			}
 		}
 
 		/// <summary>
-		/// text fitted to the mask: the mask's own characters put in where they belong, a space or
-		/// separator typed where a code character belongs dropped. A character outside the code, or more than
-		/// the mask takes, throws ArgumentOutOfRangeException.
+		/// The text laid into the mask; with strict, null when a character has no place in it.
 		/// </summary>
-		private string Conform(string text)
+		private string Fit(string text, bool strict)
 		{
-			if (this.mask == null || string.IsNullOrEmpty(text)) return text;
+			string input = this.upperCase ? text.ToUpperInvariant() : text;
 			StringBuilder code = new StringBuilder();
-			int slot = 0;
-			foreach (char typed in text)
+			int at = 0;
+			for (int i = 0; at < input.Length && (this.mask.Length == 0 || i < this.mask.Length); i++)
 			{
-				char c = CharacterCasing == CharacterCasing.Upper ? char.ToUpperInvariant(typed) : typed;
-				if (slot < this.mask.Length && this.mask[slot] != 'C' && c == this.mask[slot])
+				if (this.mask.Length > 0 && this.mask[i] != 'C')
 				{
-					code.Append(this.mask[slot++]);
+					code.Append(this.mask[i]);
+					if (input[at] == this.mask[i]) at++;
 					continue;
 				}
-				if (this.characters.IndexOf(c) < 0 && (c == ' ' || this.mask.IndexOf(c) >= 0)) continue;
-				while (slot < this.mask.Length && this.mask[slot] != 'C') code.Append(this.mask[slot++]);
-				if (slot == this.mask.Length || this.characters.IndexOf(c) < 0) throw new ArgumentOutOfRangeException("value", text, "The text does not fit the mask " + this.mask + ".");
-				code.Append(c);
-				slot++;
+				while (at < input.Length && this.characters.IndexOf(input[at]) < 0)
+				{
+					if (strict) return null;
+					at++;
+				}
+				if (at < input.Length) code.Append(input[at++]);
 			}
-			return code.ToString();
+			return strict && at < input.Length ? null : code.ToString();
 		}
 
-		/// <summary>
-		/// A typed character goes in at the caret with the text after it fitted again; one that does
-		/// not fit is refused.
-		/// </summary>
-		protected override void OnKeyPress(KeyPressEventArgs e)
+		protected override void OnTextChanged(EventArgs e)
 		{
-			base.OnKeyPress(e);
-			if (e.Handled || this.mask == null || char.IsControl(e.KeyChar)) return;
-			e.Handled = true;
-			string before = base.Text.Substring(0, SelectionStart) + e.KeyChar;
-			try
+			if (!this.formatting && !this.prompting)
 			{
-				string typed = Conform(before);
-				base.Text = Conform(before + base.Text.Substring(SelectionStart + SelectionLength));
-				SelectionStart = typed.Length;
+				this.formatting = true;
+				base.Text = Fit(base.Text, false);
+				SelectionStart = base.Text.Length;
+				this.formatting = false;
 			}
-			catch (ArgumentOutOfRangeException)
-			{
-			}
+			base.OnTextChanged(e);
+		}
+
+		protected override void OnGotFocus(EventArgs e)
+		{
+			HidePrompt();
+			base.OnGotFocus(e);
+		}
+
+		protected override void OnLostFocus(EventArgs e)
+		{
+			base.OnLostFocus(e);
+			ShowPrompt();
+		}
+
+		private void ShowPrompt()
+		{
+			if (this.prompting || Focused || base.Text.Length > 0) return;
+			this.prompting = true;
+			this.textColor = ForeColor;
+			ForeColor = this.promptColor;
+			base.Text = this.prompt ?? this.mask;
+		}
+
+		private void HidePrompt()
+		{
+			if (!this.prompting) return;
+			this.prompting = false;
+			this.formatting = true;
+			base.Text = "";
+			this.formatting = false;
+			ForeColor = this.textColor;
 		}
 	}
 }

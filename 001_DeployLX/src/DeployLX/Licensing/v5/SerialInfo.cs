@@ -5,15 +5,20 @@ using System.Text;
 namespace DeployLX.Licensing.v5
 {
 	/// <summary>
-	/// The serial-number rule of a licence: its seed, when it has one. A serial is written in the
-	/// 32 characters of method_12, with separators such as '-' between them; read as 5 bits a
-	/// character, it makes bytes that end with a 4-byte number and a 4-byte check. The check must be
+	/// How a licence's codes are written, and its serial-number rule: its seed, when it has one. A
+	/// serial is written in the 32 characters of method_12, with separators such as '-' between
+	/// them; read as 5 bits a character, it makes bytes that end with a 4-byte number and a 4-byte
+	/// check. The check must be
 	/// the start of the SHA-256 hash of the seed and of the bytes before the check. Only the vendor,
 	/// who keeps the seed with the licences he sells, issues serials; this library only checks them.
 	/// </summary>
 	internal sealed class SerialInfo
 	{
-		internal const string Characters = "0123456789ABCDEFGHJKMNPQRSTVWXYZ";
+		/// <summary>
+		/// The 32 characters of the codes, a digit of 5 bits each: the letters without I and O and
+		/// the digits without 0 and 1, so none is taken for another.
+		/// </summary>
+		internal const string Characters = "ABCDEFGHJKLMNPQRSTUVWXYZ23456789";
 
 		private readonly int? seed;
 

@@ -4,12 +4,12 @@ using System.Windows.Forms;
 namespace DeployLX.Licensing.v5
 {
 	/// <summary>
-	/// The glass panel of a page: the theme's skin image stretched over it, or frosted white when
-	/// the theme has none and the panel is set to be glass (method_1).
+	/// The glass panel of a page: the theme's skin image stretched over it, or, when the theme has
+	/// none, frosted white if the panel is set to be frosted (method_1).
 	/// </summary>
 	internal class SkinnedPanel : Panel
 	{
-		private bool glass;
+		private bool frosted;
 
 		public SkinnedPanel()
 		{
@@ -17,25 +17,21 @@ namespace DeployLX.Licensing.v5
 			BackgroundImageLayout = ImageLayout.Stretch;
 		}
 
+		public void method_1(bool frosted)
+		{
+			this.frosted = frosted;
+			Invalidate();
+		}
+
 		public void SetSkin(Image skin)
 		{
 			BackgroundImage = skin;
 		}
 
-		/// <summary>
-		/// Whether the panel shows as frosted glass where the theme has no skin; else it is
-		/// see-through there.
-		/// </summary>
-		public void method_1(bool glass)
-		{
-			this.glass = glass;
-			Invalidate();
-		}
-
 		protected override void OnPaintBackground(PaintEventArgs e)
 		{
 			base.OnPaintBackground(e);
-			if (BackgroundImage != null || !this.glass) return;
+			if (BackgroundImage != null || !this.frosted) return;
 			using (SolidBrush glass = new SolidBrush(Color.FromArgb(210, Color.White)))
 			{
 				e.Graphics.FillRectangle(glass, ClientRectangle);
