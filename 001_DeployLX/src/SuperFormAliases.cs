@@ -24,6 +24,8 @@ internal static class SuperFormAliases
 
 		public Font method_9() => form.BoldLargeFont;
 
+		public Font method_10() => form.BoldFont;
+
 		public DropShadow method_11() => form.Shadow;
 
 		public SuperFormTheme method_3() => form.Theme;

@@ -21,6 +21,10 @@ namespace ns20
 
 		public static Image smethod_4() { return ImageResources.WarningIcon; }
 
+		public static Image smethod_12() { return ImageResources.RequiredIcon; }
+
+		public static Image smethod_15() { return ImageResources.PageIcon; }
+
 		public static Image smethod_1() { return ImageResources.ErrorIcon; }
 
 		public static Image GetLeftArrow() { return ImageResources.BackIcon; }

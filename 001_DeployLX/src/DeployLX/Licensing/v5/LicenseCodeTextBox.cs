@@ -7,7 +7,7 @@ namespace DeployLX.Licensing.v5
 {
 	/// <summary>
 	/// A box for a code typed to a mask: each 'C' of the mask takes one character of the code's
-	/// set (upper-cased; typed characters outside it are dropped), and the mask's other characters
+	/// set (upper-cased unless told not to; typed characters outside it are dropped), and the mask's other characters
 	/// are put in by themselves. Empty and without focus it shows its prompt (the mask, unless one is
 	/// given) in the prompt colour. Text set to a code that does not fit the mask throws
 	/// ArgumentOutOfRangeException.
@@ -21,6 +21,7 @@ namespace DeployLX.Licensing.v5
 		private Color textColor;
 		private bool prompting;
 		private bool formatting;
+		private bool upperCase = true;
 
 		public void method_5(string mask)
 		{
@@ -31,6 +32,12 @@ namespace DeployLX.Licensing.v5
 		}
 
 		public void method_23(string characters) { this.characters = characters ?? SerialInfo.Characters; }
+
+		/// <summary>
+		/// Whether typed letters are taken in upper case (so by default), for a code set without
+		/// lower-case letters.
+		/// </summary>
+		public void method_7(bool upperCase) { this.upperCase = upperCase; }
 
 		public void method_3(string prompt)
 		{
@@ -66,7 +73,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		private string Fit(string text, bool strict)
 		{
-			string input = text.ToUpperInvariant();
+			string input = this.upperCase ? text.ToUpperInvariant() : text;
 			StringBuilder code = new StringBuilder();
 			int at = 0;
 			for (int i = 0; at < input.Length && (this.mask.Length == 0 || i < this.mask.Length); i++)

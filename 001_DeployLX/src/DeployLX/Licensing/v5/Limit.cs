@@ -114,6 +114,8 @@ namespace DeployLX.Licensing.v5
 
 		protected void OnCollectionChanged(object sender, string propertyName, CollectionChangedEventArgs e) { OnPropertyChanged(sender, propertyName, e); }
 
+		protected void OnPropertyChanged(string propertyName) { OnPropertyChanged(this, propertyName, null); }
+
 		public virtual ValidationResult Validate(LicenseContext context)
 		{
 			return EvaluateLicense(context);
@@ -302,6 +304,14 @@ namespace DeployLX.Licensing.v5
 		{
 			this.allowedStates = null;
 			this.limits.Clear();
+		}
+
+		/// <summary>
+		/// Drops the state gathered in use, here and in the limits under this one.
+		/// </summary>
+		protected internal virtual void ResetState()
+		{
+			foreach (Limit limit in this.limits) limit.ResetState();
 		}
 
 		public void Dispose()
