@@ -98,7 +98,7 @@ namespace ns24
 			return _purchaseUrl;
 		}
 
-		public string GetProductUrl() { return _purchaseUrl; }
+		public string GetProductUrl() { return GetPurchaseUrl(); }
 
 		private void OnServersChanged(object sender, CollectionChangedEventArgs e)
 		{

@@ -69,7 +69,7 @@ namespace ns3
       get { return this.purchaseUrl; }
     }
 
-    public string GetProductUrl() { return this.purchaseUrl; }
+    public string GetProductUrl() { return this.PurchaseUrl; }
 
     public string Terms
     {
