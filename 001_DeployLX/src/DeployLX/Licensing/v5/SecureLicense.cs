@@ -95,12 +95,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// The licence holds a serial number that passes its rule, so it needs no registration.
 		/// </summary>
-		public bool method_35()
-		{
-			int number;
-			byte[] data;
-			return HasSerialNumbers() && method_31() != null && SerialInfo.Check(method_31(), this.serialInfo.Seed.Value, out number, out data);
-		}
+		public bool method_35() { return PassesSerialRule(method_31()); }
 
 		/// <summary>
 		/// One of the licence's limits, at any depth, is a trial period.
@@ -114,14 +109,16 @@ namespace DeployLX.Licensing.v5
 			return false;
 		}
 
+		public bool IsValidSerialNumber(LicenseAttributes.LicenseContext context, string serial) { return PassesSerialRule(serial); }
+
 		/// <summary>
 		/// serial passes the licence's serial rule.
 		/// </summary>
-		public bool IsValidSerialNumber(LicenseAttributes.LicenseContext context, string serial)
+		private bool PassesSerialRule(string serial)
 		{
 			int number;
 			byte[] data;
-			return HasSerialNumbers() && serial != null && context.CheckSerialNumber(serial, this.serialInfo.Seed.Value, out number, out data);
+			return HasSerialNumbers() && serial != null && SerialInfo.Check(serial, this.serialInfo.Seed.Value, out number, out data);
 		}
 
 		/// <summary>
@@ -183,7 +180,7 @@ namespace DeployLX.Licensing.v5
 		internal ValidationResult Validate(LicenseAttributes.LicenseContext context)
 		{
 			ValidationResult result = this.limits.Validate(context, false);
-			if (result == ValidationResult.Valid && HasSerialNumbers() && !IsValidSerialNumber(context, method_31())) result = context.ReportError(method_31() == null ? "E_NoSerialNumber" : "E_InvalidSerialNumber", this, MaskSerialNumber(method_31()));
+			if (result == ValidationResult.Valid && HasSerialNumbers() && !method_35()) result = context.ReportError(method_31() == null ? "E_NoSerialNumber" : "E_InvalidSerialNumber", this, MaskSerialNumber(method_31()));
 			return result != ValidationResult.Valid ? result : this.limits.Validate(context, true);
 		}
 
