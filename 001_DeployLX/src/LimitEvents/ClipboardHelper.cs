@@ -13,18 +13,20 @@ namespace LimitEvents
 		/// <summary>
 		/// Opens address (a web page or a mailto:) with the program the system has for it, on Unix the
 		/// desktop's handler xdg-open (Mono's own shell start does not find it); when that fails, the
-		/// error is shown if showErrors is set.
+		/// error is shown if showErrors is set, and it returns false.
 		/// </summary>
-		public static void OpenUrl(string address, bool showErrors)
+		public static bool OpenUrl(string address, bool showErrors)
 		{
 			try
 			{
 				if (Environment.OSVersion.Platform == PlatformID.Unix) Process.Start(new ProcessStartInfo("xdg-open", "\"" + address + "\"") { UseShellExecute = false });
 				else Process.Start(address);
+				return true;
 			}
 			catch (Exception ex)
 			{
 				if (showErrors) MessageBoxEx.ShowExceptionOnly(ex);
+				return false;
 			}
 		}
 

@@ -1,15 +1,15 @@
 using System;
-using System.Diagnostics;
 using System.Text;
+using LimitEvents;
 
 namespace DeployLX.Licensing.v5
 {
 	internal static class MailClient
 	{
 		/// <summary>
-		/// Opens a new e-mail to to in the user's mail program (a mailto: address), with the cc, bcc
-		/// and in-reply-to addresses, subject and body that are given; false when there is no
-		/// address or no program takes it.
+		/// Opens a new e-mail to to in the user's mail program (a mailto: address, which
+		/// ClipboardHelper.OpenUrl hands on), with the cc, bcc and in-reply-to addresses, subject and
+		/// body that are given; false when there is no address or no program takes it.
 		/// </summary>
 		public static bool smethod_0(string to, string cc, string subject, string body, string bcc, string inReplyTo)
 		{
@@ -24,15 +24,7 @@ namespace DeployLX.Licensing.v5
 				address.Append(separator).Append(names[i]).Append('=').Append(Uri.EscapeDataString(values[i]));
 				separator = '&';
 			}
-			try
-			{
-				Process.Start(address.ToString());
-				return true;
-			}
-			catch (Exception)
-			{
-				return false;
-			}
+			return ClipboardHelper.OpenUrl(address.ToString(), false);
 		}
 	}
 }
