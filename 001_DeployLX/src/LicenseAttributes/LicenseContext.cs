@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Specialized;
 using System.ComponentModel;
 using System.Diagnostics;
+using System.IO;
 using System.Text;
 using DeployLX.Licensing.v5;
 using Details2;
@@ -257,12 +258,13 @@ namespace LicenseAttributes
 		public ValidationResult method_52(string errorId, Limit source) { return Report(errorId, source); }
 
 		/// <summary>
-		/// On Linux a process systemd started as a unit (INVOCATION_ID set), elsewhere one with no
-		/// interactive desktop.
+		/// On Linux a process systemd runs as a service: its control group is a service unit's (a
+		/// line of /proc/self/cgroup ends in ".service"), which no setting of the process changes;
+		/// elsewhere one with no interactive desktop.
 		/// </summary>
 		public bool IsRunningAsService()
 		{
-			if (Environment.OSVersion.Platform == PlatformID.Unix) return Environment.GetEnvironmentVariable("INVOCATION_ID") != null;
+			if (Environment.OSVersion.Platform == PlatformID.Unix) return File.Exists("/proc/self/cgroup") && Array.Exists(File.ReadAllLines("/proc/self/cgroup"), line => line.EndsWith(".service"));
 			return !Environment.UserInteractive;
 		}
 
