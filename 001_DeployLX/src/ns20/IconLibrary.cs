@@ -25,7 +25,7 @@ namespace ns20
 
 		public static Image smethod_15() { return ImageResources.PageIcon; }
 
-		public static Image smethod_1() { return ImageResources.ErrorIcon; }
+		public static Image smethod_1() { return GetErrorIcon(); }
 
 		public static Image GetLeftArrow() { return ImageResources.BackIcon; }
 
