@@ -6,7 +6,6 @@ using DeployLX.Licensing.v5;
 using LicenseAttributes;
 using LimitEvents;
 using ns0;
-using ns16;
 using ns17;
 using ns18;
 using ns24;
@@ -37,29 +36,6 @@ namespace DeployLX.Tests
 		private static Control Named(Control root, string name)
 		{
 			return Find<Control>(root, control => control.Name == name);
-		}
-
-		/// <summary>
-		/// Clicks later, from the message loop, so a step that opens a notice does not wait on it.
-		/// </summary>
-		private static void ClickLater(Control button)
-		{
-			button.BeginInvoke(new MethodInvoker(((Button)button).PerformClick));
-		}
-
-		/// <summary>
-		/// The text of the notice open over the wizard, which OK then closes; null while there is none.
-		/// </summary>
-		private static string AnswerNotice()
-		{
-			foreach (Form open in Application.OpenForms)
-			{
-				if (!(open is MessageBoxEx) || !open.Visible) continue;
-				string text = Find<Label>(open, label => true).Text;
-				Find<Button>(open, button => button.DialogResult == DialogResult.OK).PerformClick();
-				return text;
-			}
-			return null;
 		}
 
 		[Fact]
@@ -173,14 +149,14 @@ namespace DeployLX.Tests
 			using (User user = new User(session,
 				form =>
 				{
-					((Button)Named(form, "_activateOnline")).PerformClick();
+					Button(form, "_activateOnline").PerformClick();
 					return true;
 				},
 				form =>
 				{
 					if (!Named(form, "_errorPanel").Visible) return false;
 					notice = Named(form, "_errorNotice").Text;
-					((Button)Named(form, "_details")).PerformClick();
+					Button(form, "_details").PerformClick();
 					return true;
 				},
 				form =>
@@ -228,14 +204,14 @@ namespace DeployLX.Tests
 			using (User user = new User(session,
 				form =>
 				{
-					((Button)Named(form, "_activateManually")).PerformClick();
+					Button(form, "_activateManually").PerformClick();
 					return true;
 				},
 				form =>
 				{
 					machineCode = Named(form, "_machineCode").Text;
 					serial = Named(form, "_serialNumber").Text;
-					ClickLater(Named(form, "_copyToClipboard"));
+					ClickLater(form, "_copyToClipboard");
 					return true;
 				},
 				form =>
@@ -244,7 +220,7 @@ namespace DeployLX.Tests
 					if (copiedNotice == null) return false;
 					copied = Clipboard.GetText();
 					Named(form, "_activationCode").Text = string.Join("-", new string[20]).Replace("-", "AAAAA-") + "AAAAA-BADCE";
-					ClickLater(Button(form, "UI_Activate"));
+					ClickLater(form, "UI_Activate");
 					return true;
 				},
 				form =>

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LimitEvents;
 using ns0;
-using ns16;
 using ns23;
 using ns24;
 using ns26;
@@ -45,7 +44,7 @@ namespace DeployLX.Tests
 					Find<TextBox>(page, box => box.Name == "name").Text = "Ada Lovelace";
 					return ClickLater(form, "UI_Register");
 				},
-				form => Answer(message => notice = message),
+				form => (notice = AnswerNotice()) != null,
 				form =>
 				{
 					Control page = form.CurrentPage;
@@ -82,7 +81,7 @@ namespace DeployLX.Tests
 					Find<LicenseCodeTextBox>(form.CurrentPage, box => true).Text = "abcde-fghjk-mnpqr";
 					return ClickLater(form, "UI_Register");
 				},
-				form => Answer(message => notice = message),
+				form => (notice = AnswerNotice()) != null,
 				form =>
 				{
 					Button(form, "UI_Cancel").PerformClick();
@@ -193,7 +192,7 @@ namespace DeployLX.Tests
 					refusal = Find<ThemeLabel>(page, label => label.Text.StartsWith("The registration")).Text + Environment.NewLine + details.Text;
 					return ClickLater(form, "#UI_Back");
 				},
-				form => Answer(message => notice = message),
+				form => (notice = AnswerNotice()) != null,
 				form => form.CurrentPage is RegistrationPanel && Click(form, "UI_RegisterLater")))
 			{
 				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
@@ -221,7 +220,7 @@ namespace DeployLX.Tests
 					Find<LicenseCodeTextBox>(form.CurrentPage, box => true).Text = "23456789ABCDEFGH";
 					return ClickLater(form, "#UI_Upgrade");
 				},
-				form => Answer(message => notice = message),
+				form => (notice = AnswerNotice()) != null,
 				form => Click(form, "#UI_Cancel"),
 				form =>
 				{
@@ -243,28 +242,6 @@ namespace DeployLX.Tests
 			return true;
 		}
 
-		/// <summary>
-		/// Clicks after the step has returned, so the user's next step can answer the message box
-		/// the click may open.
-		/// </summary>
-		private static bool ClickLater(SuperForm form, string key)
-		{
-			Button button = Button(form, key);
-			form.BeginInvoke(new MethodInvoker(button.PerformClick));
-			return true;
-		}
-
-		/// <summary>
-		/// Reads the message box the page shows and answers it with its first button.
-		/// </summary>
-		private static bool Answer(Action<string> read)
-		{
-			MessageBoxEx box = Application.OpenForms.OfType<MessageBoxEx>().FirstOrDefault();
-			if (box == null || !box.Visible) return false;
-			read(Find<Label>(box, label => true).Text);
-			Find<Button>(box, button => true).PerformClick();
-			return true;
-		}
 	}
 
 	/// <summary>

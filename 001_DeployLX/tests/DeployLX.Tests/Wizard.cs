@@ -6,6 +6,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
+using ns16;
 using ns29;
 using Xunit;
 
@@ -73,6 +74,32 @@ namespace DeployLX.Tests
 		internal static Button Button(Control root, string key)
 		{
 			return Find<Button>(root, button => button.Name == key);
+		}
+
+		/// <summary>
+		/// Clicks the button named key after the step has returned, so the user's next step can
+		/// answer the notice the click may open.
+		/// </summary>
+		internal static bool ClickLater(Control root, string key)
+		{
+			Button button = Button(root, key);
+			button.BeginInvoke(new MethodInvoker(button.PerformClick));
+			return true;
+		}
+
+		/// <summary>
+		/// The text of the notice open over the wizard, which OK then closes; null while there is none.
+		/// </summary>
+		internal static string AnswerNotice()
+		{
+			foreach (Form open in Application.OpenForms)
+			{
+				if (!(open is MessageBoxEx) || !open.Visible) continue;
+				string text = Find<Label>(open, label => true).Text;
+				Find<Button>(open, button => button.DialogResult == DialogResult.OK).PerformClick();
+				return text;
+			}
+			return null;
 		}
 
 		/// <summary>
