@@ -1,5 +1,4 @@
 using System;
-using System.ComponentModel;
 using App.Collections;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
@@ -17,7 +16,7 @@ namespace DeployLX.Tests
 	[Collection("Wizard")]
 	public class FormRuleTests : WizardTest
 	{
-		private static readonly LicenseContext NoForms = new LicenseContext(typeof(LicensedWidget), null, LicenseUsageMode.Runtime, false);
+		private static readonly LicenseContext NoForms = Licences.Context();
 
 		[Theory]
 		[InlineData((int)ShowFormOption.Never, false, false, false, (int)DisplayMode.Valid)]
