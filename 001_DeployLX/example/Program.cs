@@ -11,10 +11,10 @@ namespace DeployLX.Example
 {
 	/// <summary>
 	/// A host of the library: it has its own type validated against the licence file shipped beside
-	/// it, a splash, a 30-day trial and activation, with forms allowed, so the licence wizard opens
-	/// as a user meets it. Online activation and extension go to the licence server the setting
-	/// DEPLOYLX_LICENSE_SERVER names. It runs on when a licence is valid and stops with the reasons
-	/// when none is.
+	/// it, a splash, a 30-day trial, activation and registration, with forms allowed, so the licence
+	/// wizard opens as a user meets it. Online activation and extension go to the licence server the
+	/// setting DEPLOYLX_LICENSE_SERVER names. It runs on when a licence is valid and stops with the
+	/// reasons when none is.
 	/// </summary>
 	internal static class Program
 	{
