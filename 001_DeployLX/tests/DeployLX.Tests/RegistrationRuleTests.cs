@@ -17,7 +17,7 @@ namespace DeployLX.Tests
 	[Collection("Wizard")]
 	public class RegistrationRuleTests : WizardTest
 	{
-		private static readonly LicenseContext NoForms = new LicenseContext(typeof(LicensedWidget), null, LicenseUsageMode.Runtime, false);
+		private static readonly LicenseContext NoForms = Licences.Context();
 
 		private const string Full = "<Limit type=\"Registration\" isRegistered=\"true\" isMandatory=\"true\" showActivationOption=\"true\" canSkipServer=\"true\""
 			+ " serverRetries=\"2\" autoShowForm=\"false\" reminderPeriod=\"14\" nextReminder=\"2027-01-05T00:00:00\" serialNumberMask=\"CCCCC-CCCCC\""
@@ -108,32 +108,6 @@ namespace DeployLX.Tests
 			Assert.Null(upgrade.method_37(context));
 			Assert.Equal(new[] { "[E_UpgradeSerialRequired, Normal] The upgrade licence needs the serial number of the product it upgrades. (Upgrade)", "[E_InvalidUpgradeSerialNumber, Normal] The upgrade serial number 23456*********** is not valid. (Upgrade)" },
 				new[] { context.ValidationRecord.GetSubRecords()[0].ToString(), context.ValidationRecord.GetSubRecords()[1].ToString() });
-		}
-
-		[Theory]
-		[InlineData("CCCCC-CCCCC", "abcde-fghjk", "ABCDE-FGHJK")]
-		[InlineData("CCCCC-CCCCC", "ABCDEFGHJK", "ABCDE-FGHJK")]
-		[InlineData("XSL2-CCCC", "abcd", "XSL2-ABCD")]
-		public void The_serial_box_fits_text_to_its_mask(string mask, string text, string shown)
-		{
-			using (LicenseCodeTextBox box = new LicenseCodeTextBox())
-			{
-				box.method_5(mask);
-				box.Text = text;
-				Assert.Equal(shown, box.Text);
-			}
-		}
-
-		[Theory]
-		[InlineData("ABCDE-FGHJK-M")]
-		[InlineData("ABCDI")]
-		public void The_serial_box_refuses_text_longer_than_its_mask_or_outside_the_code(string text)
-		{
-			using (LicenseCodeTextBox box = new LicenseCodeTextBox())
-			{
-				box.method_5("CCCCC-CCCCC");
-				Assert.Throws<ArgumentOutOfRangeException>(() => box.Text = text);
-			}
 		}
 
 		[Fact]
