@@ -78,10 +78,9 @@ Public Module ValretroFunctions
         Return CDbl(Temp_F)
     End Function
 
+    ''' <summary>A stored temperature (Deg F) as Unit_Temperature shows it, with its unit if Show_Units.</summary>
     Public Function TemperatureConvertString(ByVal Temp_F As Double, ByVal Units As String, ByVal Show_Units As Boolean) As String
-        Dim Metric As Boolean = (Units = Units_Metric)
-        TemperatureConvertString = Format(TemperatureConvert(Temp_F, Units), If(Metric, Unit_Temperature.MetricFormat, Unit_Temperature.EnglishFormat))
-        If Show_Units Then TemperatureConvertString &= " " & If(Metric, Unit_Temperature.Metric_Unit, Unit_Temperature.English_Unit)
+        Return Unit_Temperature.SendStrToForm(Temp_F, Units, Show_Units)
     End Function
 
 #End Region
