@@ -29,7 +29,7 @@ Public Class J14_ThermalGrowthTests
         Supports.Add("Base", 0, 1, 1, 1, 1, 1, 1)
         Supports.Add("Guide", 30, 1, 1, 0, 0, 0, 0)
         Dim Report As clsOutput_Collection = Nothing
-        Assert.Equal(1, Dismissing(Sub() Report = Elems.CalcThermalExpansion(Supports, 70, "ENGLISH", New clsTOC_Collection)))
+        Assert.Single(Dialogs.Closed(Sub() Report = Elems.CalcThermalExpansion(Supports, 70, "ENGLISH", New clsTOC_Collection)))
         Assert.Null(Report)
         Assert.Equal(0, Elems(0).Expansion_Hot)
     End Sub

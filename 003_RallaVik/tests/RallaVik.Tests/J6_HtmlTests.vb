@@ -2,23 +2,6 @@ Imports RallaVik.ValretroHtml
 Imports RallaVik.ValretroOutput
 Imports RallaVik.ValretroUnits
 
-''' <summary>Closes the message boxes an action raises (a timer tick runs inside their modal loop).</summary>
-Friend Module Dialogs
-    Function Closed(Action As Action) As List(Of String)
-        Dim Captions As New List(Of String)
-        Using T As New Timer With {.Interval = 100}
-            AddHandler T.Tick, Sub()
-                                   For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       Captions.Add(F.Text) : F.Close()
-                                   Next
-                               End Sub
-            T.Start()
-            Action()
-        End Using
-        Return Captions
-    End Function
-End Module
-
 <Collection("RallaVik UI and files")>
 Public Class J6_HtmlTests
     Private SB As New StringBuilder, HtIndex As New Hashtable, Ht As New Hashtable, HtCount As New Hashtable, HtValue As New StringBuilder

@@ -4,7 +4,7 @@
 ' thread at a time, so the assembly's tests run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Shared by the riser job tests (J12 to J40): report text and message-box handling.</summary>
+''' <summary>Shared by the riser job tests (J12 to J40): the report text.</summary>
 Friend Module RiserJobs
     ''' <summary>The report as the library renders it into a RichTextBox.</summary>
     Function ReportText(Output As clsOutput_Collection) As String
@@ -12,22 +12,21 @@ Friend Module RiserJobs
         Output.RTBAdd("ENGLISH", New clsTOC_Collection, Box)
         Return Box.Text
     End Function
+End Module
 
-    ''' <summary>Runs Act on this thread and closes each message box it raises; returns how many.</summary>
-    Function Dismissing(Act As Action) As Integer
-        Dim Closed As Integer = 0
-        Dim Tick As New Timer With {.Interval = 50}
-        AddHandler Tick.Tick, Sub()
-                                  For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                      If Box.GetType().Name.Contains("MessageBox") Then Box.Close() : Closed += 1
-                                  Next
-                              End Sub
-        Tick.Start()
-        Try
-            Act()
-        Finally
-            Tick.Dispose()
-        End Try
-        Return Closed
+''' <summary>Closes the message boxes an action raises (a timer tick runs inside their modal loop).</summary>
+Friend Module Dialogs
+    Function Closed(Action As Action) As List(Of String)
+        Dim Captions As New List(Of String)
+        Using T As New Timer With {.Interval = 100}
+            AddHandler T.Tick, Sub()
+                                   For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       Captions.Add(F.Text) : F.Close()
+                                   Next
+                               End Sub
+            T.Start()
+            Action()
+        End Using
+        Return Captions
     End Function
 End Module
