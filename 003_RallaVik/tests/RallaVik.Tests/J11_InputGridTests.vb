@@ -2,7 +2,6 @@ Imports RallaVik.Module_Guys
 Imports RallaVik.ValretroInput
 Imports RallaVik.ValretroUnits
 
-<Collection("RallaVik UI and files")>
 Public Class J11_InputGridTests
     Private ReadOnly Grid As New DataGridView
 

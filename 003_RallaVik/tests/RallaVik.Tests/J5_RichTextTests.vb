@@ -4,7 +4,6 @@ Imports RallaVik.ValretroRTB
 Imports RallaVik.ValretroTables
 Imports RallaVik.ValretroUnits
 
-<Collection("RallaVik UI and files")>
 Public Class J5_RichTextTests
     Private Shared Function ColorOf(Box As RichTextBox, Text As String) As Integer
         Box.Select(Box.Text.IndexOf(Text), Text.Length)

@@ -2,7 +2,6 @@ Imports RallaVik.ValretroHtml
 Imports RallaVik.ValretroOutput
 Imports RallaVik.ValretroUnits
 
-<Collection("RallaVik UI and files")>
 Public Class J6_HtmlTests
     Private SB As New StringBuilder, HtIndex As New Hashtable, Ht As New Hashtable, HtCount As New Hashtable, HtValue As New StringBuilder
 

@@ -1,7 +1,6 @@
 Imports RallaVik.ValretroTables
 Imports RallaVik.ValretroUnits
 
-<Collection("RallaVik UI and files")>
 Public Class J7_TableTests
     Private Shared Function Table(Name As String, ParamArray Rows() As Object) As clsTableData
         Table = New clsTableData

@@ -1,6 +1,5 @@
 Imports RallaVik.ValretroFileIO
 
-<Collection("RallaVik UI and files")>
 Public Class J8_KeyValueFileTests
     Private ReadOnly Path As String = IO.Path.GetTempFileName
 
