@@ -1,8 +1,4 @@
 Public Class J18_RoarkRingTests
-    Private Shared Function Value(Output As clsOutput_Collection, Param As String) As Double
-        Return CDbl(Output.Cast(Of clsOutput).First(Function(O) O.Parameter = Param).Value)
-    End Function
-
     ' A 2 x 1 ring bar on the shell OD: Dc 1, I 8/12, S 8/12, A 2, Rm 51; w = F / (2 pi R),
     ' Mpos = 1.5 w Rm² governs, Fb = 1.1 Fy / Nd.
     <Fact>

@@ -14,10 +14,6 @@ Public Class J31_GuyLugTests
         G.GuyLug.SetSingle(0.5, 0.5, 4, 2.5, 3, 2, 1.9, 0, 0, 0.375, 1)
     End Sub
 
-    Private Shared Function Value(Out As clsOutput_Collection, Param As String) As Double
-        Return Out.Cast(Of clsOutput).First(Function(o) o.Parameter = Param).Value
-    End Function
-
     <Fact>
     Public Sub Single_Lug_Check()
         Dim Out As clsOutput_Collection = Sys.GuyLugAnal(FEA, True, "ENGLISH", New clsTOC_Collection)

@@ -4,13 +4,18 @@
 ' thread at a time, so the assembly's tests run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Shared by the riser job tests (J12 to J40): the report text.</summary>
+''' <summary>Shared by the riser job tests (J12 to J40): the report text and its values.</summary>
 Friend Module RiserJobs
     ''' <summary>The report as the library renders it into a RichTextBox.</summary>
     Function ReportText(Output As clsOutput_Collection) As String
         Dim Box As New RichTextBox
         Output.RTBAdd("ENGLISH", New clsTOC_Collection, Box)
         Return Box.Text
+    End Function
+
+    ''' <summary>The value of the first report item with this parameter name.</summary>
+    Function Value(Output As clsOutput_Collection, Param As String) As Double
+        Return CDbl(Output.Cast(Of clsOutput).First(Function(O) O.Parameter = Param).Value)
     End Function
 End Module
 
