@@ -113,16 +113,14 @@ namespace Bluebit.MatrixLibrary
 
     public struct Complex
     {
-        public Complex(double real, double imag) { Real = real; Imag = imag; }
+        internal Complex(double real) { Real = real; }
         public double Real { get; }
-        public double Imag { get; }
     }
 
     public class ComplexVector
     {
         private readonly Complex[] v;
         internal ComplexVector(Complex[] values) { v = values; }
-        public int Length => v.Length;
         public Complex this[int i] => v[i];
     }
 
@@ -140,8 +138,8 @@ namespace Bluebit.MatrixLibrary
             var evd = a.Values.Evd();
             int n = a.Rows;
             var order = Enumerable.Range(0, n).OrderByDescending(i => evd.EigenValues[i].Real).ToArray();
-            values = order.Select(i => new Complex(evd.EigenValues[i].Real, evd.EigenValues[i].Imaginary)).ToArray();
-            vectors = order.Select(i => new ComplexVector(evd.EigenVectors.Column(i).Select(x => new Complex(x, 0)).ToArray())).ToArray();
+            values = order.Select(i => new Complex(evd.EigenValues[i].Real)).ToArray();
+            vectors = order.Select(i => new ComplexVector(evd.EigenVectors.Column(i).Select(x => new Complex(x)).ToArray())).ToArray();
         }
 
         public Complex Eigenvalue(int i) => values[i];
