@@ -1,7 +1,8 @@
 Imports RallaVik.ValretroUnits
 
 Public Class J1_UnitsTests
-    Private Shared Function U(Name As String) As clsUnit
+    ''' <summary>The shared Unit_* instance of this name, for theories that name their units.</summary>
+    Friend Shared Function U(Name As String) As clsUnit
         Return GetType(ValretroUnits).GetField(Name).GetValue(Nothing)
     End Function
 

@@ -20,7 +20,7 @@ Public Class J4_ReportModelTests
     <InlineData("METRIC", "Unit_Len", 3, "METRIC", 3)>
     Public Sub Value_Is_Converted_Only_Between_Different_Systems(UnitsIn As String, Name As String, Value As Double, UnitsOut As String, Expected As Double)
         Dim Out As New clsOutput_Collection
-        Out.Add("p", "d", Value, UnitsIn, GetType(ValretroUnits).GetField(Name).GetValue(Nothing))
+        Out.Add("p", "d", Value, UnitsIn, J1_UnitsTests.U(Name))
         Assert.Equal(Expected, CDbl(Out(0).GetValue(UnitsOut)), 5)
     End Sub
 

@@ -63,7 +63,7 @@ Public Class J6_HtmlTests
     <InlineData("Unit_Difference", -0.1, "Red")>
     <InlineData("Unit_Len", -0.1, "Black")>
     Public Sub Check_Rows_Are_Coloured_By_Their_Limit(Name As String, Value As Double, Colour As String)
-        SB_Param_Desc_Units(SB, "C", "Check", Value, GetType(ValretroUnits).GetField(Name).GetValue(Nothing), "ENGLISH", Ht, HtValue)
+        SB_Param_Desc_Units(SB, "C", "Check", Value, J1_UnitsTests.U(Name), "ENGLISH", Ht, HtValue)
         Assert.StartsWith("<pre Style=""color:" & Colour & ";", HtValue.ToString)
     End Sub
 

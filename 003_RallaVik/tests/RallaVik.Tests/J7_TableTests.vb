@@ -4,7 +4,7 @@ Imports RallaVik.ValretroUnits
 Public Class J7_TableTests
     Private Shared Function Table(Name As String, ParamArray Rows() As Object) As clsTableData
         Table = New clsTableData
-        Table.Cols.AddCol("Col", GetType(ValretroUnits).GetField(Name).GetValue(Nothing), HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList(Rows), "ENGLISH", "ENGLISH")
+        Table.Cols.AddCol("Col", J1_UnitsTests.U(Name), HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList(Rows), "ENGLISH", "ENGLISH")
     End Function
 
     <Fact>
