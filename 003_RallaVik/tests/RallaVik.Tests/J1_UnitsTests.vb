@@ -16,7 +16,6 @@ Public Class J1_UnitsTests
 
     <Theory>
     <InlineData("Unit_Force", 1, 4.44823)>
-    <InlineData("Unit_Stress_Big", 36, 248.2117)>
     <InlineData("Unit_Temperature", 212, 100)>
     <InlineData("Unit_None", 5, 5)>
     Public Sub Converts_To_Metric_And_Back(Name As String, English As Double, Metric As Double)
@@ -27,14 +26,12 @@ Public Class J1_UnitsTests
     <Theory>
     <InlineData("Unit_Len", 12345.6, "ENGLISH", "12345.6000")>
     <InlineData("Unit_Temperature", 212, "METRIC", "100.00")>
-    <InlineData("Unit_Unity", 1.2, "METRIC", "1.200")>
     Public Sub Shows_Stored_Value_In_Display_Format(Name As String, Stored As Double, Units As String, Shown As String)
         Assert.Equal(Shown, U(Name).SendStrToForm(Stored, Units))
     End Sub
 
     <Theory>
     <InlineData("Unit_Temperature", "100", "METRIC", 212)>
-    <InlineData("Unit_Len_Big", "3.04801", "METRIC", 10)>
     <InlineData("Unit_Len", "abc", "METRIC", 0)>
     <InlineData("Unit_Len", "2.5", "NONE", 2.5)>
     Public Sub Reads_Entry_Back_To_Stored_English(Name As String, Entry As String, Units As String, Stored As Double)

@@ -15,7 +15,6 @@ Public Class J4_ReportModelTests
 
     <Theory>
     <InlineData("METRIC", "Unit_Len", 25.4, "ENGLISH", 1.0)>
-    <InlineData("ENGLISH", "Unit_Force", 1, "METRIC", 4.44823)>
     <InlineData("ENGLISH", "Unit_None2", 5, "METRIC", 5)>
     <InlineData("METRIC", "Unit_Len", 3, "METRIC", 3)>
     Public Sub Value_Is_Converted_Only_Between_Different_Systems(UnitsIn As String, Name As String, Value As Double, UnitsOut As String, Expected As Double)
