@@ -10,6 +10,10 @@ using ns16;
 using ns29;
 using Xunit;
 
+// Mono's test host can crash when the other test classes run beside the wizard tests, which set
+// process-wide state (environment settings, the screen); all tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace DeployLX.Tests
 {
 	/// <summary>
