@@ -12,10 +12,10 @@ Public Module AISC
         sm = CSng((2! * Math.PI ^ 2 * E / Fy) ^ 0.5)
         If Slend <= sm Then
             ' E2-4
-            AISCAllowAxial = (1! - Slend ^ 2 / (2 * sm ^ 2)) * 36000 /
+            AISCAllowAxial = (1! - Slend ^ 2 / (2 * sm ^ 2)) * Fy /
                              (5 / 3 + 3 * Slend / (8 * sm) - Slend ^ 3 / (8 * sm ^ 3))
         Else
-            AISCAllowAxial = 12 * Math.PI ^ 2 * 29300000 /
+            AISCAllowAxial = 12 * Math.PI ^ 2 * E /
                              (23 * Slend ^ 2)
         End If
     End Function

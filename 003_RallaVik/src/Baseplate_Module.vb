@@ -2078,6 +2078,7 @@ Public Module Baseplate_Module
 
                     Dim diatop As Double = RisElems.ODBot * 12
                     Dim UpperElement_OD As Double
+                    Dim WindAreas As New clsWindArea
                     Dim Wind_Area = 0.0
                     For i As Integer = 0 To RisElems.Count - 1
                         Dim Element = RisElems(i)
@@ -2087,7 +2088,7 @@ Public Module Baseplate_Module
 
                             For j As Integer = i To RisElems.Count - 1
                                 Dim UpperElement = RisElems(j)
-                                Dim WindAreas = UpperElement.WindAreas
+                                WindAreas = UpperElement.WindAreas
                                 Elevation = UpperElement.Elev
                                 BotofElem = RisElems.ElBot(UpperElement)
                                 UpperElement_OD = RisElems(j).OD
@@ -2110,11 +2111,11 @@ Public Module Baseplate_Module
                     WindArea.AddHdr("    Baseplate", "Wind Area: Baseplate", "", , , Color.Blue)
                     WindArea.AddBlank()
                     WindArea.Add("OD", "Outer diameter of baseplate", OD / 12, "ENGLISH", Unit_Len_Big)
-                    ' UpperElement_OD and Wind_Area hold the last element scanned. Both are zero
-                    ' when no element matched.
+                    ' UpperElement_OD, the two coefficients and Wind_Area hold the last element
+                    ' scanned. All are zero when no element matched.
                     WindArea.Add("StackOD", "Outer Diameter of Stack", UpperElement_OD, "ENGLISH", Unit_Len_Big)
-                    WindArea.Add("Cf_Riser", "Outer Diameter of Stack", UpperElement_OD, "ENGLISH", Unit_Len_Big)
-                    WindArea.Add("Cf_LandP", "Outer Diameter of Stack", UpperElement_OD, "ENGLISH", Unit_Len_Big)
+                    WindArea.Add("Cf_Riser", "Force Coefficient of Riser", WindAreas.Cf_Riser, "ENGLISH", Unit_None)
+                    WindArea.Add("Cf_LandP", "Force Coefficient of Ladders and Platforms", WindAreas.Cf_LandP, "ENGLISH", Unit_None)
                     WindArea.Add("Wind Area", "OD * Cf_LandP - StackOD * Cf_Riser", Wind_Area, "ENGLISH", Unit_WindArea)
                     WindArea.AddLine("The Baseplate wind area is included in the 'Attachment' category.")
 

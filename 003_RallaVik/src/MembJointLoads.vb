@@ -378,7 +378,7 @@ Public Module MembJointLoads
                             Total_Force_lbs.Add(LoadTotal)
                         ElseIf .LoadingType = LoadType_Joint Then
                             Dim Jt As Valretro_FEA.clsJoint = FEA.Joints.FindInst(.Number)
-                            Dim Elev As Double = Jt.Y
+                            Dim Elev As Double = Jt.Y / 12
                             JtElevs.Add(Elev)
                             JtForces_lb.Add(.Load)
                         End If
@@ -464,8 +464,8 @@ Public Module MembJointLoads
                             Total_Force_lbs.Add(LoadTotal)
                         ElseIf .LoadingType = LoadType_Joint Then
                             Dim Jt As Valretro_FEA.clsJoint = FEA.Joints.FindInst(.Number)
-                            ' Unlike Generate_Output, this version divides joint Y by 12, offsets
-                            ' it by Elev_Adj, and adds a Total row to the joint table.
+                            ' Unlike Generate_Output, this version offsets joint Y / 12 by
+                            ' Elev_Adj and adds a Total row to the joint table.
                             Dim Elev As Double = Jt.Y / 12 + Elev_Adj
                             JtElevs.Add(Elev)
                             JtForces_lb.Add(.Load)

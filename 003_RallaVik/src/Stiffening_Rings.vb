@@ -356,7 +356,7 @@ Public Module Stiffening_Rings
                                     Dim Custom_Count As Integer = Custom_Rectangles.Count
                                     LineIO(objSR, objSW, ReadOrWrite, varTemp & "Custom_Count", Custom_Count, 0)
                                     For m = 0 To Custom_Count - 1
-                                        Dim varTemp2 As String = "Custom_" & StrInt(m) & "_"
+                                        Dim varTemp2 As String = varTemp & "Custom_" & StrInt(m) & "_"
                                         Dim Rectangle As clsRectangle = Custom_Rectangles.Item(m)
                                         With Rectangle
                                             'subsequent rectangles
@@ -423,7 +423,7 @@ Public Module Stiffening_Rings
                                     Dim Custom_Count As Integer = Custom_Rectangles.Count
                                     LineIO(objSR, objSW, ReadOrWrite, varTemp & "Custom_Count", Custom_Count, 0)
                                     For m = 0 To Custom_Count - 1
-                                        Dim varTemp2 As String = "Custom_" & StrInt(m) & "_"
+                                        Dim varTemp2 As String = varTemp & "Custom_" & StrInt(m) & "_"
                                         Dim Rectangle As clsRectangle = Custom_Rectangles.Item(m)
                                         With Rectangle
                                             'subsequent rectangles
@@ -473,7 +473,7 @@ Public Module Stiffening_Rings
                                         Dim Xc As Double
                                         Dim Yc As Double
 
-                                        Dim varTemp2 As String = "Custom_" & StrInt(m) & "_"
+                                        Dim varTemp2 As String = varTemp & "Custom_" & StrInt(m) & "_"
                                         LineIO(objSR, objSW, ReadOrWrite, varTemp2 & "Desc", Desc, "")
                                         LineIO(objSR, objSW, ReadOrWrite, varTemp2 & "Dx", Dx, 0)
                                         LineIO(objSR, objSW, ReadOrWrite, varTemp2 & "Dy", Dy, 0)

@@ -50,7 +50,7 @@ Public Module ValretroRTB
         With rtb
             ' Pos is taken before appending so that Select covers only the new line.
             Dim Pos As Integer = .TextLength
-            .AppendText(LeftPad & Text & vbCr)
+            .AppendText(LeftPad & Text & vbCrLf)
             Dim Pos2 As Integer = .TextLength
             .Select(Pos, Pos2 - Pos)
             ' Color.Black counts as "no colour given", so black can't be forced here; the new text
@@ -110,7 +110,7 @@ Public Module ValretroRTB
         ' On Error Resume Next
         With rtb
             Dim Pos As Integer = .TextLength
-            .AppendText(LeftPad & Text & vbCr)
+            .AppendText(LeftPad & Text & vbCrLf)
             Dim Pos2 As Integer = .TextLength
             .Select(Pos, Pos2 - Pos)
             .SelectionColor = Font_Normal.Color
@@ -248,7 +248,7 @@ Public Module ValretroRTB
             Dim Value As String = Unit_Sys.SendStrToForm(Val, Units, True, False)
             ' The description is padded to 75, so the "=" falls at column 79 (after the four-space
             ' LeftPad) unless the description is longer.
-            Desc = LeftPad & Desc.PadRight(75) & "= " & Value & vbCr
+            Desc = LeftPad & Desc.PadRight(75) & "= " & Value & vbCrLf
             RTB.AppendText(Desc)
             Dim Pos2 As Integer = RTB.TextLength
             RTB.Select(Pos, Pos2 - Pos)

@@ -706,6 +706,7 @@ Public Module Valretro_GuyLug
                                     ByVal _B As Double, ByVal _D As Double, ByVal _Rs As Double, _
                                     ByVal _Hd As Double, ByVal _Pd As Double, ByVal _Pt As Double, _
                                     ByVal _Tw As Double, ByVal _Bt As Double)
+            GuyLugType = "Single"
             Rt = _Rt
             Rt1 = _Rt1
             A = _A
@@ -717,7 +718,6 @@ Public Module Valretro_GuyLug
             Pt = _Pt
             SingleLugThickness = _Bt
             SingleFilletWeldLegSize = _Tw
-            GuyLugType = "Single"
         End Sub
 
         ''' <summary>

@@ -415,7 +415,8 @@ Partial Public Module Valretro_StrucShapes
 
                     Dim1.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, Tf / 2), New devDept.Geometry.Point3D(D, Tf / 2), New devDept.Geometry.Point3D(D / 2, D * 0.5), Unit_Len.SendStrToForm(D, Units, True, False), 0, TextHeight)
                     Dim2.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D, -Tf / 2), New devDept.Geometry.Point3D(D, Tf / 2), New devDept.Geometry.Point3D(1.25 * D, 0.5 * D), Unit_Len.SendStrToForm(Tf, Units, True, False), 0, TextHeight)
-
+                    Dim_Collection.Add(Dim1)
+                    Dim_Collection.Add(Dim2)
                 End If
             Catch ex As Exception
                 Throw ex

@@ -481,7 +481,8 @@ Public Module Valretro_WorstCase
 
         ''' <summary>
         ''' This starts from 0, so an empty collection, or one holding only uncounted types, returns
-        ''' 0. Only Ratio, Maximum Stress, Minimum Dimension and Minimum Capacity entries count.
+        ''' 0. Only Ratio, Maximum Stress, Maximum Dimension, Minimum Dimension and Minimum Capacity
+        ''' entries count.
         ''' Ratio entries contribute Value_Act directly rather than Value_Act / Value_Reqd as in
         ''' Ratio().
         ''' </summary>
@@ -493,7 +494,7 @@ Public Module Valretro_WorstCase
                     Select Case Worst.WorstType
                         Case Worst_Ratio
                             If Worst.Value_Act > MaxRatio Then MaxRatio = Worst.Value_Act
-                        Case Worst_MaxStress
+                        Case Worst_MaxStress, Worst_MaxDim
                             If Worst.Value_Act / Worst.Value_Reqd > MaxRatio Then MaxRatio = Worst.Value_Act / Worst.Value_Reqd
                         Case Worst_MinDim
                             If Worst.Value_Reqd / Worst.Value_Act > MaxRatio Then MaxRatio = Worst.Value_Reqd / Worst.Value_Act
@@ -520,7 +521,7 @@ Public Module Valretro_WorstCase
                         Select Case Worst.WorstType
                             Case Worst_Ratio
                                 If Worst.Value_Act > MaxRatio Then MaxRatio = Worst.Value_Act
-                            Case Worst_MaxStress
+                            Case Worst_MaxStress, Worst_MaxDim
                                 If Worst.Value_Act / Worst.Value_Reqd > MaxRatio Then MaxRatio = Worst.Value_Act / Worst.Value_Reqd
                             Case Worst_MinDim
                                 If Worst.Value_Reqd / Worst.Value_Act > MaxRatio Then MaxRatio = Worst.Value_Reqd / Worst.Value_Act

@@ -58,5 +58,7 @@ Public Class J16_StrucShapeTests
         Assert.Equal(1.25 * 1.5 / 3.25, Rects(0).Yc, 9)
         Assert.Equal(-1.5 + 1.25 * 1.5 / 3.25, Rects(1).Yc, 9)
         Assert.Equal(4, Dims.Count)
+        Shapes.StrucShape("American", "", 3, 0.5).Setup_Stiffener_Rectangles(Config_None, Rects, Dims, "ENGLISH")
+        Assert.Equal(2, Dims.Count)                             ' a flat bar: width and thickness
     End Sub
 End Class

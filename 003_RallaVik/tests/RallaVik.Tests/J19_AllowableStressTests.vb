@@ -9,7 +9,7 @@ Public Class J19_AllowableStressTests
     ' with S = pi/64 (24^4 - 23^4) / 12; Slend = 240 / r, r = 8.3104, Fcr = 0.658^(Fy/Fe) Fy.
     <Fact>
     Public Sub Cylinder_Allowables_ASD_And_LRFD()
-        Assert.Equal(21600, AISCAllowAxial(36000, 29000000.0, 0), 6)
+        Assert.Equal(30000, AISCAllowAxial(50000, 29000000.0, 0), 6)          ' Fy / (5/3)
         Dim S = Math.PI / 64 * (24 ^ 4 - 23 ^ 4) / 12, Mn = (0.021 * 29000 / 48 + 50) * S
         Dim Fcr = 0.658 ^ (50 / (Math.PI ^ 2 * 29000 / (240 / Math.Sqrt(1105 / 16)) ^ 2)) * 50
         For Each ASD In {True, False}
@@ -40,10 +40,10 @@ Public Class J19_AllowableStressTests
         If Classification = "SLENDER" Then Assert.Equal(0.33 * 29000 / 200, Allow.FcrB, 9)
     End Sub
 
-    ' Inelastic E2-4 below sm = sqrt(2 pi² E / Fy) = 126.1, elastic 12 pi² 29.3E6 / (23 Slend²) above.
+    ' Inelastic E2-4 below sm = sqrt(2 pi² E / Fy) = 126.1, elastic 12 pi² E / (23 Slend²) above.
     <Theory>
     <InlineData(100, 12977.78)>
-    <InlineData(200, 3771.91)>
+    <InlineData(200, 3733.29)>
     Public Sub AISCAllowAxial_Branches(Slend As Single, Expected As Double)
         Assert.Equal(Expected, AISCAllowAxial(36000, 29000000.0, Slend), 1)
     End Sub

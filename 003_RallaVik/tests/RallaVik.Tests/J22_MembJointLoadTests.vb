@@ -51,6 +51,8 @@ Public Class J22_MembJointLoadTests
         Assert.Equal(3, Loads(4).Number)
         Dim MembTypes As New ArrayList From {"GUY"}
         Assert.Equal(500, Loads.TotalLoad(Riser().Members, MembTypes))
+        Dim Report = Loads.Generate_Output(Riser(), 0, "Loads", "Loads", "", "ENGLISH", New clsTOC_Collection)
+        Assert.Equal(50, CDbl(Report(4).Table.Cols(0).Row(0)))                     'joint 2, Y 600 in, in ft
 
         Dim Deck = Function(Consolidate As Boolean)
                        Dim Lines As New List(Of String)

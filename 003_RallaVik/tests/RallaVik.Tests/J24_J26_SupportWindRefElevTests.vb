@@ -39,10 +39,11 @@ Public Class J24_J26_SupportWindRefElevTests
             Elems.Add(E)
         Next
         Dim BP As New clsBaseplate With {.Type = Type, .OD = 60, .Hg = 12}
-        Dim Text = ReportText(BP.WindArea(Elems, New clsRefElevs, "ENGLISH"))
+        Dim Out = BP.WindArea(Elems, New clsRefElevs, "ENGLISH")
         Assert.Equal(Attach, Elems(1).WindAreas.Attach, 9)
         Assert.Equal(0, Elems(0).WindAreas.Attach)
-        Assert.Contains("Attachment", Text)
+        Assert.Contains("Attachment", ReportText(Out))
+        Assert.Equal({0.7, 1.2}, {Value(Out, "Cf_Riser"), Value(Out, "Cf_LandP")})
     End Sub
 
     ' J26: plant elevations put the base at grade + base distance.

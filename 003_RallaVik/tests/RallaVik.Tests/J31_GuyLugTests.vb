@@ -45,6 +45,9 @@ Public Class J31_GuyLugTests
         ' A lug without thickness is no lug: nothing is checked.
         G.GuyLug.SetDouble(10, 3, 2.5, 1.9, 0, 0, 4, 0.5, 0.375, 0)
         Assert.Equal(0, Sys.GuyLugAnal(FEA, True, "ENGLISH", New clsTOC_Collection).Count)
+        ' Back to single: the hole and cheek plate are kept as the single lug's.
+        G.GuyLug.SetSingle(0.5, 0.5, 4, 2.5, 3, 2, 2.1, 0, 0.5, 0.375, 1)
+        Assert.Equal({2.1, 0.5}, {G.GuyLug.Hd, G.GuyLug.Pt})
     End Sub
 
 End Class

@@ -36,6 +36,9 @@ Public Class J36_WorstCaseTests
         W.Add_To_CheckOut(Check)
         Assert.Equal("Thk|UR", Check(3).Variable)
         Assert.Equal(1.25, CDbl(Check(3).Value), 9)
+        W.AddMaxDim("Gap", 3, 2, Unit_Len, 2)                   'actual / allowed maximum 1.5 governs
+        Assert.Equal(1.5, W.FindMaxRatio(), 9)
+        Assert.Equal(1.5, W.FindMaxRatio_for_LC(2), 9)
     End Sub
 
     <Fact>

@@ -19,8 +19,8 @@ Public Class J5_RichTextTests
         Dim TOC As New clsTOC_Collection, Box As New RichTextBox
         Out.RTBAdd("METRIC", TOC, Box)
         Assert.Contains("Shell Check", Box.Text)
-        Assert.Contains("    Hello", Box.Text)
-        Assert.Matches("t += Thk += 12\.7 mm", Box.Text)
+        Assert.Equal("    Hello", Box.Lines(1))                  ' each report line ends in a line break
+        Assert.Matches("^    t += Thk += 12\.7 mm$", Box.Lines(2))
         Assert.Equal("T1", TOC(0).TOC)
         Assert.Equal("   12.35", FmtStr(12.345, 5, 2))
     End Sub

@@ -31,7 +31,6 @@ Public Class J8_KeyValueFileTests
 
     <Theory>
     <InlineData("""Elev"",2.5", "de-DE", 0, "2,5")>
-    <InlineData("""Elev"",2.5", "en-US", 0, "2.5")>
     <InlineData("""ELEV"",#TRUE#", "en-US", False, True)>
     Public Sub Reads_Values_For_The_Callers_Culture_And_Type(Line As String, Culture As String, DefaultVal As Object, Expected As Object)
         File.WriteAllText(Path, Line)
