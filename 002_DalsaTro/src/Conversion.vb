@@ -375,7 +375,7 @@ Public Class Conversion
         Try
             ' If no handler is registered, the call throws, and the function returns False instead
             ' of raising.
-            System.Diagnostics.Process.Start(SendTo)
+            OpenAddress(SendTo)
         Catch
             NonErrBool = False
         End Try
@@ -384,8 +384,18 @@ Public Class Conversion
 
     End Function
 
+    ' Hands the address to the desktop's handler: on Unix to xdg-open itself, since Mono's
+    ' Process.Start does not pass a URL on to it.
+    Private Sub OpenAddress(Address As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("xdg-open", """" & Address & """") With {.UseShellExecute = False})
+        Else
+            System.Diagnostics.Process.Start(Address)
+        End If
+    End Sub
+
     Private Sub WebToolStrip_Click(sender As Object, e As EventArgs) Handles WebToolStrip.Click
-        System.Diagnostics.Process.Start("https://www.windtools.example/")
+        OpenAddress("https://www.windtools.example/")
     End Sub
 
     Private Sub EmailToolStrip_Click(sender As Object, e As EventArgs) Handles EmailToolStrip.Click
@@ -393,7 +403,7 @@ Public Class Conversion
     End Sub
 
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
-        System.Diagnostics.Process.Start("https://www.windtools.example/")
+        OpenAddress("https://www.windtools.example/")
     End Sub
 
 #End Region

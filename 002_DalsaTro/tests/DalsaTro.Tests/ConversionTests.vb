@@ -88,10 +88,32 @@ Public Class ConversionTests
                        Using WatchWindows(f, seen)
                            f.btnPrintForm.PerformClick()
                        End Using
-                       ' The page setup comes first (with no printer installed, Mono shows its notice instead).
+                       Assert.Equal("Page Setup", seen(0).Text)
+                       ' The preview's document, printed again as the preview prints it, gives one
+                       ' page, and the form is drawn on it.
                        Dim preview = Assert.IsType(Of PrintPreviewDialog)(seen(1))
-                       Assert.Equal("document", preview.Document.DocumentName)
+                       Dim pages As New Printing.PreviewPrintController
+                       preview.Document.PrintController = pages
+                       preview.Document.Print()
+                       Using page As New Bitmap(pages.GetPreviewPageInfo().Single.Image)
+                           Assert.True(Enumerable.Range(0, page.Height).Any(Function(y) Enumerable.Range(0, page.Width).Any(Function(x) page.GetPixel(x, y) <> page.GetPixel(0, 0))))
+                       End Using
                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Website_and_email_links_go_to_xdg_open_and_the_program_keeps_running()
+        Using xdgOpen As New RecordingXdgOpen
+            RunProgram(Sub(f)
+                           f.WebToolStrip.PerformClick()
+                           Assert.Equal("https://www.windtools.example/", xdgOpen.Opened(1))
+                           GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.PictureBox1, {EventArgs.Empty})
+                           Assert.Equal("https://www.windtools.example/", xdgOpen.Opened(2))
+                           f.EmailToolStrip.PerformClick()
+                           Assert.Equal("mailto:support@windtools.example?subject=Support", xdgOpen.Opened(3))
+                           Assert.True(f.Visible)
+                       End Sub)
+        End Using
     End Sub
 
     <Fact>
@@ -116,4 +138,34 @@ Public Class ConversionTests
                        Assert.Empty(seen)
                    End Sub)
     End Sub
+
+    ' Stands in the desktop's handler of addresses: an xdg-open first on PATH that records what
+    ' it is handed, a line each, opening nothing.
+    Private NotInheritable Class RecordingXdgOpen
+        Implements IDisposable
+        Private ReadOnly SavedPath As String = Environment.GetEnvironmentVariable("PATH")
+        Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "dalsatro-xdg-open-" & Guid.NewGuid.ToString("N"))
+
+        Public Sub New()
+            Directory.CreateDirectory(Folder)
+            File.WriteAllText(Path.Combine(Folder, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$1"" >> """ & Path.Combine(Folder, "opened") & """" & vbLf)
+            Diagnostics.Process.Start("chmod", "+x " & Path.Combine(Folder, "xdg-open")).WaitForExit()
+            Environment.SetEnvironmentVariable("PATH", Folder & Path.PathSeparator & SavedPath)
+        End Sub
+
+        ' The n-th address handed over, waiting a few seconds for it.
+        Public Function Opened(n As Integer) As String
+            Dim record = Path.Combine(Folder, "opened")
+            For i = 1 To 50
+                If File.Exists(record) AndAlso File.ReadAllLines(record).Length >= n Then Return File.ReadAllLines(record)(n - 1)
+                Threading.Thread.Sleep(100)
+            Next
+            Return Nothing
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Environment.SetEnvironmentVariable("PATH", SavedPath)
+            Directory.Delete(Folder, True)
+        End Sub
+    End Class
 End Class
