@@ -6,7 +6,6 @@ namespace LicenseAttributes
 	internal sealed class ValidationRequest
 	{
 		internal bool delayed;
-		internal bool forceOnline;
 
 		public bool IsDelayedValidation()
 		{
@@ -14,11 +13,11 @@ namespace LicenseAttributes
 		}
 
 		/// <summary>
-		/// Asks for the check to go to the licence server, not to what was kept from the last one.
+		/// Asked for by SuperFormPanel.ForceOnlineSync; no limit here validates online, so it changes
+		/// nothing.
 		/// </summary>
 		public void SetForceOnline(bool forceOnline)
 		{
-			this.forceOnline = forceOnline;
 		}
 	}
 }

@@ -47,7 +47,7 @@ namespace ns23
 
 		protected internal override void InitializePanel()
 		{
-			ShowMessage(Localizer.GetString("UI_UpgradeTitle"), null);
+			ShowMessage("UI_UpgradeTitle", null);
 			Button cancel = CreateDefaultButton("#UI_Cancel");
 			cancel.Click += new EventHandler(OnCancelClicked);
 			HostForm.CancelButton = cancel;

@@ -22,7 +22,7 @@ namespace ns25
 		private readonly TextBox password = new TextBox { UseSystemPasswordChar = true };
 
 		/// <summary>
-		/// proxy is the WebProxy to start from, or null for none; notice is shown at the top.
+		/// proxy is not read (the only caller passes null); notice is shown at the top.
 		/// </summary>
 		public ProxyForm(object proxy, string notice)
 		{
@@ -40,10 +40,8 @@ namespace ns25
 				boxes[i].Bounds = new Rectangle(116, 56 + i * 30, 232, 22);
 				Controls.Add(boxes[i]);
 			}
-			WebProxy start = proxy as WebProxy;
-			if (start != null && start.Address != null) this.address.Text = start.Address.ToString();
-			Button ok = new Button { Text = "OK", Bounds = new Rectangle(182, 152, 80, 26) };
-			Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Bounds = new Rectangle(268, 152, 80, 26) };
+			Button ok = new Button { Text = Localizer.GetString("UI_OK"), Bounds = new Rectangle(182, 152, 80, 26) };
+			Button cancel = new Button { Text = Localizer.GetString("UI_Cancel"), DialogResult = DialogResult.Cancel, Bounds = new Rectangle(268, 152, 80, 26) };
 			ok.Click += new EventHandler(OnOk);
 			Controls.Add(ok);
 			Controls.Add(cancel);

@@ -44,7 +44,7 @@ namespace ns26
 
 		protected internal override void InitializePanel()
 		{
-			ShowMessage(Localizer.GetString("UI_RegisterOnlineTitle"), null);
+			ShowMessage("UI_RegisterOnlineTitle", null);
 			this.back = CreateDefaultButton("#UI_Back");
 			this.back.Click += new EventHandler(OnBackClicked);
 			this.retry = CreateButton("#UI_Retry", -1);

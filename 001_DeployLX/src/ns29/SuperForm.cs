@@ -592,8 +592,9 @@ namespace ns29
 
 		protected override void SetVisibleCore(bool value)
 		{
-			// With effects, hiding sets control state through reflection and skips the base call.
-			// If that throws, the error is shown and base hiding runs instead.
+			// With effects, hiding sets control state through reflection and skips the base call,
+			// save in a remote session or on Mono, where the base call hides the form. If that
+			// throws, the error is shown and base hiding runs instead.
 			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.smethod_4()))
 			{
 				if (!value)

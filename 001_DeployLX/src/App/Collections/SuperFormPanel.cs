@@ -461,8 +461,8 @@ namespace App.Collections
 
 		protected virtual void ForceOnlineSync()
 		{
-			// Caching is turned off and the license file is reloaded before revalidation, so the
-			// next check goes to the server.
+			// Caching is turned off and the license file is reloaded before revalidation, so every
+			// limit checks afresh; no limit here validates online.
 			if (License != null && License.GetLicense().CanForceOnline())
 			{
 				LicenseContext session = HostForm.LicenseSession;

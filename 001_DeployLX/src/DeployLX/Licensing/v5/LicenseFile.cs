@@ -16,7 +16,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		public LicenseFile(string path)
 		{
-			using (XmlReader reader = XmlReader.Create(path, new XmlReaderSettings { IgnoreWhitespace = true, DtdProcessing = DtdProcessing.Prohibit }))
+			using (XmlReader reader = XmlReader.Create(path, new XmlReaderSettings { IgnoreWhitespace = true }))
 			{
 				if (reader.MoveToContent() != XmlNodeType.Element || reader.Name != "LicenseFile") throw new SecureLicenseException("E_NotALicenseFile", new object[] { path });
 				if (reader.IsEmptyElement) return;

@@ -149,7 +149,8 @@ namespace DeployLX.Licensing.v5
 		public object GetLicenseAgreement() { return this.agreement; }
 
 		/// <summary>
-		/// Requests to a licence server that have not been answered yet.
+		/// Requests to a licence server that have not been answered yet: nothing adds one, so it
+		/// stays empty.
 		/// </summary>
 		public ICollection PendingRequests { get { return this.pendingRequests; } }
 

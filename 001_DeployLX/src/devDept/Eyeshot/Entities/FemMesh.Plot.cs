@@ -21,7 +21,8 @@ namespace devDept.Eyeshot.Entities
         public bool PostProcessingApplied { get; private set; }
 
         /// <summary>
-        /// Computes the plot of the mesh with the legend's colours and asks the viewport to redraw.
+        /// Asks the viewport to redraw; the legend is not read. The overload with postProcessingOnly
+        /// marks the mesh post-processed, then calls this one.
         /// </summary>
         public void ComputePlot(ViewportLayout viewportLayout, Legend theLegend)
         {
