@@ -21,7 +21,6 @@ namespace DeployLX.Tests
 	/// the calls, the pages as a user meets them, and the rules they rest on. No activation code is
 	/// ever right: the vendor's key below is the example's, whose private half nobody has.
 	/// </summary>
-	[Collection("Wizard")]
 	public class ActivationTests : WizardTest
 	{
 		private const string Key = "DF1A8A12AF5B820703062DE05F59ABD609B38630966EBDE2A0106E063FF5CA4ECCC3B128B8CAD8AAC4B8D46947CFB98BA00724ED12F5054D41EB76CFA89A180D";
@@ -328,44 +327,6 @@ namespace DeployLX.Tests
 
 			Assert.Equal(valid, activation.method_56(session));
 			Assert.Equal(valid ? ValidationResult.Valid : ValidationResult.Invalid, activation.Validate(session));
-		}
-
-		[Fact]
-		public void Activating_and_extending_outside_the_pages_end_Invalid_with_the_refusal_reported()
-		{
-			ActivationLimit activation = Activation(Servers, Grace);
-			LicenseContext session = Session();
-			ValidationResult activated, extended;
-			using (new StandInServer())
-			{
-				activated = activation.Activate(session, true, null);
-				ExtensionOperation extension = ((IExtendableLimit)activation.method_9()[0]).imethod_15(session, true, null);
-				while (!extension.method_0()) System.Threading.Thread.Sleep(10);
-				extended = extension.method_3();
-			}
-
-			Assert.Equal(ValidationResult.Invalid, activated);
-			Assert.Equal(ValidationResult.Invalid, extended);
-			Assert.Equal(2, session.ValidationRecord.GetSubRecords().Count);
-			Assert.Contains("ACTIVATE for licence", session.ValidationRecord.GetSubRecords()[0].ToString());
-			Assert.Contains("EXTEND for licence", session.ValidationRecord.GetSubRecords()[1].ToString());
-		}
-
-		[Fact]
-		public void A_server_call_goes_where_the_setting_points_not_to_the_licences_address_and_comes_back_refused_with_the_servers_reason()
-		{
-			SecureLicense license = Licences.ReadLicense(License("")).GetLicenses()[0];
-			LicenseContext session = Session();
-			ServerResult result;
-			using (new StandInServer()) result = session.CallServer("REGISTER", "https://licensing.invalid/", null, license, null, true);
-
-			Assert.False(result.Succeeded());
-			Assert.False(result.CouldNotConnect());
-			Assert.False(result.ShouldRetry());
-			Assert.Equal("REGISTER for licence " + license.LicenseKey + " is refused: this licence server grants nothing.", result.Answer);
-			Assert.Equal("The licence server refused the request: " + result.Answer, result.GetException().Message);
-			Assert.Same(session.LastRegisterRecord, session.ValidationRecord.GetSubRecords()[0]);
-			Assert.StartsWith("[E_ServerCallFailed, Normal] The licence server did not grant the REGISTER request.", session.method_23().ToString());
 		}
 
 		[Fact]

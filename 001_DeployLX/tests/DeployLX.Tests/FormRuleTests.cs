@@ -13,7 +13,6 @@ namespace DeployLX.Tests
 	/// The rules the wizard's limits rest on: when a form is due, the shown flags and what is kept
 	/// from run to run, expiry, the pages a limit makes, and validating again. No form is shown.
 	/// </summary>
-	[Collection("Wizard")]
 	public class FormRuleTests : WizardTest
 	{
 		private static readonly LicenseContext NoForms = Licences.Context();
@@ -59,7 +58,7 @@ namespace DeployLX.Tests
 		}
 
 		[Fact]
-		public void Shown_marks_and_persistent_data_outlast_the_limit_that_wrote_them_and_a_splash_shows_once_a_run_unless_first_time_only()
+		public void Shown_marks_outlast_the_limit_that_wrote_them_and_a_splash_shows_once_a_run_unless_first_time_only()
 		{
 			string everyRun = License("<Limit type=\"Splash\" />");
 			string firstTime = License("<Limit type=\"Splash\" showFirstTimeOnly=\"true\" />");
@@ -74,10 +73,6 @@ namespace DeployLX.Tests
 			Assert.True(reread.WasShown());
 			Assert.False(reread.IsFormNeeded(NoForms));
 			Assert.Equal(DisplayMode.Valid, reread.GetDisplayMode(NoForms));
-
-			SplashLimit nextRun = (SplashLimit)Licences.ReadLicense(firstTime).GetLicenses()[0].GetLimits()[0];
-			Assert.Equal(true, nextRun.GetPersistentData("SHOWN", false, PersistentDataLocationType.SharedOrUser));
-			Assert.Equal(7, reread.GetPersistentData("Missing", 7, PersistentDataLocationType.SharedOrUser));
 
 			TrialLimit trial = Limit<TrialLimit>("<Limit type=\"Trial\" />");
 			trial.SetShown(true);

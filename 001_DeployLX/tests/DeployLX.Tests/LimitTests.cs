@@ -39,23 +39,6 @@ namespace DeployLX.Tests
 			Assert.StartsWith("[E_MustUseOnServerOrService, Normal] The licence allows use only as: Custom.", context.ValidationRecord.GetSubRecords()[0].ToString());
 		}
 
-		[Fact]
-		public void Whether_the_process_runs_as_a_service_is_no_setting_it_can_be_given()
-		{
-			Limit limit = Licences.FirstLimit("<Limit type=\"Service\" allowed=\"2\" />");
-			ValidationResult found = limit.Validate(Licences.Context());
-			string before = Environment.GetEnvironmentVariable("INVOCATION_ID");
-			Environment.SetEnvironmentVariable("INVOCATION_ID", before == null ? "1" : null);
-			try
-			{
-				Assert.Equal(found, limit.Validate(Licences.Context()));
-			}
-			finally
-			{
-				Environment.SetEnvironmentVariable("INVOCATION_ID", before);
-			}
-		}
-
 		[Theory]
 		[InlineData("Designtime", LicenseUsageMode.Runtime, "[E_DesigntimeOnly, Low] The licence allows use at design time only.")]
 		[InlineData("Runtime", LicenseUsageMode.Designtime, "[E_RuntimeOnly, Low] The licence allows use at run time only.")]

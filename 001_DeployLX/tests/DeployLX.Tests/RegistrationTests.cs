@@ -21,7 +21,6 @@ namespace DeployLX.Tests
 	/// The jobs of registration, each through the registration limit opening its page in the
 	/// wizard, with a test user clicking as a person would.
 	/// </summary>
-	[Collection("Wizard")]
 	public class RegistrationTests : WizardTest
 	{
 		[Fact]

@@ -18,8 +18,7 @@ namespace DeployLX.Tests
 {
 	/// <summary>
 	/// The wizard tests run one at a time: they share the screen and the persistent store, which
-	/// each points at a folder of its own, deleted after. Each test class joins the "Wizard"
-	/// collection.
+	/// each points at a folder of its own, deleted after.
 	/// </summary>
 	public abstract class WizardTest : IDisposable
 	{

@@ -19,7 +19,6 @@ namespace DeployLX.Tests
 	/// The jobs of the licence wizard, each through the limit that opens it, with a test user
 	/// clicking as a person would.
 	/// </summary>
-	[Collection("Wizard")]
 	public class WizardTests : WizardTest
 	{
 		[Fact]
