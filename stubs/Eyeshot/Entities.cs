@@ -1,6 +1,6 @@
 // Stand-in for the devDept Eyeshot CAD library, which cannot be had here: the entities of
-// devDept.Eyeshot.Entities. Each keeps the geometry it was built from in public properties and
-// applies Translate, Rotate and TransformBy to it; nothing is tessellated or drawn.
+// devDept.Eyeshot.Entities. Each keeps in public properties the geometry that RallaVik or its tests
+// read back and applies Translate, Rotate and TransformBy to it; nothing is tessellated or drawn.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -66,28 +66,12 @@ namespace devDept.Eyeshot.Entities
         internal override void Map(Transformation t) { StartPoint = t.Apply(StartPoint); EndPoint = t.Apply(EndPoint); }
     }
 
+    /// <summary>Nobody reads an arc's geometry back, so the stand-in keeps none.</summary>
     public class Arc : Entity, ICurve
     {
-        public Arc(Point3D center, Point3D start, Point3D end)
-        {
-            Center = center.Copy(); StartPoint = start.Copy(); EndPoint = end.Copy();
-            Radius = new Vector3D(center, start).Length;
-        }
+        public Arc(Point3D center, Point3D start, Point3D end) { }
 
-        /// <summary>An arc in the XY plane through center; angles in radians from the X axis.</summary>
-        public Arc(Point3D center, double radius, double startAngle, double endAngle)
-            : this(center, new Point3D(center.X + radius * Math.Cos(startAngle), center.Y + radius * Math.Sin(startAngle), center.Z),
-                   new Point3D(center.X + radius * Math.Cos(endAngle), center.Y + radius * Math.Sin(endAngle), center.Z)) { }
-
-        public Point3D Center { get; private set; }
-        public Point3D StartPoint { get; private set; }
-        public Point3D EndPoint { get; private set; }
-        public double Radius { get; private set; }
-
-        internal override void Map(Transformation t)
-        {
-            Center = t.Apply(Center); StartPoint = t.Apply(StartPoint); EndPoint = t.Apply(EndPoint);
-        }
+        public Arc(Point3D center, double radius, double startAngle, double endAngle) { }
     }
 
     public class Circle : Entity, ICurve
@@ -98,15 +82,13 @@ namespace devDept.Eyeshot.Entities
         public Circle(Plane plane, Point3D center, double radius)
         {
             Plane = new Plane(center.Copy(), plane.AxisX.Copy(), plane.AxisY.Copy(), plane.AxisZ.Copy());
-            Center = center.Copy();
             Radius = radius;
         }
 
         public Plane Plane { get; private set; }
-        public Point3D Center { get; private set; }
         public double Radius { get; private set; }
 
-        internal override void Map(Transformation t) { Plane = t.Apply(Plane); Center = t.Apply(Center); }
+        internal override void Map(Transformation t) => Plane = t.Apply(Plane);
     }
 
     public class CompositeCurve : Entity, ICurve
@@ -139,18 +121,18 @@ namespace devDept.Eyeshot.Entities
         internal override void Map(Transformation t) => Contour = Transformed(Contour, t);
 
         public Surface[] RevolveAsSurface(double startAngle, double endAngle, Vector3D axis, Point3D center) =>
-            new[] { Revolved(new Surface(this), startAngle, endAngle, axis, center) };
+            new[] { Revolved(new Surface(this), axis) };
 
         /// <summary>Revolves this region; contour is the outline it was made from and adds nothing to it.</summary>
         public Solid RevolveAsSolid(ICurve contour, double tolerance, double startAngle, double endAngle,
                                     Vector3D axis, Point3D center, int slices) =>
-            Revolved(new Solid(this), startAngle, endAngle, axis, center);
+            Revolved(new Solid(this), axis);
 
-        public Solid ExtrudeAsSolid(Vector3D direction, double tolerance) => new Solid(this) { Direction = direction.Copy() };
+        public Solid ExtrudeAsSolid(Vector3D direction, double tolerance) => new Solid(this);
 
-        private static T Revolved<T>(T e, double startAngle, double endAngle, Vector3D axis, Point3D center) where T : SweptEntity
+        private static T Revolved<T>(T e, Vector3D axis) where T : SweptEntity
         {
-            e.Axis = axis.Copy(); e.Center = center.Copy(); e.StartAngle = startAngle; e.EndAngle = endAngle;
+            e.Axis = axis.Copy();
             return e;
         }
     }
@@ -176,8 +158,7 @@ namespace devDept.Eyeshot.Entities
 
     /// <summary>
     /// The stand-in's common base of Surface and Solid: a copy of the region they were made from
-    /// and how it was moved (revolved about Axis through Center, extruded along Direction, or swept
-    /// along Rail).
+    /// and the Axis it was revolved about or the Rail it was swept along.
     /// </summary>
     public abstract class SweptEntity : Entity
     {
@@ -185,17 +166,13 @@ namespace devDept.Eyeshot.Entities
 
         public Region Section { get; private set; }
         public ICurve Rail { get; internal set; }
-        public Vector3D Direction { get; internal set; }
         public Vector3D Axis { get; internal set; }
-        public Point3D Center { get; internal set; }
-        public double StartAngle { get; internal set; }
-        public double EndAngle { get; internal set; }
 
         internal override void Map(Transformation t)
         {
             Section = (Region)Section.Transformed(t);
             if (Rail != null) Rail = Transformed(Rail, t);
-            Direction = t.Apply(Direction); Axis = t.Apply(Axis); Center = t.Apply(Center);
+            Axis = t.Apply(Axis);
         }
     }
 
@@ -208,20 +185,11 @@ namespace devDept.Eyeshot.Entities
     {
         internal Solid(Region section) : base(section) { }
 
-        /// <summary>The solids cut away by ExtrudeRemove.</summary>
-        public List<Solid> Removed { get; private set; } = new List<Solid>();
-
         public static Solid Sweep(ICurve rail, Region section, double tolerance, sweepMethodType method) =>
             new Solid(section) { Rail = Transformed(rail, new Transformation()) };
 
-        public void ExtrudeRemove(Region region, Vector3D direction, double tolerance, bool flag) =>
-            Removed.Add(region.ExtrudeAsSolid(direction, tolerance));
-
-        internal override void Map(Transformation t)
-        {
-            base.Map(t);
-            Removed = Removed.ConvertAll(s => (Solid)s.Transformed(t));
-        }
+        /// <summary>Nobody reads the cut back, so the stand-in keeps none.</summary>
+        public void ExtrudeRemove(Region region, Vector3D direction, double tolerance, bool flag) { }
     }
 
     public class Text : Entity

@@ -151,12 +151,10 @@ namespace devDept.Graphics
     }
 }
 
-/// <summary>A request queued for the layout's background work, with its options.</summary>
+/// <summary>A request queued for the layout's background work; the stand-in keeps nothing of it.</summary>
 public abstract class RequestBase
 {
-    protected RequestBase(ServiceOptions options, bool queued) { Options = options; Queued = queued; }
-    public ServiceOptions Options { get; }
-    public bool Queued { get; }
+    protected RequestBase(ServiceOptions options, bool queued) { }
 }
 
 public class ServiceOptions { }
