@@ -37,6 +37,11 @@ namespace LicenseServer
 		public string Url { get; }
 
 		/// <summary>
+		/// The form fields of the latest request, as they came.
+		/// </summary>
+		public string LastRequest { get; private set; }
+
+		/// <summary>
 		/// Answers each request, whatever it asks, with 403: the first line of the body says
 		/// "Refused", the second why, naming the action (the path) and the licence of the request.
 		/// </summary>
@@ -55,6 +60,7 @@ namespace LicenseServer
 				}
 				string form;
 				using (StreamReader reader = new StreamReader(call.Request.InputStream, Encoding.UTF8)) form = reader.ReadToEnd();
+				LastRequest = form;
 				string license = "(none)";
 				foreach (string pair in form.Split('&'))
 				{

@@ -272,6 +272,7 @@ namespace LicenseAttributes
 		/// Tries the licences of the file in order until one is valid, which GetValidLicense then
 		/// returns. Each refusal stays in the validation record; a missing or empty file is reported.
 		/// A licence asking for Retry starts it again, on the file LoadLicenseFile set meanwhile.
+		/// A licence for another type (CanLicenseType) is skipped.
 		/// </summary>
 		public ValidationResult ValidateLicenseFile(LicenseFile file)
 		{
@@ -282,6 +283,7 @@ namespace LicenseAttributes
 				ValidationResult result = ValidationResult.Invalid;
 				foreach (SecureLicense license in this.licenseFile.GetLicenses())
 				{
+					if (!license.CanLicenseType(this.productType.FullName)) continue;
 					Info("Validating licence {0}", license.LicenseKey);
 					result = license.Validate(this);
 					if (result == ValidationResult.Valid)

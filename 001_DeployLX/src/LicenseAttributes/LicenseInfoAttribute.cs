@@ -13,7 +13,7 @@ namespace LicenseAttributes
 	/// Vendor contact details and error-report settings, read per assembly and cached.
 	/// </summary>
 	[AttributeUsage(AttributeTargets.Class | AttributeTargets.Assembly, AllowMultiple=false, Inherited=true)]
-	internal sealed class LicenseInfoAttribute : Attribute 
+	public sealed class LicenseInfoAttribute : Attribute 
 	{
 		internal LicenseInfo info = new LicenseInfo();
 
@@ -196,7 +196,7 @@ namespace LicenseAttributes
 		/// <summary>
 		/// Any failure yields a fresh default LicenseInfo instead of an exception.
 		/// </summary>
-		public static LicenseInfo GetInfoForType(Type type) 
+		internal static LicenseInfo GetInfoForType(Type type) 
 		{
 			try 
 			{

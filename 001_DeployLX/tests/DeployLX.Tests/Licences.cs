@@ -31,6 +31,27 @@ namespace DeployLX.Tests
 			return path;
 		}
 
+		/// <summary>
+		/// The host call, without forms, on a licence file of xml: the id of the licence it gives, or
+		/// the message of its NoLicenseException.
+		/// </summary>
+		public static string HostCall(string xml)
+		{
+			string path = Save(xml);
+			try
+			{
+				using (License license = SecureLicenseManager.Validate(typeof(LicensedWidget), null, path, false)) return license.LicenseKey;
+			}
+			catch (NoLicenseException refusal)
+			{
+				return refusal.Message;
+			}
+			finally
+			{
+				File.Delete(path);
+			}
+		}
+
 		public static LicenseFile Read(string xml)
 		{
 			string path = Save(xml);

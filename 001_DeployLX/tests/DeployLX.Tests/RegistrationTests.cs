@@ -1,7 +1,9 @@
 using System;
+using System.ComponentModel;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
@@ -10,6 +12,7 @@ using ns0;
 using ns23;
 using ns24;
 using ns26;
+using ns28;
 using ns29;
 using ns30;
 using ns9;
@@ -112,6 +115,47 @@ namespace DeployLX.Tests
 		}
 
 		[Fact]
+		public void Try_is_kept_so_the_next_starts_show_the_registration_page_again_only_once_the_reminder_is_due()
+		{
+			string path = Licences.Save("<LicenseFile>" + License("<Limit type=\"Registration\" reminderPeriod=\"7\" />") + "</LicenseFile>");
+			try
+			{
+				Assert.True(Start(path));
+				Assert.False(Start(path));
+				string saved = Directory.GetFiles(AppPaths.GetLicenseFolder())[0];
+				File.WriteAllText(saved, Regex.Replace(File.ReadAllText(saved), "nextReminder=\"[^\"]*\"", "nextReminder=\"" + Toolbox.FormatDate(DateTime.Now.AddDays(-1)) + "\""));
+				Assert.True(Start(path));
+			}
+			finally
+			{
+				File.Delete(path);
+			}
+		}
+
+		/// <summary>
+		/// A start of the host: the host call validates the licence file, and Try answers the
+		/// registration page when it shows; true when it did. The run's shown flags end with it.
+		/// </summary>
+		private static bool Start(string path)
+		{
+			bool shown = false;
+			using (System.Windows.Forms.Timer watch = new System.Windows.Forms.Timer { Interval = 50 })
+			{
+				watch.Tick += (sender, e) =>
+				{
+					SuperForm form = Application.OpenForms.Count > 0 ? Application.OpenForms[0] as SuperForm : null;
+					if (form == null || !form.Visible) return;
+					watch.Stop();
+					shown = true;
+					Click(form, "UI_RegisterLater");
+				};
+				watch.Start();
+				using (License license = SecureLicenseManager.Validate(typeof(LicensedWidget), null, path, true)) ((Form1)((SecureLicense)license).GetLimits()[0]).SetShown(false);
+			}
+			return shown;
+		}
+
+		[Fact]
 		public void Dont_register_marks_the_limit_registered_without_values()
 		{
 			Form1 registration = Limit<Form1>("<Limit type=\"Registration\" />");
@@ -181,9 +225,13 @@ namespace DeployLX.Tests
 			Form1 registration = Limit<Form1>("<Limit type=\"Registration\"><Server address=\"https://register.tessel.example/\" /></Limit>");
 			LicenseContext session = Session();
 			string refusal = null, notice = null;
-			using (new StandInServer())
+			using (StandInServer server = new StandInServer())
 			using (User user = new User(session,
-				form => Click(form, "UI_Register"),
+				form =>
+				{
+					Find<TextBox>(form.CurrentPage, box => box.Name == "name").Text = "Ada Lovelace";
+					return Click(form, "UI_Register");
+				},
 				form =>
 				{
 					RegisterOnlinePanel page = form.CurrentPage as RegisterOnlinePanel;
@@ -197,6 +245,7 @@ namespace DeployLX.Tests
 			{
 				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
 				user.Check();
+				Assert.Contains("&name=Ada%20Lovelace", server.Received);
 			}
 			Assert.StartsWith("The registration did not go through.", refusal);
 			Assert.Contains("[E_ServerCallFailed, Normal] The licence server did not grant the REGISTER request.", refusal);

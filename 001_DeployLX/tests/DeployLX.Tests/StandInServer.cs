@@ -21,6 +21,8 @@ namespace DeployLX.Tests
 
 		public string Url { get { return this.server.Url; } }
 
+		public string Received { get { return this.server.LastRequest; } }
+
 		public void Dispose()
 		{
 			Environment.SetEnvironmentVariable(Setting, this.before);

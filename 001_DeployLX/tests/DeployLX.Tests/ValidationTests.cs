@@ -40,6 +40,31 @@ namespace DeployLX.Tests
 		}
 
 		[Fact]
+		public void An_unreadable_licence_file_is_refused_as_no_licence_found_with_its_reason()
+		{
+			string refusal = Licences.HostCall("<LicenseFile><License id=\"L-8\"><Limit type=\"Version\" /></License></LicenseFile>");
+
+			Assert.Contains(" is not a licence file.", refusal);
+			Assert.Contains("A limit of licence L-8 could not be read.", refusal);
+			Assert.Contains("[E_NoLicensesFound, Normal] No licence was found.", refusal);
+		}
+
+		[Fact]
+		public void A_licence_for_another_type_is_passed_over_for_the_one_for_this_type()
+		{
+			Assert.Equal("L-this", Licences.HostCall("<LicenseFile><License id=\"L-other\" componentId=\"Tessel.Gadget\" /><License id=\"L-this\" componentId=\"" + typeof(LicensedWidget).FullName + "\" /></LicenseFile>"));
+		}
+
+		[Fact]
+		public void A_refusal_names_a_limit_by_its_name_and_a_licence_by_its_id()
+		{
+			string refusal = Licences.HostCall("<LicenseFile><License id=\"S-1\" serialNumberSeed=\"4711\" /><License id=\"R-1\"><Limit type=\"Registration\" isMandatory=\"true\" /></License></LicenseFile>");
+
+			Assert.Contains("[E_NoSerialNumber, Normal] The licence needs a serial number. (S-1)", refusal);
+			Assert.Contains("[E_NotRegistered, Normal] The product has not been registered. (Registration)", refusal);
+		}
+
+		[Fact]
 		public void Licences_are_tried_in_order_and_each_stops_at_its_first_refusing_limit()
 		{
 			LicenseFile file = Licences.ReadLicense(

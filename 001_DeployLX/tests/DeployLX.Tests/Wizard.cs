@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Reflection;
+using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
@@ -18,23 +19,14 @@ namespace DeployLX.Tests
 {
 	/// <summary>
 	/// The wizard tests run one at a time: they share the screen and the persistent store, which
-	/// each points at a folder of its own, deleted after. Each test class joins the "Wizard"
+	/// each clears after (AppData). Each test class joins the "Wizard"
 	/// collection.
 	/// </summary>
 	public abstract class WizardTest : IDisposable
 	{
-		private readonly string before = PersistentStore.Folder;
-		private readonly string store = Path.Combine(Path.GetTempPath(), "dlx-store-" + Guid.NewGuid().ToString("N"));
-
-		protected WizardTest()
-		{
-			PersistentStore.Folder = this.store;
-		}
-
 		public void Dispose()
 		{
-			PersistentStore.Folder = this.before;
-			if (Directory.Exists(this.store)) Directory.Delete(this.store, true);
+			AppData.Clear();
 		}
 
 		/// <summary>
@@ -116,6 +108,28 @@ namespace DeployLX.Tests
 	}
 
 	/// <summary>
+	/// Gives the test process an application-data folder of its own (XDG_CONFIG_HOME, which Mono
+	/// reads for it), set as the assembly loads, before the library's store is first used, and
+	/// deleted when the tests' application domain unloads.
+	/// </summary>
+	internal static class AppData
+	{
+		internal static readonly string Folder = Path.Combine(Path.GetTempPath(), "dlx-appdata-" + Guid.NewGuid().ToString("N"));
+
+		[ModuleInitializer]
+		internal static void Own()
+		{
+			Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder);
+			AppDomain.CurrentDomain.DomainUnload += (sender, e) => Clear();
+		}
+
+		internal static void Clear()
+		{
+			if (Directory.Exists(Folder)) Directory.Delete(Folder, true);
+		}
+	}
+
+	/// <summary>
 	/// Plays the user in the wizard the session opens: a timer of the thread that shows it runs the
 	/// steps in turn while the wizard is up, each until it returns true. A step that throws, or a
 	/// wizard still open after 20 s, closes it; Check then fails the test.
@@ -163,5 +177,16 @@ namespace DeployLX.Tests
 		{
 			this.timer.Dispose();
 		}
+	}
+}
+
+namespace System.Runtime.CompilerServices
+{
+	/// <summary>
+	/// Marks a module initializer, as the compiler knows it; .NET Framework 4.8 does not have it.
+	/// </summary>
+	[AttributeUsage(AttributeTargets.Method)]
+	internal sealed class ModuleInitializerAttribute : Attribute
+	{
 	}
 }

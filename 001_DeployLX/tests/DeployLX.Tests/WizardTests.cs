@@ -10,6 +10,7 @@ using LimitEvents;
 using ns0;
 using ns1;
 using ns10;
+using ns28;
 using ns3;
 using Xunit;
 
@@ -151,6 +152,34 @@ namespace DeployLX.Tests
 			}
 			Assert.NotNull(seen);
 			Assert.Equal("30 of 30 days left", daysLeft);
+		}
+
+		[Fact]
+		public void The_trial_page_opens_with_the_first_use_a_little_ahead_of_the_clock_and_no_more_days_left_than_the_trial_has()
+		{
+			TrialLimit trial = Limit<TrialLimit>("<Limit type=\"Trial\"><Limit type=\"Period\" days=\"30\" /></Limit>");
+			trial.method_9()[0].SetPersistentData("FirstUse", DateTime.Now.AddHours(2).Ticks, PersistentDataLocationType.SharedOrUser);
+			LicenseContext session = Session();
+			string daysLeft = null;
+			using (User user = new User(session, form =>
+			{
+				daysLeft = Find<Label>(form.CurrentPage, label => label.Text.EndsWith("days left")).Text;
+				Button(form, "#UI_ContinueTrial").PerformClick();
+				return true;
+			}))
+			{
+				Assert.Equal(ActivationChoice.const_1, trial.ShowForm(session, "DEFAULT"));
+				user.Check();
+			}
+			Assert.Equal("30 of 30 days left", daysLeft);
+		}
+
+		[Fact]
+		public void A_licence_imported_into_the_licence_folder_is_used_at_the_next_start()
+		{
+			File.WriteAllText(Path.Combine(AppPaths.GetLicenseFolder(), "bought.lic"), "<LicenseFile><License id=\"BOUGHT\" /></LicenseFile>");
+
+			Assert.Equal("BOUGHT", Licences.HostCall("<LicenseFile>" + License("<Limit type=\"Trial\"><Limit type=\"Period\" days=\"30\" /></Limit>") + "</LicenseFile>"));
 		}
 
 		[Fact]

@@ -1,4 +1,5 @@
 using System.IO;
+using System.Linq;
 using System.Xml;
 using ns5;
 
@@ -42,6 +43,21 @@ namespace DeployLX.Licensing.v5
 		}
 
 		public SecureLicenseCollection method_15() { return GetLicenses(); }
+
+		/// <summary>
+		/// Takes in the licences of other: each stands in for the licence here of the same id, or
+		/// goes ahead of those here.
+		/// </summary>
+		internal void Join(LicenseFile other)
+		{
+			foreach (SecureLicense license in other.licenses)
+			{
+				license.file = this;
+				int at = this.licenses.IndexOf(this.licenses.FirstOrDefault(mine => mine.LicenseKey == license.LicenseKey));
+				if (at < 0) this.licenses.Insert(0, license);
+				else this.licenses[at] = license;
+			}
+		}
 
 		/// <summary>
 		/// Writes the file to path in format, indented or not, with or without the XML declaration;

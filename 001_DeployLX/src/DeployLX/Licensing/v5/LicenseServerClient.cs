@@ -11,8 +11,8 @@ namespace DeployLX.Licensing.v5
 	/// Calls the licence server. Where it is comes from the setting DEPLOYLX_LICENSE_SERVER (an
 	/// environment variable, e.g. http://127.0.0.1:8731/), which replaces the address a licence
 	/// names: that one only goes along in the request. The action is posted to the server's path
-	/// of that name, as form fields with the licence, the limit and the values; the server answers
-	/// with a status line, then its text.
+	/// of that name, as form fields with the licence, the limit and the values (the licence's own
+	/// when none are given); the server answers with a status line, then its text.
 	/// </summary>
 	internal static class LicenseServerClient
 	{
@@ -28,6 +28,7 @@ namespace DeployLX.Licensing.v5
 			if (license != null) AddField(form, "licenseId", license.LicenseKey);
 			if (license != null) AddField(form, "productId", license.GetProductId());
 			if (limit != null) AddField(form, "limit", limit.LimitName);
+			if (values == null && license != null) values = license.GetValues();
 			if (values != null)
 			{
 				foreach (DictionaryEntry entry in values) AddField(form, entry.Key.ToString(), Convert.ToString(entry.Value));

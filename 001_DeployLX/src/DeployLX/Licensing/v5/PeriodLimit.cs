@@ -82,11 +82,12 @@ namespace DeployLX.Licensing.v5
 		}
 
 		/// <summary>
-		/// The days left, a part of a day counting as one.
+		/// The days left, a part of a day counting as one; never more than the period, though the
+		/// first use be ahead of the clock.
 		/// </summary>
 		private int DaysLeft(LicenseContext context)
 		{
-			return (int)Math.Ceiling((new DateTime(FirstUse(context)).AddDays(this.days) - context.GetCurrentDate()).TotalDays);
+			return Math.Min(this.days, (int)Math.Ceiling((new DateTime(FirstUse(context)).AddDays(this.days) - context.GetCurrentDate()).TotalDays));
 		}
 
 		/// <summary>

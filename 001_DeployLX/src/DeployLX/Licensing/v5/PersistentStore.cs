@@ -11,9 +11,9 @@ namespace DeployLX.Licensing.v5
 	internal static class PersistentStore
 	{
 		/// <summary>
-		/// The folder of the files; tests point it at a folder of their own.
+		/// The folder of the files, in the user's application-data folder.
 		/// </summary>
-		internal static string Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "DeployLX");
+		internal static readonly string Folder = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "DeployLX");
 
 		public static string Read(string key, string name)
 		{

@@ -1,9 +1,11 @@
 using System;
 using System.Collections;
 using System.ComponentModel;
+using System.IO;
 using System.Text;
 using System.Xml;
 using ns0;
+using ns28;
 using ns5;
 
 namespace DeployLX.Licensing.v5
@@ -187,7 +189,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// Reads the licence from the License element the reader is on and moves past it; elements
 		/// other than Limit, LicenseAgreement, Values and MetaValues are skipped, and a limit that
-		/// cannot be read fails the licence.
+		/// cannot be read fails the licence. A change a limit reports is saved (Save).
 		/// </summary>
 		internal void ReadXml(XmlReader reader)
 		{
@@ -215,6 +217,20 @@ namespace DeployLX.Licensing.v5
 				else if (!this.limits.ReadLimit(reader)) throw new SecureLicenseException("E_InvalidLimit", new object[] { this.id });
 			}
 			reader.Read();
+			foreach (Limit limit in this.limits.method_12(typeof(Limit), true)) limit.PropertyChanged += (sender, e) => Save();
+		}
+
+		/// <summary>
+		/// Writes the licence with the state gathered in use (Normal format) into the library's
+		/// licence folder, where the next validation reads it in place of the one shipped.
+		/// </summary>
+		private void Save()
+		{
+			using (XmlWriter writer = XmlWriter.Create(Path.Combine(AppPaths.GetLicenseFolder(), this.id + ".lic")))
+			{
+				writer.WriteStartElement("LicenseFile");
+				WriteXml(writer, LicenseFormat.Normal);
+			}
 		}
 
 		/// <summary>

@@ -5,8 +5,8 @@ namespace DeployLX.Licensing.v5
 {
 	/// <summary>
 	/// One entry of a validation report: an error id resolved to its message (held as a
-	/// SecureLicenseException, with its cause), the limit or object it came from, and the records
-	/// under it.
+	/// SecureLicenseException, with its cause), the limit (by its LimitName), licence (by its id) or
+	/// object it came from, and the records under it.
 	/// </summary>
 	[Serializable]
 	internal sealed class ValidationRecord
@@ -23,7 +23,8 @@ namespace DeployLX.Licensing.v5
 		{
 			this.error = new SecureLicenseException(errorId, exception, severity, args);
 			Limit limit = source as Limit;
-			this.source = limit != null ? limit.DisplayName : (source == null ? null : source.ToString());
+			SecureLicense license = source as SecureLicense;
+			this.source = limit != null ? limit.LimitName : license != null ? license.LicenseKey : (source == null ? null : source.ToString());
 		}
 
 		public ValidationRecordCollection GetSubRecords()
