@@ -9,8 +9,10 @@ namespace DeployLX.Licensing.v5
 	/// serial is written in the 32 characters of method_12, with separators such as '-' between
 	/// them; read as 5 bits a character, it makes bytes that end with a 4-byte number and a 4-byte
 	/// check. The check must be
-	/// the start of the SHA-256 hash of the seed and of the bytes before the check. Only the vendor,
-	/// who keeps the seed with the licences he sells, issues serials; this library only checks them.
+	/// the start of the SHA-256 hash of the seed and of the bytes before the check. The seed is the
+	/// licence's own, written in the licence file, which is plain XML without a signature: the rule
+	/// holds against the program's user, not against whoever edits the licence file. This library
+	/// only checks serials; it issues none.
 	/// </summary>
 	internal sealed class SerialInfo
 	{
