@@ -176,7 +176,7 @@ namespace DeployLX.Licensing.v5
 			ResourceLookup res = this.FindResources(assembly, assemblyName);
 			if (res != null) return res;
 
-			res = this.FindResources(assembly, assemblyName.Substring(0, assemblyName.LastIndexOf('.')));
+			res = assemblyName.LastIndexOf('.') < 0 ? null : this.FindResources(assembly, assemblyName.Substring(0, assemblyName.LastIndexOf('.')));
 			return res ?? resources;
 		}
 
