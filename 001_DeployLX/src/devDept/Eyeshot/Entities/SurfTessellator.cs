@@ -84,13 +84,13 @@ namespace devDept.Eyeshot.Entities
 
 			if (U)
 			{
-				surfSubPatchU.bool_6 = false;
-				surfSubPatchU.bool_7 = surfSubPatch.bool_7;
+				surfSubPatchV.bool_6 = false;
+				surfSubPatchV.bool_7 = surfSubPatch.bool_7;
 			}
 			else
 			{
-				surfSubPatchU.bool_6 = surfSubPatch.bool_6;
-				surfSubPatchU.bool_7 = false;
+				surfSubPatchV.bool_6 = surfSubPatch.bool_6;
+				surfSubPatchV.bool_7 = false;
 			}
 
 			ProcessSplit(surfSubPatch, valueAtSplit, surfSubPatchU, surfSubPatchV, U, splits, k);
@@ -123,12 +123,12 @@ namespace devDept.Eyeshot.Entities
 
 			if (U)
 			{
-				surfaceU.bool_6 = false;
-				surfaceU.bool_7 = surface.bool_7;
+				surfaceV.bool_6 = false;
+				surfaceV.bool_7 = surface.bool_7;
 			}
 			else {
-				surfaceU.bool_6 = surface.bool_6;
-				surfaceU.bool_7 = false;
+				surfaceV.bool_6 = surface.bool_6;
+				surfaceV.bool_7 = false;
 			}
 
 			ProcessSplit(surface, valueAtSplit, surfaceU, surfaceV, U, splits, a);
@@ -472,7 +472,7 @@ namespace devDept.Eyeshot.Entities
 					}
 					if (((PointNormalUv)vertices[surfaceUV.int_8]).Normal.IsZero)
 					{
-						Vector3D vector3D2 = surfaceUV.Normal(surfaceUV.DomainU.Low, surfaceUV.DomainV.Low);
+						Vector3D vector3D2 = surfaceUV.Normal(surfaceUV.DomainU.High, surfaceUV.DomainV.High);
 						((PointNormalUv)vertices[surfaceUV.int_8]).Nx = vector3D2.X;
 						((PointNormalUv)vertices[surfaceUV.int_8]).Ny = vector3D2.Y;
 						((PointNormalUv)vertices[surfaceUV.int_8]).Nz = vector3D2.Z;
@@ -1669,12 +1669,9 @@ namespace devDept.Eyeshot.Entities
 								Point2D q = new Point2D(V.Points[array2[b, c]].X, V.Points[array2[b, c]].Y);
 								Segment2D segment2D3 = new Segment2D(p, q);
 
-								foreach (Polygon2D polygon2D in wholeCurveList)
+								if (!wholeCurveList.Any(polygon2D => polygon2D.Intersect(segment2D3)))
 								{
-									if (!polygon2D.Intersect(segment2D3))
-									{
-										V.Segments.Add(new TriangleNet.Geometry.Edge(array2[a, c], array2[b, c]));
-									}
+									V.Segments.Add(new TriangleNet.Geometry.Edge(array2[a, c], array2[b, c]));
 								}
 
 							}
@@ -1692,12 +1689,9 @@ namespace devDept.Eyeshot.Entities
 								Point2D p = new Point2D(V.Points[array2[a, d]].X, V.Points[array2[a, d]].Y);
 								Segment2D segment2D4 = new Segment2D(o, p);
 
-								foreach (Polygon2D polygon2D in wholeCurveList)
+								if (!wholeCurveList.Any(polygon2D => polygon2D.Intersect(segment2D4)))
 								{
-									if (!polygon2D.Intersect(segment2D4))
-									{
-										V.Segments.Add(new TriangleNet.Geometry.Edge(array2[a, c], array2[a, d]));
-									}
+									V.Segments.Add(new TriangleNet.Geometry.Edge(array2[a, c], array2[a, d]));
 								}
 							}
 							else
