@@ -327,7 +327,7 @@ namespace ns24
 		{
 			// A first press stops the running job. A press after it has stopped goes back to the
 			// first panel.
-			if (!this._requestJob.IsStopped)
+			if (this._requestJob != null && !this._requestJob.IsStopped)
 			{
 				_requestJob.Stop();
 			}
