@@ -1082,7 +1082,7 @@ namespace ns29
 			}
 			if (InvokeRequired)
 			{
-				if (form.IsHandleCreated)
+				if (!form.IsHandleCreated)
 				{
 					return (DialogResult)Invoke(new ShowDialogInvoker(ShowChildDialog), form);
 				}
@@ -1143,6 +1143,10 @@ namespace ns29
 			using (Toolbox.smethod_39(ThreadPriority.Highest))
 			{
 				Bitmap bitmap = CaptureClient();
+				if (bitmap == null)
+				{
+					return;
+				}
 				// Blur radius 6, then a 64/255 (about 25%) tint of BaseDarkDark.
 				Bitmap bitmap2 = ns16.ImageEffects.smethod_3(bitmap, ns16.ImageEffects.smethod_4(6f));
 				using (Graphics graphics = Graphics.FromImage(bitmap2))
