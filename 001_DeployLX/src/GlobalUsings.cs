@@ -3,4 +3,4 @@ global using LicenseContext = LicenseAttributes.LicenseContext;
 // BetaLimit names the wizard page base by its other name.
 global using LicensePanel = App.Collections.Control3;
 // RegistrationPanel names the trial limit by its other name.
-global using Form2 = ns3.TrialLimit;
+global using Form2 = DeployLX.Licensing.v5.TrialLimit;

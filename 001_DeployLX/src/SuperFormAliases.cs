@@ -1,7 +1,6 @@
 using System.Drawing;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns29;
 
 /// <summary>
 /// The wizard's members under the other names its pages call them by.

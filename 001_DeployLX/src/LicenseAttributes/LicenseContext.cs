@@ -6,13 +6,8 @@ using System.Diagnostics;
 using System.IO;
 using System.Text;
 using DeployLX.Licensing.v5;
-using Details2;
 using App.Collections;
 using LicenseEvents;
-using ns0;
-using ns1;
-using ns2;
-using ns29;
 
 namespace LicenseAttributes
 {

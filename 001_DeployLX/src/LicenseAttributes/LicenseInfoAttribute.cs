@@ -2,9 +2,7 @@ using System;
 using System.Collections;
 using System.Reflection;
 
-using Details2;
-using ns29;
-using ns3;
+using DeployLX.Licensing.v5;
 using Localization;
 
 namespace LicenseAttributes 

@@ -1,7 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.Windows.Forms;
-using ns16;
+using DeployLX.Licensing.v5;
 
 namespace LimitEvents
 {

@@ -5,13 +5,6 @@ using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
 using LimitEvents;
-using ns0;
-using ns17;
-using ns18;
-using ns24;
-using ns25;
-using ns6;
-using ns9;
 using Xunit;
 
 namespace DeployLX.Tests

@@ -1,7 +1,6 @@
 using System;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns0;
 using Xunit;
 
 namespace DeployLX.Tests

@@ -2,9 +2,6 @@ using System;
 using App.Collections;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns0;
-using ns3;
-using ns30;
 using Xunit;
 
 namespace DeployLX.Tests
@@ -129,7 +126,7 @@ namespace DeployLX.Tests
 			TrialLimit trial = (TrialLimit)license.GetLimits()[0];
 			trial.GetPanelOverrides()["EXTEND"] = typeof(OwnPage);
 
-			Assert.IsType<ns10.TrialPanel>(trial.GetPanel("DEFAULT", NoForms));
+			Assert.IsType<TrialPanel>(trial.GetPanel("DEFAULT", NoForms));
 			Assert.IsType<OwnPage>(trial.GetPanel("EXTEND", NoForms));
 			Assert.Equal("Use it kindly.", Find<ThemeLabel>(trial.GetPanel("EULA", NoForms), label => true).Text);
 			Assert.Throws<ArgumentException>(() => trial.GetPanel("NOSUCHPAGE", NoForms));

@@ -6,7 +6,6 @@ using System.Text;
 using System.Xml;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns5;
 
 [assembly: LicenseInfo(Company = "Tessel Works", Product = "Widget Kit", Email = "help@tessel.example", Website = "https://tessel.example/support", Phone = "+44 20 7946 0000")]
 

@@ -2,9 +2,6 @@ using System;
 using System.ComponentModel;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns0;
-using ns2;
-using ns30;
 using Xunit;
 
 namespace DeployLX.Tests

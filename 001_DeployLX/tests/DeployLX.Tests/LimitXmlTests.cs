@@ -1,5 +1,4 @@
 using DeployLX.Licensing.v5;
-using ns5;
 using Xunit;
 
 namespace DeployLX.Tests
@@ -60,7 +59,7 @@ namespace DeployLX.Tests
 		{
 			public override string LimitName { get { return "PostponedCheck"; } }
 
-			protected internal override ns0.ValidationResult ValidateDelayed(LicenseAttributes.LicenseContext tracer)
+			protected internal override ValidationResult ValidateDelayed(LicenseAttributes.LicenseContext tracer)
 			{
 				return tracer.Report("E_PostponedCheck", this);
 			}

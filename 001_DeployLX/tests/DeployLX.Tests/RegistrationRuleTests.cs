@@ -2,9 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Linq;
 using DeployLX.Licensing.v5;
-using ns0;
-using ns24;
-using ns5;
 using Xunit;
 
 namespace DeployLX.Tests

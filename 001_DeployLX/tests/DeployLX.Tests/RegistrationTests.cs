@@ -8,14 +8,6 @@ using System.Threading;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LimitEvents;
-using ns0;
-using ns23;
-using ns24;
-using ns26;
-using ns28;
-using ns29;
-using ns30;
-using ns9;
 using Xunit;
 
 namespace DeployLX.Tests

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.IO;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns0;
 using Xunit;
 
 namespace DeployLX.Tests

@@ -7,8 +7,6 @@ using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
-using ns16;
-using ns29;
 using Xunit;
 
 // Mono's test host can crash when the other test classes run beside the wizard tests, which set

@@ -7,11 +7,6 @@ using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
 using LimitEvents;
-using ns0;
-using ns1;
-using ns10;
-using ns28;
-using ns3;
 using Xunit;
 
 namespace DeployLX.Tests
@@ -131,7 +126,7 @@ namespace DeployLX.Tests
 				{
 					watch.Tick += (sender, e) =>
 					{
-						ns29.SuperForm form = Application.OpenForms.Count > 0 ? Application.OpenForms[0] as ns29.SuperForm : null;
+						SuperForm form = Application.OpenForms.Count > 0 ? Application.OpenForms[0] as SuperForm : null;
 						if (form == null || !form.Visible || !(form.CurrentPage is TrialPanel)) return;
 						watch.Stop();
 						seen = form.LicenseSession;

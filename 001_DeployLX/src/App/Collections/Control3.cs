@@ -1,5 +1,4 @@
 using DeployLX.Licensing.v5;
-using ns2;
 
 namespace App.Collections
 {

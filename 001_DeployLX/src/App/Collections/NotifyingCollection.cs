@@ -1,7 +1,7 @@
 using System;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
-using ns13;
+using DeployLX.Licensing.v5;
 
 namespace App.Collections
 {

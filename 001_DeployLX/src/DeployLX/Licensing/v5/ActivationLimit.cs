@@ -9,14 +9,6 @@ using App.Collections;
 using LicenseAttributes;
 using LimitEvents;
 using Localization;
-using ns0;
-using ns17;
-using ns18;
-using ns24;
-using ns25;
-using ns33;
-using ns5;
-using ns6;
 
 namespace DeployLX.Licensing.v5
 {
@@ -108,7 +100,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		public bool method_56(LicenseContext context)
 		{
-			return method_9().Count > 0 && GetUsageState(context) == ns30.DisplayMode.Valid;
+			return method_9().Count > 0 && GetUsageState(context) == DisplayMode.Valid;
 		}
 
 		/// <summary>

@@ -7,8 +7,6 @@ namespace DeployLX.Licensing.v5
     using System.Xml;
     using System.Security.Principal;
     using LicenseAttributes;
-    using ns0;
-    using ns5;
 
     /// <summary>
     /// Caps how many copies run at once with a named, machine-wide semaphore; each running copy

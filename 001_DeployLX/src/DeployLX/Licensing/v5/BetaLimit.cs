@@ -5,10 +5,6 @@ namespace DeployLX.Licensing.v5
     using App.Collections;
     using LicenseAttributes;
     using Localization;
-    using ns0;
-    using ns3;
-    using ns30;
-    using ns5;
 
     /// <summary>
     /// Reports an invalid result with an expiry notice unless IsExpired returns true, in which case

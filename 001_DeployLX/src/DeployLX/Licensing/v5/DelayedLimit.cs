@@ -3,9 +3,6 @@ namespace DeployLX.Licensing.v5
     using System;
     using System.Xml;
     using LicenseAttributes;
-    using ns0;
-    using ns1;
-    using ns5;
 
     /// <summary>
     /// Limit whose checks can be postponed to a later delayed validation pass.

@@ -2,8 +2,6 @@ namespace DeployLX.Licensing.v5
 {
     using System;
     using LicenseAttributes;
-    using ns0;
-    using ns30;
 
     [Serializable]
     internal class DesigntimeLimit : DesigntimeOrRuntimeLimit

@@ -6,8 +6,6 @@ namespace DeployLX.Licensing.v5
     using System.Xml;
     using App.Collections;
     using LicenseAttributes;
-    using ns13;
-    using ns5;
 
     /// <summary>
     /// Base for limits that decide by whether the process counts as a host: designer usage, or an

@@ -1,8 +1,6 @@
 using System;
 using System.Threading;
 using LicenseAttributes;
-using ns0;
-using ns33;
 
 namespace DeployLX.Licensing.v5
 {

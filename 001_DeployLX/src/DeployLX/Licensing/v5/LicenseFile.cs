@@ -1,7 +1,6 @@
 using System.IO;
 using System.Linq;
 using System.Xml;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

@@ -9,10 +9,7 @@ using System.Security.Permissions;
 using System.Text;
 using System.Xml;
 
-using ns13;
 using App.Exceptions;
-using ns6;
-using ns3;
 using App.Collections;
 
 namespace DeployLX.Licensing.v5 

@@ -6,9 +6,6 @@ using System.Globalization;
 using System.Xml;
 using App.Collections;
 using LicenseAttributes;
-using ns0;
-using ns30;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

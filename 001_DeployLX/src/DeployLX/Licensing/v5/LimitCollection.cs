@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Xml;
 using LicenseAttributes;
-using ns0;
 
 namespace DeployLX.Licensing.v5
 {

@@ -5,7 +5,6 @@ using System.Security;
 using System.Security.Permissions;
 using System.Text;
 
-using Details2;
 using LicenseEvents;
 using Localization;
 using LicenseAttributes;

@@ -1,7 +1,5 @@
 using System;
 using LicenseAttributes;
-using ns0;
-using ns33;
 
 namespace DeployLX.Licensing.v5
 {

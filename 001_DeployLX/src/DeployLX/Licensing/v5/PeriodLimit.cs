@@ -4,10 +4,6 @@ using System.Xml;
 using App.Collections;
 using LicenseAttributes;
 using Localization;
-using ns0;
-using ns30;
-using ns33;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

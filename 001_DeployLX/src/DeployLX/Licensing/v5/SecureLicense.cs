@@ -4,9 +4,6 @@ using System.ComponentModel;
 using System.IO;
 using System.Text;
 using System.Xml;
-using ns0;
-using ns28;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

@@ -2,9 +2,6 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
-using ns0;
-using ns28;
-using ns3;
 
 namespace DeployLX.Licensing.v5
 {

@@ -116,26 +116,26 @@ namespace DeployLX.Licensing.v5
 			return false;
 		}
 
-		public override ns0.ValidationResult EvaluateLicense(LicenseContext context)
+		public override ValidationResult EvaluateLicense(LicenseContext context)
 		{
 			if (IsServiceAllowed(context, reportError: true))
 			{
 				return base.EvaluateLicense(context);
 			}
-			return ns0.ValidationResult.Invalid;
+			return ValidationResult.Invalid;
 		}
 
-		public override ns30.DisplayMode GetDisplayMode(LicenseContext context)
+		public override DisplayMode GetDisplayMode(LicenseContext context)
 		{
 			// The display mode checks silently; errors are reported only during evaluation.
 			if (!IsServiceAllowed(context, reportError: false))
 			{
-				return ns30.DisplayMode.Invalid;
+				return DisplayMode.Invalid;
 			}
 			return base.GetDisplayMode(context);
 		}
 
-		protected override bool WriteXmlContent(XmlWriter writer, ns5.LicenseFormat format)
+		protected override bool WriteXmlContent(XmlWriter writer, LicenseFormat format)
 		{
 			if (_allowed != 0)
 			{

@@ -48,7 +48,7 @@ namespace DeployLX.Licensing.v5
 			return true;
 		}
 
-		public override ns0.ValidationResult EvaluateLicense(LicenseContext context)
+		public override ValidationResult EvaluateLicense(LicenseContext context)
 		{
 			if (IsFormNeeded(context) && context.CanShowForms())
 			{
@@ -60,9 +60,9 @@ namespace DeployLX.Licensing.v5
 				{
 					if (choice == ActivationChoice.Retry)
 					{
-						return ns0.ValidationResult.Retry;
+						return ValidationResult.Retry;
 					}
-					return ns0.ValidationResult.Invalid;
+					return ValidationResult.Invalid;
 				}
 				if (_showFirstTimeOnly)
 				{
@@ -88,11 +88,11 @@ namespace DeployLX.Licensing.v5
 			return true;
 		}
 
-		public override ns30.DisplayMode GetDisplayMode(LicenseContext context)
+		public override DisplayMode GetDisplayMode(LicenseContext context)
 		{
 			if (IsFormNeeded(context))
 			{
-				return ns30.DisplayMode.ShowForm;
+				return DisplayMode.ShowForm;
 			}
 			return base.GetDisplayMode(context);
 		}
@@ -123,7 +123,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// Only values that differ from the read defaults are written.
 		/// </summary>
-		protected override bool WriteXmlContent(XmlWriter writer, ns5.LicenseFormat format)
+		protected override bool WriteXmlContent(XmlWriter writer, LicenseFormat format)
 		{
 			if (_splashResource != null)
 			{
@@ -148,7 +148,7 @@ namespace DeployLX.Licensing.v5
 		{
 			if (GetPanelOverrides()[panelName] == null && (panelName == "DEFAULT" || panelName == null))
 			{
-				return new ns13.SplashPanel(this);
+				return new SplashPanel(this);
 			}
 			return base.CreatePanel(panelName, context);
 		}

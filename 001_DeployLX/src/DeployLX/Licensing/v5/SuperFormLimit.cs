@@ -4,7 +4,6 @@ using App.Collections;
 using LicenseAttributes;
 using LimitEvents;
 using Localization;
-using ns29;
 
 namespace DeployLX.Licensing.v5
 {

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using App.Exceptions;
-using ns20;
 
 namespace DeployLX.Licensing.v5
 {

@@ -1,8 +1,6 @@
 using System.Globalization;
 using System.Xml;
 using LicenseAttributes;
-using ns0;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

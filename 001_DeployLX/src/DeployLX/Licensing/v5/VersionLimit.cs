@@ -1,10 +1,6 @@
 using System;
 using System.Xml;
 using LicenseAttributes;
-using ns0;
-using ns3;
-using ns5;
-using ns29;
 
 namespace DeployLX.Licensing.v5
 {

@@ -2,9 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Xml;
 using LicenseAttributes;
-using ns0;
-using ns2;
-using ns5;
 
 namespace DeployLX.Licensing.v5
 {

@@ -1,7 +1,0 @@
-namespace ns13
-{
-	/// <summary>
-	/// Handler of a change to a collection that reports its changes.
-	/// </summary>
-	internal delegate void CollectionChangedHandler(object sender, App.Collections.CollectionChangedEventArgs e);
-}

@@ -1,7 +1,0 @@
-namespace ns2
-{
-	/// <summary>
-	/// Told the choice a page opened over another closed with.
-	/// </summary>
-	internal delegate void ActivationCallback(LimitEvents.ActivationChoice choice);
-}

@@ -1,8 +1,0 @@
-namespace ns33
-{
-	/// <summary>
-	/// A check run as an operation of its own (ExtensionOperation): the session, whether to report
-	/// its errors there, and its arguments.
-	/// </summary>
-	internal delegate ns0.ValidationResult ValidationDelegate(LicenseAttributes.LicenseContext context, bool reportErrors, object[] args);
-}
