@@ -14,7 +14,7 @@ namespace DeployLX.Licensing.v5
 	{
 		private readonly Control4 startPage;
 
-		private readonly Control0 transitionOverlay;
+		private readonly TransitionOverlay transitionOverlay;
 
 		private App.Collections.Control3 currentPage;
 
@@ -109,7 +109,7 @@ namespace DeployLX.Licensing.v5
 			AutoScaleMode = AutoScaleMode.Dpi;
 			BackColor = SuperFormTheme.DefaultBaseColor;
 			Icon = IconLibrary.smethod_13();
-			transitionOverlay = new Control0();
+			transitionOverlay = new TransitionOverlay();
 			transitionOverlay.SetBounds(0, 0, _clientPanel.Width, _clientPanel.Height);
 			transitionOverlay.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
 			transitionOverlay.Visible = false;

@@ -10,7 +10,7 @@ namespace DeployLX.Licensing.v5
 	/// fades from one picture to the next. A fade that is not kept hides the overlay at its end and
 	/// tells the completed handlers.
 	/// </summary>
-	internal sealed class Control0 : Control
+	internal sealed class TransitionOverlay : Control
 	{
 		private readonly Timer timer = new Timer { Interval = 15 };
 		private Bitmap from;
@@ -21,7 +21,7 @@ namespace DeployLX.Licensing.v5
 		private float progress;
 		private EventHandler completed;
 
-		public Control0()
+		public TransitionOverlay()
 		{
 			SetStyle(ControlStyles.OptimizedDoubleBuffer | ControlStyles.AllPaintingInWmPaint | ControlStyles.UserPaint, true);
 			this.timer.Tick += new EventHandler(OnTick);
