@@ -12,7 +12,7 @@ namespace DeployLX.Licensing.v5
 {
 	internal sealed class SuperForm : Form
 	{
-		private readonly Control4 startPage;
+		private readonly StartPage startPage;
 
 		private readonly TransitionOverlay transitionOverlay;
 
@@ -115,7 +115,7 @@ namespace DeployLX.Licensing.v5
 			transitionOverlay.Visible = false;
 			transitionOverlay.method_0(new EventHandler(OnTransitionCompleted));
 			Controls.Add(transitionOverlay);
-			startPage = new Control4();
+			startPage = new StartPage();
 			startPage.HostForm = this;
 			currentPage = startPage;
 			_hostPanel.Controls.Add(startPage);
@@ -686,7 +686,7 @@ namespace DeployLX.Licensing.v5
 				}
 				// The outgoing page is saved for back navigation, except the start page, which is
 				// never stacked.
-				if (push && _hostPanel.Controls.Count > 0 && !(_hostPanel.Controls[0] is Control4))
+				if (push && _hostPanel.Controls.Count > 0 && !(_hostPanel.Controls[0] is StartPage))
 				{
 					pageStack.Push(_hostPanel.Controls[0]);
 				}

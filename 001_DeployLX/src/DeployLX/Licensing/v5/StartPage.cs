@@ -5,9 +5,9 @@ namespace DeployLX.Licensing.v5
 	/// <summary>
 	/// The wizard's start page: blank, until a limit's page is shown over it.
 	/// </summary>
-	internal sealed class Control4 : Control3
+	internal sealed class StartPage : Control3
 	{
-		public Control4() : base(null)
+		public StartPage() : base(null)
 		{
 		}
 
