@@ -2,5 +2,3 @@
 global using LicenseContext = LicenseAttributes.LicenseContext;
 // BetaLimit names the wizard page base by its other name.
 global using LicensePanel = App.Collections.Control3;
-// RegistrationPanel names the trial limit by its other name.
-global using Form2 = DeployLX.Licensing.v5.TrialLimit;

@@ -155,10 +155,10 @@ namespace DeployLX.Licensing.v5
 			if (limit.IsMandatory()) {
 				_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.method_2().method_21().Product);
 			} else {
-				// If a Form2 limit exists, an active trial gets the "or trial" notice and an
-				// inactive one gets the mandatory notice. Without a Form2 limit the plain notice
+				// If a TrialLimit exists, an active trial gets the "or trial" notice and an
+				// inactive one gets the mandatory notice. Without a TrialLimit the plain notice
 				// is used.
-				Form2 trialLimit = limit.imethod_4().method_22().method_14(typeof(Form2), true) as Form2;
+				TrialLimit trialLimit = limit.imethod_4().method_22().method_14(typeof(TrialLimit), true) as TrialLimit;
 				if (trialLimit != null) {
 					if (trialLimit.IsTrialActive(this.HostForm.method_2()))
 						_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationOrTrialNotice", this.HostForm.method_2().method_21().Product);
