@@ -1,5 +1,5 @@
 Public Class SupportWindRefElevTests
-    ' J24: the baseplate sits at the lowest support; with none, at the 9E+99 sentinel.
+    ' The baseplate sits at the lowest support; with none, at the 9E+99 sentinel.
     <Fact>
     Public Sub Supports_Find_The_Baseplate_Elevation()
         Dim Supports As New clsSupport_Collection
@@ -11,7 +11,7 @@ Public Class SupportWindRefElevTests
         Assert.Same(Supports(1), Supports.Clone()(1))           ' the clone shares the supports
     End Sub
 
-    ' J25: an entry's total is its six areas; the report bands run down to the next entry
+    ' An entry's total is its six areas; the report bands run down to the next entry
     ' (40 -> 10 -> 0), so the total area is 2.75 * 30 + 1 * 10 = 92.5.
     <Fact>
     Public Sub Wind_Areas_Total_And_Report()
@@ -46,7 +46,7 @@ Public Class SupportWindRefElevTests
         Assert.Equal({0.7, 1.2}, {Value(Out, "Cf_Riser"), Value(Out, "Cf_LandP")})
     End Sub
 
-    ' J26: plant elevations put the base at grade + base distance.
+    ' Plant elevations put the base at grade + base distance.
     <Theory>
     <InlineData(True, 362.5)>
     <InlineData(False, 0)>

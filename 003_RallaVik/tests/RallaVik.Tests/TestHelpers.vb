@@ -4,7 +4,7 @@
 ' thread at a time, so the assembly's tests run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Shared by the riser job tests (J12 to J40): the report text and its values.</summary>
+''' <summary>Shared by the riser tests: the report text and its values.</summary>
 Friend Module RiserReport
     ''' <summary>The report as the library renders it into a RichTextBox.</summary>
     Function ReportText(Output As clsOutput_Collection) As String
