@@ -109,12 +109,12 @@ Public Class Conversion
             Dim New_Wind_Gust As Double
             Dim New_Wind_Rec As Double
 
-            New_Wind_Gust = CDbl(Val(txtNewGust.Text))
-            New_Wind_Rec = CDbl(Val(txtNewRec.Text))
+            New_Wind_Gust = Val(txtNewGust.Text)
+            New_Wind_Rec = Val(txtNewRec.Text)
 
-            Wind_From.Velocity = CDbl(Val(txtOrigSpeed.Text))
-            Wind_From.Gust_Sec = CDbl(Val(txtOrigGust.Text))
-            Wind_From.Recurrence = CDbl(Val(txtOrigRec.Text))
+            Wind_From.Velocity = Val(txtOrigSpeed.Text)
+            Wind_From.Gust_Sec = Val(txtOrigGust.Text)
+            Wind_From.Recurrence = Val(txtOrigRec.Text)
 
             ' Val turns empty or non-numeric text into 0. "#.##" keeps at most two decimals, so
             ' 105.678 shows as "105.68" and 120 shows as "120".
