@@ -1328,7 +1328,6 @@ Public Module StrucFlanges
                 I = 1
 
                 findkeyword(CShort(File), "strucflange" & I, retval)
-                File = CInt(File)
 
                 If retval <> 99 Then
                     ' The line after the keyword is skipped; the flange count follows it.
@@ -1373,7 +1372,6 @@ Public Module StrucFlanges
                     For I = 1 To numberflanges
                         If I <> 1 Then
                             findkeyword(CShort(File), "strucflange" & I, retval)
-                            File = CInt(File)
 
                             If retval <> 99 Then
                                 Dummy = LineInput(File)
@@ -1453,7 +1451,7 @@ Public Module StrucFlanges
                     Next
                 End If
 
-                FileClose(CInt(File))
+                FileClose(File)
 
             Catch ex As Exception
                 Throw ex
