@@ -990,7 +990,7 @@ Public Module MembJointLoads
                         char1 = RTrim(LTrim(Right(char1, Len(char1) - 1)))
                         length = Len(char1)
                         myString = Right(char1, length)
-                        If UCase(Trim$(CType(myString, String))) = UCase(Trim$(CType(keyword, String))) Then
+                        If UCase(Trim$(myString)) = UCase(Trim$(keyword)) Then
                             ' On a match the file is left positioned just after the keyword line,
                             ' and retval stays 0, even when that line is the last one.
                             Exit Sub

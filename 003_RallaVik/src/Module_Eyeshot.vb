@@ -105,20 +105,20 @@ Public Module Module_Eyeshot
         Try
             ' Nothing happens when every shift, every axis angle and Rotate_Angle are zero.
             Dim DoTransform As Boolean = False
-            If CDbl(X) <> 0 Then DoTransform = True
-            If CDbl(Y) <> 0 Then DoTransform = True
-            If CDbl(Z) <> 0 Then DoTransform = True
-            If CDbl(rX) <> 0 Then DoTransform = True
-            If CDbl(rY) <> 0 Then DoTransform = True
-            If CDbl(rZ) <> 0 Then DoTransform = True
-            If CDbl(Rotate_Angle) <> 0 Then DoTransform = True
+            If X <> 0 Then DoTransform = True
+            If Y <> 0 Then DoTransform = True
+            If Z <> 0 Then DoTransform = True
+            If rX <> 0 Then DoTransform = True
+            If rY <> 0 Then DoTransform = True
+            If rZ <> 0 Then DoTransform = True
+            If Rotate_Angle <> 0 Then DoTransform = True
             ' Rotations about different axes do not commute, so reordering these calls changes the
             ' final attitude of the entity.
             If DoTransform Then
                 Ent.Rotate(rX * Math.PI / 180.0, Vector3D.AxisX, Local_Rotate_Point)
                 Ent.Rotate(rY * Math.PI / 180.0, Vector3D.AxisY, Local_Rotate_Point)
                 Ent.Rotate(rZ * Math.PI / 180.0, Vector3D.AxisZ, Local_Rotate_Point)
-                Ent.Translate(CDbl(X), CDbl(Y), CDbl(Z))
+                Ent.Translate(X, Y, Z)
                 ' The final angle passes through Single before conversion, so it keeps only about
                 ' seven significant digits.
                 Ent.Rotate(ValretroFunctions.DegToRad(CSng(Rotate_Angle)), Rotate_Vector, Rotation_Pt)
@@ -139,17 +139,17 @@ Public Module Module_Eyeshot
         Try
             For Each Ent As Entity In EntList
                 Dim DoTransform As Boolean = False
-                If CDbl(X) <> 0 Then DoTransform = True
-                If CDbl(Y) <> 0 Then DoTransform = True
-                If CDbl(Z) <> 0 Then DoTransform = True
-                If CDbl(rX) <> 0 Then DoTransform = True
-                If CDbl(rY) <> 0 Then DoTransform = True
-                If CDbl(rZ) <> 0 Then DoTransform = True
+                If X <> 0 Then DoTransform = True
+                If Y <> 0 Then DoTransform = True
+                If Z <> 0 Then DoTransform = True
+                If rX <> 0 Then DoTransform = True
+                If rY <> 0 Then DoTransform = True
+                If rZ <> 0 Then DoTransform = True
                 If DoTransform Then
                     Ent.Rotate(rX * Math.PI / 180.0, Vector3D.AxisX)
                     Ent.Rotate(rY * Math.PI / 180.0, Vector3D.AxisY)
                     Ent.Rotate(rZ * Math.PI / 180.0, Vector3D.AxisZ)
-                    Ent.Translate(CDbl(X), CDbl(Y), CDbl(Z))
+                    Ent.Translate(X, Y, Z)
                     Ent.Rotate(ValretroFunctions.DegToRad(CSng(Rotate_Angle)), Rotate_Vector, Rotation_Pt)
                 End If
             Next
@@ -169,18 +169,18 @@ Public Module Module_Eyeshot
 
             Dim DoTransform As Boolean = False
             With Transformation
-                If CDbl(.X) <> 0 Then DoTransform = True
-                If CDbl(.Y) <> 0 Then DoTransform = True
-                If CDbl(.Z) <> 0 Then DoTransform = True
-                If CDbl(.rX) <> 0 Then DoTransform = True
-                If CDbl(.rY) <> 0 Then DoTransform = True
-                If CDbl(.rZ) <> 0 Then DoTransform = True
+                If .X <> 0 Then DoTransform = True
+                If .Y <> 0 Then DoTransform = True
+                If .Z <> 0 Then DoTransform = True
+                If .rX <> 0 Then DoTransform = True
+                If .rY <> 0 Then DoTransform = True
+                If .rZ <> 0 Then DoTransform = True
                 If DoTransform Then
                     Ent.Rotate(.rX * Math.PI / 180.0, Vector3D.AxisX)
                     Ent.Rotate(.rY * Math.PI / 180.0, Vector3D.AxisY)
                     Ent.Rotate(.rZ * Math.PI / 180.0, Vector3D.AxisZ)
                     Ent.Translate(.X, .Y, .Z)
-                    If CDbl(Rotate_Angle) <> 0 And Rotate_Vector IsNot Nothing Then
+                    If Rotate_Angle <> 0 And Rotate_Vector IsNot Nothing Then
                         Ent.Rotate(ValretroFunctions.DegToRad(CSng(Rotate_Angle)), Rotate_Vector)
                     End If
                 End If
@@ -679,7 +679,7 @@ Public Module Module_Eyeshot
                 Ent.Rotate(rX * Math.PI / 180.0, Vector3D.AxisX)
                 Ent.Rotate(rY * Math.PI / 180.0, Vector3D.AxisY)
                 Ent.Rotate(rZ * Math.PI / 180.0, Vector3D.AxisZ)
-                Ent.Translate(CDbl(X * 12), CDbl(Y * 12), CDbl(Z * 12))
+                Ent.Translate(X * 12, Y * 12, Z * 12)
                 Return Ent
             Catch ex As Exception
                 Throw ex
@@ -696,7 +696,7 @@ Public Module Module_Eyeshot
                     Ent.Rotate(.rX * Math.PI / 180.0, Vector3D.AxisX)
                     Ent.Rotate(.rY * Math.PI / 180.0, Vector3D.AxisY)
                     Ent.Rotate(.rZ * Math.PI / 180.0, Vector3D.AxisZ)
-                    Ent.Translate(CDbl(.X * 12), CDbl(.Y * 12), CDbl(.Z * 12))
+                    Ent.Translate(.X * 12, .Y * 12, .Z * 12)
                 End With
             Catch ex As Exception
                 Throw ex
@@ -1241,7 +1241,7 @@ Public Module Module_Eyeshot
 
                 Dim allLabels() As Integer = VP.GetAllLabelsUnderMouseCursor(e.Location)
                 If EntityIndex >= 0 Then
-                    Dim E0 As Entity = CType(VP.Entities(EntityIndex), Entity)
+                    Dim E0 As Entity = VP.Entities(EntityIndex)
                     With E0
                         ' Only entities on a listed layer get a start point; others return the
                         ' origin.
@@ -1273,7 +1273,7 @@ Public Module Module_Eyeshot
                     ' Only a left-button drag moves an entity. The right button can pick in
                     ' MouseDown but never drags.
                     If e.Button = MouseButtons.Left Then
-                        Dim E0 As Entity = CType(VP.Entities(EntityIndex), Entity)
+                        Dim E0 As Entity = VP.Entities(EntityIndex)
                         With E0
                             If ValretroFunctions.Arraylist_Found_Elem(LayerList, .LayerIndex) Then
                                 ' MoveTo_Pt is new on every call, so only MoveFrom can make this
@@ -1343,19 +1343,19 @@ Public Module Module_Eyeshot
                     ' angle becomes 90 or -90 degrees, or NaN when the points also share Y, and a
                     ' NaN turn is skipped.
                     Rot_ang = Math.Atan((_Ext_Pt2.Y - _Ext_Pt1.Y) / (_Ext_Pt2.X - _Ext_Pt1.X))
-                    If Not Double.IsNaN(CDbl(Rot_ang)) Then
-                        Dim_Plane.Rotate(CDbl(Rot_ang), Vector3D.AxisZ)
+                    If Not Double.IsNaN(Rot_ang) Then
+                        Dim_Plane.Rotate(Rot_ang, Vector3D.AxisZ)
                     End If
 
                 ElseIf Dim_Plane = Plane.YZ Then
                     Dim Rot_ang As Double
                     Rot_ang = Math.Atan((_Ext_Pt2.Z - _Ext_Pt1.Z) / (_Ext_Pt2.Y - _Ext_Pt1.Y))
-                    Dim_Plane.Rotate(CDbl(Rot_ang), Vector3D.AxisX)
+                    Dim_Plane.Rotate(Rot_ang, Vector3D.AxisX)
                 ElseIf Dim_Plane = Plane.ZX Then
                     Dim Rot_ang As Double
                     Rot_ang = Math.Atan((_Ext_Pt2.Z - _Ext_Pt1.Z) / (_Ext_Pt2.X - _Ext_Pt1.X))
                     If Not IsError(Rot_ang) Then
-                        Dim_Plane.Rotate(CDbl(Rot_ang), Vector3D.AxisY)
+                        Dim_Plane.Rotate(Rot_ang, Vector3D.AxisY)
                     End If
                 End If
             Catch ex As Exception
@@ -1407,7 +1407,7 @@ Public Module Module_Eyeshot
         Public Sub TextSize(ByVal Size As Single)
             '==================================
 
-            Text_Size = CSng(Size)
+            Text_Size = Size
         End Sub
         '==================================
         Public Sub AddToViewport(ByVal VP As ViewportLayout, ByVal Units As String _
@@ -1684,7 +1684,7 @@ Public Module Module_Eyeshot
         Public Sub TextSize(ByVal Size As Single)
             '==================================
 
-            Text_Size = CSng(Size)
+            Text_Size = Size
         End Sub
         '==================================
         Public Sub AddToViewport(ByVal VP As ViewportLayout _
@@ -1697,7 +1697,7 @@ Public Module Module_Eyeshot
                 ' A diameter of zero or less adds nothing and raises no error.
                 If Diameter > 0 Then
                     ' Circle takes a radius, so the diameter is halved.
-                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, CDbl(Diameter) / 2)
+                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, Diameter / 2)
                     Dim Dim0 As Entities.DiametricDim = _
                     New Entities.DiametricDim(C0, Dim_Pt, CDbl(Text_Size))
                     ' Arrowheads are sized the same as the text.
@@ -1917,7 +1917,7 @@ Public Module Module_Eyeshot
         Public Sub TextSize(ByVal Size As Single)
             '==================================
 
-            Text_Size = CSng(Size)
+            Text_Size = Size
         End Sub
         '==================================
         Public Sub AddToViewport(ByRef VP As ViewportLayout _
@@ -1927,7 +1927,7 @@ Public Module Module_Eyeshot
             Try
                 ' A radius of zero or less adds nothing.
                 If Radius > 0 Then
-                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, CDbl(Radius))
+                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, Radius)
 
                     Dim Dim0 As Entities.RadialDim = _
                         New Entities.RadialDim(C0, Dim_Pt, CDbl(Text_Size))
@@ -1955,7 +1955,7 @@ Public Module Module_Eyeshot
                 ' Builds the same entity as AddToViewport but does not add it anywhere. Returns
                 ' Nothing for a radius of zero or less.
                 If Radius > 0 Then
-                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, CDbl(Radius))
+                    Dim C0 As Circle = New Circle(Dim_Plane, Center_Pt, Radius)
 
                     Dim Dim0 As Entities.RadialDim = _
                         New Entities.RadialDim(C0, Dim_Pt, CDbl(Text_Size))

@@ -1315,7 +1315,7 @@ Public Module Valretro_Cone
 
                     For LoadComboIndex As Integer = 0 To FEA.LoadInfo.Count - 1
 
-                        Dim LoadItem = CType(FEA.LoadInfo(LoadComboIndex), Valretro_LoadInfo.clsLoadInfo)
+                        Dim LoadItem = FEA.LoadInfo(LoadComboIndex)
 
                         Dim Loadid = LoadCombos.FindCombo(LoadItem.LoadNum) 'LOADCOMBO
                         Dim LoadNum = LoadItem.LoadNum 'LOADINFO

@@ -1073,19 +1073,19 @@ Public Module Valretro_RisFEA
 
                         'm_col: gets the joint deflections of the member from the load column of the deflections
                         Dim m_col(12) As Double
-                        m_col(1) = Defl.Item(CInt(MembStart * 6 + 0), i)
-                        m_col(2) = Defl.Item(CInt(MembStart * 6 + 1), i)
-                        m_col(3) = Defl.Item(CInt(MembStart * 6 + 2), i)
-                        m_col(4) = Defl.Item(CInt(MembStart * 6 + 3), i)
-                        m_col(5) = Defl.Item(CInt(MembStart * 6 + 4), i)
-                        m_col(6) = Defl.Item(CInt(MembStart * 6 + 5), i)
+                        m_col(1) = Defl.Item(MembStart * 6 + 0, i)
+                        m_col(2) = Defl.Item(MembStart * 6 + 1, i)
+                        m_col(3) = Defl.Item(MembStart * 6 + 2, i)
+                        m_col(4) = Defl.Item(MembStart * 6 + 3, i)
+                        m_col(5) = Defl.Item(MembStart * 6 + 4, i)
+                        m_col(6) = Defl.Item(MembStart * 6 + 5, i)
 
-                        m_col(7) = Defl.Item(CInt(MembEnd * 6 + 0), i)
-                        m_col(8) = Defl.Item(CInt(MembEnd * 6 + 1), i)
-                        m_col(9) = Defl.Item(CInt(MembEnd * 6 + 2), i)
-                        m_col(10) = Defl.Item(CInt(MembEnd * 6 + 3), i)
-                        m_col(11) = Defl.Item(CInt(MembEnd * 6 + 4), i)
-                        m_col(12) = Defl.Item(CInt(MembEnd * 6 + 5), i)
+                        m_col(7) = Defl.Item(MembEnd * 6 + 0, i)
+                        m_col(8) = Defl.Item(MembEnd * 6 + 1, i)
+                        m_col(9) = Defl.Item(MembEnd * 6 + 2, i)
+                        m_col(10) = Defl.Item(MembEnd * 6 + 3, i)
+                        m_col(11) = Defl.Item(MembEnd * 6 + 4, i)
+                        m_col(12) = Defl.Item(MembEnd * 6 + 5, i)
 
                         'convert the member channels into resultants
                         '------------------------------------------------------------------------------
@@ -1330,19 +1330,19 @@ Public Module Valretro_RisFEA
 
                         'm_col: gets the joint deflections of the member from the load column of the deflections
                         Dim m_col(12) As Double
-                        m_col(1) = Defl.Item(CInt(MembStart * 6 + 0), i)
-                        m_col(2) = Defl.Item(CInt(MembStart * 6 + 1), i)
-                        m_col(3) = Defl.Item(CInt(MembStart * 6 + 2), i)
-                        m_col(4) = Defl.Item(CInt(MembStart * 6 + 3), i)
-                        m_col(5) = Defl.Item(CInt(MembStart * 6 + 4), i)
-                        m_col(6) = Defl.Item(CInt(MembStart * 6 + 5), i)
+                        m_col(1) = Defl.Item(MembStart * 6 + 0, i)
+                        m_col(2) = Defl.Item(MembStart * 6 + 1, i)
+                        m_col(3) = Defl.Item(MembStart * 6 + 2, i)
+                        m_col(4) = Defl.Item(MembStart * 6 + 3, i)
+                        m_col(5) = Defl.Item(MembStart * 6 + 4, i)
+                        m_col(6) = Defl.Item(MembStart * 6 + 5, i)
 
-                        m_col(7) = Defl.Item(CInt(MembEnd * 6 + 0), i)
-                        m_col(8) = Defl.Item(CInt(MembEnd * 6 + 1), i)
-                        m_col(9) = Defl.Item(CInt(MembEnd * 6 + 2), i)
-                        m_col(10) = Defl.Item(CInt(MembEnd * 6 + 3), i)
-                        m_col(11) = Defl.Item(CInt(MembEnd * 6 + 4), i)
-                        m_col(12) = Defl.Item(CInt(MembEnd * 6 + 5), i)
+                        m_col(7) = Defl.Item(MembEnd * 6 + 0, i)
+                        m_col(8) = Defl.Item(MembEnd * 6 + 1, i)
+                        m_col(9) = Defl.Item(MembEnd * 6 + 2, i)
+                        m_col(10) = Defl.Item(MembEnd * 6 + 3, i)
+                        m_col(11) = Defl.Item(MembEnd * 6 + 4, i)
+                        m_col(12) = Defl.Item(MembEnd * 6 + 5, i)
 
                         'convert the member channels into resultants
                         '------------------------------------------------------------------------------
@@ -1583,7 +1583,7 @@ Public Module Valretro_RisFEA
                 ' Only the first 3 * Joints.Count + 1 eigenpairs are examined, out of 6 *
                 ' Joints.Count. Example: 20 joints gives 61 of 120. Ratio is sqrt(1/lambda) / (2
                 ' pi); for example, lambda = 0.0001 gives omega = 100 and a Ratio of about 15.92.
-                For I1 As Integer = 0 To CInt(3 * Joints.Count)
+                For I1 As Integer = 0 To 3 * Joints.Count
                     'Freq = sqrt(1 / eigenvalue) / (2 * pi)
 
                     Ratio = CSng(1 / (2 * Math.PI) * (1 / Eigen.Eigenvalue(I1).Real) ^ 0.5)
@@ -1885,7 +1885,7 @@ Public Module Valretro_RisFEA
 
                 'Use this code to resize the vector
                 If Joints.Count > 0 Then
-                    Load.Resize(CInt(Joints.Count * 6))
+                    Load.Resize(Joints.Count * 6)
                 End If
 
                 For i As Integer = 0 To Members.Count - 1
@@ -1944,7 +1944,7 @@ Public Module Valretro_RisFEA
                 '===================================================================
                 'Use this code to resize the vector
                 If Joints.Count > 0 Then
-                    Load.Resize(CInt(Joints.Count * 6))
+                    Load.Resize(Joints.Count * 6)
                 End If
 
                 For i As Integer = 0 To Forces.Count - 1

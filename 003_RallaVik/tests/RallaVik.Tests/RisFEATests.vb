@@ -125,6 +125,6 @@ Public Class RisFEATests
         Assert.Equal(11, Runs.FEA_MinFreq().Joints.Count)
         Assert.Equal(3, Runs.FEA_MinPeriod(2).Joints.Count)
         Dim Summary As clsOutput_Collection = Runs.Summary_Frequency(2, New clsTOC_Collection, "ENGLISH")
-        Assert.Equal(CDbl(Fine(1).Frequency), CDbl(Summary(1).Table.Cols(3).Row(1)), 6)
+        Assert.Equal(Fine(1).Frequency, CDbl(Summary(1).Table.Cols(3).Row(1)), 6)
     End Sub
 End Class
