@@ -1195,7 +1195,7 @@ Public Module Stiffening_Rings
                     ' metres. A part with Xc 3 and Dx 4 reaches 5, giving 5 * 25.4 / 1000 = 0.127.
                     ' Shell strips reach only to 0 and never raise the maximum, and an empty set
                     ' gives 0.
-                    CICIND_Br_RingWidth = Max * 25.4 / 1000
+                    CICIND_Br_RingWidth = Max * mm_per_in / 1000
                 End With
             Catch ex As Exception
                 Throw ex
