@@ -1209,8 +1209,8 @@ Public Module StrucFlanges
                         If Not LiftAnal And Not LoadInfo.PrimaryLoad And IsLoadCombo_Stress Or LiftAnal Then
 
                             Dim Jnt As Integer = FEA.Joints.FindJointNum(0.0#, Flg.Elev, 0.0#)
-                            Dim MembNum As Integer = FEA.Members.FindMembNum(FEA, 2, 0.0#, Flg.Elev, 0.0#) 'remember that MembNum is not a list index
-                            Dim Mb As clsMembEndForce = FEA.MemberEndForces.GetForces(MembNum, 2, LoadNum, 0)
+                            Dim MembNum As Integer = FEA.Members.FindMembNum(FEA, Member_Axis.Y, 0.0#, Flg.Elev, 0.0#) 'remember that MembNum is not a list index
+                            Dim Mb As clsMembEndForce = FEA.MemberEndForces.GetForces(MembNum, ResultsStorage.EndForce, LoadNum, 0)
 
                             Dim RisElem_Above As clsRisElem = FEA.RisElems.FindElem_ElBot(Flg.Elev)
                             Dim RisElem_Below As clsRisElem = FEA.RisElems.FindElem(Flg.Elev)

@@ -1340,8 +1340,8 @@ Public Module Valretro_Cone
                             Dim Memb_Top As Integer = FEA.Members.FindMembNum(FEA, Member_Axis.Y, 0, Cone.Elev_Top, 0)
                             Dim Memb_Bot As Integer = FEA.Members.FindMembNum(FEA, Member_Axis.Y, 0, Cone.Elev_Bot, 0)
 
-                            Dim Force_Top = FEA.MemberEndForces.GetForces(Memb_Top, 2, LoadNum, 0)
-                            Dim Force_Bot = FEA.MemberEndForces.GetForces(Memb_Bot, 2, LoadNum, 0)
+                            Dim Force_Top = FEA.MemberEndForces.GetForces(Memb_Top, ResultsStorage.EndForce, LoadNum, 0)
+                            Dim Force_Bot = FEA.MemberEndForces.GetForces(Memb_Bot, ResultsStorage.EndForce, LoadNum, 0)
 
                             Dim OutCone1 As New ValretroOutput.clsOutput_Collection
                             Dim TOCCone As New ValretroOutput.clsTOC_Collection

@@ -1216,8 +1216,8 @@ Public Module Valretro_RisFEA
                         Dim Mb As clsMemb = Members.Item(MembIdx)
                         Dim JtStartNum As Integer = Mb.JointStart
                         Dim JtEndNum As Integer = Mb.JointEnd
-                        Dim EndForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, 2, LoadNum, Iteration)
-                        Dim StartForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, 1, LoadNum, Iteration)
+                        Dim EndForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, ResultsStorage.EndForce, LoadNum, Iteration)
+                        Dim StartForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, ResultsStorage.StartForce, LoadNum, Iteration)
                         For RestIdx As Integer = 0 To Restraints.Count - 1
                             Dim JtRestraint As clsJointRestraint = Restraints.Item(RestIdx)
                             Dim JointNum As Integer = JtRestraint.JointNum
@@ -1451,8 +1451,8 @@ Public Module Valretro_RisFEA
                         Dim Mb As clsMemb = Members.Item(MembIdx)
                         Dim JtStartNum As Integer = Mb.JointStart
                         Dim JtEndNum As Integer = Mb.JointEnd
-                        Dim EndForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, 2, LoadNum, Iteration)
-                        Dim StartForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, 1, LoadNum, Iteration)
+                        Dim EndForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, ResultsStorage.EndForce, LoadNum, Iteration)
+                        Dim StartForce As clsMembEndForce = MembEndForces.GetForces(Mb.Num, ResultsStorage.StartForce, LoadNum, Iteration)
                         For RestIdx As Integer = 0 To Restraints.Count - 1
                             Dim JtRestraint As clsJointRestraint = Restraints.Item(RestIdx)
                             Dim JointNum As Integer = JtRestraint.JointNum

@@ -30,7 +30,7 @@ Public Class ConeTests
         For Each C In {({10000, 1, 0.3426}), ({40000, 1, 99}), ({40000, 0, 0.7571})}
             Dim FEA = Riser(C(0), 40000)
             Dim MaxRatio As Double
-            Dim O = Cones()(0).Cone_Analysis(FEA, C(1) = 1, FEA.MemberEndForces.GetForces(1, 2, 1, 0), FEA.MemberEndForces.GetForces(2, 2, 1, 0),
+            Dim O = Cones()(0).Cone_Analysis(FEA, C(1) = 1, FEA.MemberEndForces.GetForces(1, ResultsStorage.EndForce, 1, 0), FEA.MemberEndForces.GetForces(2, ResultsStorage.EndForce, 1, 0),
                                              MaxRatio, "ENGLISH", New clsTOC_Collection)
             Assert.Equal(C(2), MaxRatio, 4)
             Assert.Equal(C(2) = 99, Has(O, "A Small end stiffening ring is required, but none has been provided."))
@@ -40,7 +40,7 @@ Public Class ConeTests
     <Fact>
     Public Sub A_Cone_Without_Height_Diameter_Or_Stress_Case_Gives_Nothing()
         Dim FEA = Riser(10000, 40000)
-        Dim F = FEA.MemberEndForces.GetForces(1, 2, 1, 0)
+        Dim F = FEA.MemberEndForces.GetForces(1, ResultsStorage.EndForce, 1, 0)
         Dim MaxRatio As Double = -1
         For Each C In {({30.0, 30.0, 3.0}), ({30.0, 20.0, 0.0})}
             Dim Cone As New clsCone

@@ -68,10 +68,10 @@ Public Class RisFEATests
         FEA.Solve_Linear()
 
         Assert.Equal(-P * 120 ^ 3 / (6 * E * 100), FEA.Defl(7, 0), 9)
-        Dim Hinge As clsMembEndForce = FEA.MemberEndForces.GetForces(1, 2, 1, 0)
+        Dim Hinge As clsMembEndForce = FEA.MemberEndForces.GetForces(1, ResultsStorage.EndForce, 1, 0)
         Assert.Equal(0, Hinge.Mz, 6)
         Assert.Equal(-P / 2, Hinge.Fy, 6)
-        Assert.Equal(P / 2 * 120, FEA.MemberEndForces.GetForces(1, 1, 1, 0).Mz, 4)
+        Assert.Equal(P / 2 * 120, FEA.MemberEndForces.GetForces(1, ResultsStorage.StartForce, 1, 0).Mz, 4)
         Dim R As clsReactions = FEA.Reactions.Find_Reactions(1, 1, 0)
         Assert.Equal(P / 2, R.Fy, 6)
         Assert.Equal(P / 2 * 120, R.Mz, 4)
