@@ -814,11 +814,11 @@ Module Module_WeldStress
             Output.Add("t", "Effective Thickness of Shell", t, Units, Unit_Len)
 
             'Loads
-            If Config_Selected = 2 Then
+            If Config_Selected = Config_CylLong Then
                 Mt = Math.Abs(Loads.Mx)
                 Ml = Math.Abs(Loads.Mz)
                 P = Loads.Fy
-            ElseIf Config_Selected = 14 Or Config_Selected = 13 Then
+            ElseIf Config_Selected = Config_Trun Or Config_Selected = Config_Stub Then
                 Mt = Math.Abs(Loads.My)
                 Ml = Math.Abs(Loads.Mz)
                 P = Loads.Fx
@@ -838,7 +838,7 @@ Module Module_WeldStress
 
                 ' Zl and Zt read Sx, Sy or Sz, which are filled only by DefinePropAxis. A zero
                 ' modulus here makes f1 or f2 infinite or NaN.
-                If Config_Selected = 2 Then
+                If Config_Selected = Config_CylLong Then
                     'Neutral axis is strong axis
                     Output.Add("Ll", "Length of Weld", .Length, Units, Unit_Len)
                     Output.Add("Zl", "Longitudinal Line Modulus: " + .Sz_Desc, .Sz, Units, Unit_Len_2)
@@ -846,14 +846,14 @@ Module Module_WeldStress
                     Zl = LineModulus.Sz
                     Zt = LineModulus.Sx
 
-                ElseIf Config_Selected = 3 Then
+                ElseIf Config_Selected = Config_CylTran Then
                     'Neutral axis is vertical, thus unconventional use of Strong_Axis and Weak_Axis I used the bottom leg of the L for Strong_Axis (Zx), right leg of L is Weak_Axis (Zz)
                     Output.Add("Ll", "Length of Weld", .Length, Units, Unit_Len)
                     Output.Add("Zl", "Longitudinal Line Modulus: " + .Sx_Desc, .Sx, Units, Unit_Len_2)
                     Output.Add("Zt", "Transverse Line Modulus: " + .Sz_Desc, .Sz, Units, Unit_Len_2)
                     Zl = LineModulus.Sx
                     Zt = LineModulus.Sz
-                ElseIf Config_Selected = 14 Or Config_Selected = 13 Then
+                ElseIf Config_Selected = Config_Trun Or Config_Selected = Config_Stub Then
                     'Neutral axis is strong axis
                     Output.Add("Ll", "Length of Weld", .Length, Units, Unit_Len)
                     Output.Add("Zl", "Longitudinal Line Modulus: " + .Sz_Desc, .Sz, Units, Unit_Len_2)
