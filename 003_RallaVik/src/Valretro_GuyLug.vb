@@ -1994,20 +1994,20 @@ Public Module Valretro_GuyLug
         Public Function Clone() As clsGuyLugDetail_Collection
             Clone = New clsGuyLugDetail_Collection
             Clone.Elev_Adj = Elev_Adj
-            Dim enum1 As IEnumerator
+            Dim Enumerator As IEnumerator
 
             Try
-                enum1 = List.GetEnumerator
-                While enum1.MoveNext
-                    Dim Inst As clsGuyLugDetail = CType(enum1.Current, clsGuyLugDetail)
+                Enumerator = List.GetEnumerator
+                While Enumerator.MoveNext
+                    Dim Inst As clsGuyLugDetail = CType(Enumerator.Current, clsGuyLugDetail)
                     With Inst
                         Clone.Add(.Clone)
                     End With
                 End While
             Finally
                 ' TypeOf on Nothing is False, so this is harmless if GetEnumerator failed.
-                If (TypeOf enum1 Is IDisposable) Then
-                    TryCast(enum1, IDisposable).Dispose()
+                If (TypeOf Enumerator Is IDisposable) Then
+                    TryCast(Enumerator, IDisposable).Dispose()
                 End If
             End Try
         End Function
