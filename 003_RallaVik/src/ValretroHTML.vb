@@ -263,9 +263,8 @@ Public Module ValretroHtml
 
         ' A blank line counts toward the section total like any other line.
         Dim htmlText As String = "</br>"
-        Dim brText As String = htmlText
         If htValue IsNot Nothing Then
-            htValue.Append(brText)
+            htValue.Append(htmlText)
 
             HtmlPageBreakSetting.SectionLineCounter += 1
         End If
