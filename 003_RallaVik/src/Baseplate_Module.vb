@@ -240,7 +240,7 @@ Public Module Baseplate_Module
         Private ReadOnly Property getAppDataPath() As String
             Get
                 ' Roaming application data with a fixed subfolder.
-                Dim appDataPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString + "\ValretroStack"
+                Dim appDataPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
                 Return appDataPath
             End Get
         End Property

@@ -1008,7 +1008,7 @@ Public Module MembJointLoads
 
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString & "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\ValretroStack"
             End Get
         End Property
 

@@ -515,7 +515,7 @@ Partial Public Module Module_Guys
             Get 'call in order to obtain the folder name and path
                 ' This is the per-user roaming application data folder with a fixed subfolder
                 ' added.
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString + "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
             End Get
         End Property
         Public Function GuyLugAnal(FEA As clsRisFEA, ASD As Boolean, Units As String, TOC As clsTOC_Collection) As clsOutput_Collection

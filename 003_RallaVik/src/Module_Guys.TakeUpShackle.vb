@@ -106,13 +106,13 @@ Partial Public Module Module_Guys
                     ' Columns read from XML without a schema hold text, so the value is converted
                     ' to Decimal to compare numbers instead of strings, where "10" would sort
                     ' before "9".
-                    strSelectCriteria = "Convert(Dia_Rope, 'System.Decimal') >=" & strDia.ToString
+                    strSelectCriteria = "Convert(Dia_Rope, 'System.Decimal') >=" & strDia
                     strSortCriteria = "Dia_Rope ASC"
                 ElseIf GuyWireType.ToLower.Equals("Strand".ToLower) Then
-                    strSelectCriteria = "Convert(Dia_Strand, 'System.Decimal') >=" & strDia.ToString
+                    strSelectCriteria = "Convert(Dia_Strand, 'System.Decimal') >=" & strDia
                     strSortCriteria = "Dia_Strand ASC"
                 Else 'Default is Rope
-                    strSelectCriteria = "Convert(Dia_Rope, 'System.Decimal') >=" & strDia.ToString
+                    strSelectCriteria = "Convert(Dia_Rope, 'System.Decimal') >=" & strDia
                     strSortCriteria = "Dia_Rope ASC"
                 End If
 

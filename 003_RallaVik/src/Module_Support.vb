@@ -430,7 +430,7 @@ Public Module Module_Support
 
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString & "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\ValretroStack"
             End Get
         End Property
 

@@ -1545,7 +1545,7 @@ Public Module Riser_Elements
 
         Private ReadOnly Property getAppDataPath As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString & "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\ValretroStack"
             End Get
         End Property
 

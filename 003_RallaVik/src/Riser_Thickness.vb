@@ -419,7 +419,7 @@ Public Module Riser_Thickness
         End Sub
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Dim appDataPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString
+                Dim appDataPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
                 Return appDataPath & "\ValretroStack"
             End Get
         End Property

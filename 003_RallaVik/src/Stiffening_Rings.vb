@@ -946,7 +946,7 @@ Public Module Stiffening_Rings
 #End Region
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString() + "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
             End Get
         End Property
 
@@ -2115,7 +2115,7 @@ Public Module Stiffening_Rings
 #End Region
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString() + "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
             End Get
         End Property
     End Class

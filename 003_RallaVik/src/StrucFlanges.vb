@@ -1507,7 +1507,7 @@ Public Module StrucFlanges
         ''' </summary>
         Private ReadOnly Property getAppDataPath As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString & "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\ValretroStack"
 
             End Get
         End Property

@@ -753,7 +753,7 @@ Public Module Valretro_GuyLug
 
                 ' Case-insensitive match. A type other than Single or Double stores no geometry
                 ' keys.
-                If GuyLugType.ToString.ToLower.Equals("Single".ToLower) Then
+                If GuyLugType.ToLower.Equals("Single".ToLower) Then
                     'Single Lug Variables
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "DistFromODOfRepadToHole", DistFromODOfRepadToHole, 0)
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "RadiusOfLug", RadiusOfLug, 0)
@@ -767,7 +767,7 @@ Public Module Valretro_GuyLug
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "RepadBandExtensionAboveOrBelowLug", RepadBandExtensionAboveOrBelowLug, 0)
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "CheekPlateOD", CheekPlateOD, 0)
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "SingleFilletWeldLegSize", SingleFilletWeldLegSize, 0)
-                ElseIf GuyLugType.ToString.ToLower.Equals("Double".ToLower) Then
+                ElseIf GuyLugType.ToLower.Equals("Double".ToLower) Then
                     'Double Lug Variables
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "LugHeight", LugHeight, 0)
                     ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "DistFromEdgeOfStiffenerToHole", DistFromEdgeOfStiffenerToHole, 0)
@@ -1932,7 +1932,7 @@ Public Module Valretro_GuyLug
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "GuyLugType", .GuyLugType, "")
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "GuySetNumber", .GuySetNumber, "")
                             ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "IsWireRope", .IsWireRope, "")
-                            If Inst.GuyLugType.ToString.ToLower.Equals("Single".ToLower) Then
+                            If Inst.GuyLugType.ToLower.Equals("Single".ToLower) Then
                                 'Single Lug Variables
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "DistFromODOfRepadToHole", .DistFromODOfRepadToHole, 0)
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "RadiusOfLug", .RadiusOfLug, 0)
@@ -1946,7 +1946,7 @@ Public Module Valretro_GuyLug
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "RepadBandExtensionAboveOrBelowLug", .RepadBandExtensionAboveOrBelowLug, 0)
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "CheekPlateOD", .CheekPlateOD, 0)
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "SingleFilletWeldLegSize", .SingleFilletWeldLegSize, 0)
-                            ElseIf Inst.GuyLugType.ToString.ToLower.Equals("Double".ToLower) Then
+                            ElseIf Inst.GuyLugType.ToLower.Equals("Double".ToLower) Then
                                 'Double Lug Variables
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "LugHeight", .LugHeight, 0)
                                 ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, str & "DistFromEdgeOfStiffenerToHole", .DistFromEdgeOfStiffenerToHole, 0)

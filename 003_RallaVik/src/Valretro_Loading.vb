@@ -742,7 +742,7 @@ Public Module Valretro_Loading
                                         If newDescOrDeflAry.Count > 1 Then
                                             .Defl = System.Convert.ToBoolean(newDescOrDeflAry(1))
                                         Else
-                                            .Defl = System.Convert.ToBoolean(False)
+                                            .Defl = False
                                         End If
                                         .Desc_Long = "#ERROR 448#"
                                     Else

@@ -64,7 +64,7 @@ Partial Public Module Module_Guys
             Get
                 AdjSize = UCase(AdjSize)
                 Dim Adj() As String = AdjSize.Split("X"c)
-                Dim TD As Double = Convert.ToDouble(Val(Adj(0)))
+                Dim TD As Double = Val(Adj(0))
                 Dim Len As Integer = Convert.ToInt32(Adj(1))
                 ' The data is loaded into the existing _Turnbuckle instance, and it is reloaded on
                 ' every get.
