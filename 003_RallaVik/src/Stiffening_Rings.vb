@@ -946,7 +946,7 @@ Public Module Stiffening_Rings
 #End Region
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString() + "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
             End Get
         End Property
 
@@ -1195,7 +1195,7 @@ Public Module Stiffening_Rings
                     ' metres. A part with Xc 3 and Dx 4 reaches 5, giving 5 * 25.4 / 1000 = 0.127.
                     ' Shell strips reach only to 0 and never raise the maximum, and an empty set
                     ' gives 0.
-                    CICIND_Br_RingWidth = Max * 25.4 / 1000
+                    CICIND_Br_RingWidth = Max * mm_per_in / 1000
                 End With
             Catch ex As Exception
                 Throw ex
@@ -2115,7 +2115,7 @@ Public Module Stiffening_Rings
 #End Region
         Private ReadOnly Property getAppDataPath() As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString() + "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\ValretroStack"
             End Get
         End Property
     End Class
