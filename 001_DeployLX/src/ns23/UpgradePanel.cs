@@ -34,9 +34,9 @@ namespace ns23
 			ThemeLabel label = new ThemeLabel { Text = Localizer.GetString("UI_UpgradeSerialNumber"), BackColor = Color.Transparent };
 			label.SetThemeFont(ThemeFont.Bold);
 			label.SetBounds(16, 88, 466, 20);
-			this.serial.method_5(((Form1)License).GetSerialNumberMask());
-			this.serial.method_23(this.license.method_30().method_12());
-			this.serial.method_7(true);
+			this.serial.SetMask(((Form1)License).GetSerialNumberMask());
+			this.serial.SetCharacters(this.license.method_30().method_12());
+			this.serial.SetUpperCase(true);
 			this.serial.Font = HostForm.method_7();
 			this.serial.Name = "_upgradeSerial";
 			this.serial.SetBounds(16, 112, 466, 23);

@@ -126,12 +126,12 @@ namespace ns6
 			this._machineProfile.Size = new Size(146, 23);
 			this._machineProfile.TabIndex = 6;
 			this._activationCode.BackColor = Color.White;
-			this._activationCode.method_23(null);
+			this._activationCode.SetCharacters(null);
 			this._activationCode.Location = new Point(15, 148);
-			this._activationCode.method_5("XSL2-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC");
-			this._activationCode.method_6(Color.FromArgb(200, 200, 200));
+			this._activationCode.SetMask("XSL2-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC");
+			this._activationCode.SetPromptColor(Color.FromArgb(200, 200, 200));
 			this._activationCode.Name = "_activationCode";
-			this._activationCode.method_3(null);
+			this._activationCode.SetPrompt(null);
 			this._activationCode.Size = new Size(458, 23);
 			this._activationCode.TabIndex = 1;
 			this._machineCodeLabel.Location = new Point(15, 67);
@@ -273,8 +273,8 @@ namespace ns6
 			}
 			// A single profile is shown but cannot be changed. With none, SelectedItem stays null.
 			this._machineProfile.Enabled = (this._machineProfile.Items.Count > 1);
-			this._activationCode.method_5(activationLimit.method_39());
-			this._activationCode.method_23(activationLimit.imethod_4().method_30().method_12());
+			this._activationCode.SetMask(activationLimit.method_39());
+			this._activationCode.SetCharacters(activationLimit.imethod_4().method_30().method_12());
 			this._activationCode.Select();
 			this._activationCode.Focus();
 			this.AddLicenseAgreementLink();

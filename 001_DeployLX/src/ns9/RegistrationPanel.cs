@@ -194,13 +194,13 @@ namespace ns9
 			_organizationTextBox.Text = values["organization"];
 			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().method_8("Organization"));
 			_serialNumberTextBox = new LicenseCodeTextBox();
-			_serialNumberTextBox.method_5(limit.GetSerialNumberMask());
-			_serialNumberTextBox.method_23(limit.imethod_4().method_30().method_12());
+			_serialNumberTextBox.SetMask(limit.GetSerialNumberMask());
+			_serialNumberTextBox.SetCharacters(limit.imethod_4().method_30().method_12());
 			_serialNumberTextBox.Font = this.HostForm.method_7();
 			_serialNumberTextBox.Text = limit.imethod_4().method_31();
 			// A serial from the license wins. Stored values are used only when it is null.
 			if (limit.imethod_4().method_31() == null) _serialNumberTextBox.Text = values["serialnumber"];
-			_serialNumberTextBox.method_7(true);
+			_serialNumberTextBox.SetUpperCase(true);
 			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().method_8("SerialNumber"));
 			foreach (CustomRegistrationField field in limit.GetCustomFields()) this.AddCustomField(field);
 		}

@@ -23,7 +23,7 @@ namespace DeployLX.Licensing.v5
 		private bool formatting;
 		private bool upperCase = true;
 
-		public void method_5(string mask)
+		public void SetMask(string mask)
 		{
 			HidePrompt();
 			this.mask = mask ?? "";
@@ -31,22 +31,22 @@ namespace DeployLX.Licensing.v5
 			ShowPrompt();
 		}
 
-		public void method_23(string characters) { this.characters = characters ?? SerialInfo.Characters; }
+		public void SetCharacters(string characters) { this.characters = characters ?? SerialInfo.Characters; }
 
 		/// <summary>
 		/// Whether typed letters are taken in upper case (so by default), for a code set without
 		/// lower-case letters.
 		/// </summary>
-		public void method_7(bool upperCase) { this.upperCase = upperCase; }
+		public void SetUpperCase(bool upperCase) { this.upperCase = upperCase; }
 
-		public void method_3(string prompt)
+		public void SetPrompt(string prompt)
 		{
 			HidePrompt();
 			this.prompt = prompt;
 			ShowPrompt();
 		}
 
-		public void method_6(Color color)
+		public void SetPromptColor(Color color)
 		{
 			HidePrompt();
 			this.promptColor = color;
