@@ -101,7 +101,7 @@ namespace ns18
 			this._activateOnline.Cursor = Cursors.Hand;
 			this._activateOnline.Location = new Point(16, 204);
 			this._activateOnline.Name = "_activateOnline";
-			this._activateOnline.method_5(false);
+			this._activateOnline.SetShowFocusCues(false);
 			this._activateOnline.Size = new Size(482, 36);
 			this._activateOnline.TabIndex = 0;
 			this._activateOnline.Text = "#UI_ActivateOnline";
@@ -113,7 +113,7 @@ namespace ns18
 			this._activateManually.Cursor = Cursors.Hand;
 			this._activateManually.Location = new Point(16, 256);
 			this._activateManually.Name = "_activateManually";
-			this._activateManually.method_5(false);
+			this._activateManually.SetShowFocusCues(false);
 			this._activateManually.Size = new Size(482, 36);
 			this._activateManually.TabIndex = 1;
 			this._activateManually.Text = "#UI_ActivateManually";

@@ -337,11 +337,11 @@ namespace ns29
 			_controlPanel.Name = "_controlPanel";
 			_controlPanel.Size = new Size(684, 32);
 			_controlPanel.TabIndex = 0;
-			_helpIcon.method_6(false);
+			_helpIcon.SetFramed(false);
 			_helpIcon.FlatStyle = FlatStyle.Flat;
 			_helpIcon.Location = new Point(6, 4);
 			_helpIcon.Name = "_helpIcon";
-			_helpIcon.method_5(false);
+			_helpIcon.SetShowFocusCues(false);
 			_helpIcon.Size = new Size(24, 24);
 			_helpIcon.TabIndex = 0;
 			_helpIcon.UseVisualStyleBackColor = true;
@@ -1381,7 +1381,7 @@ namespace ns29
 			{
 				if (control2 is SkinnedButton skinnedButton)
 				{
-					skinnedButton.method_1(theme.method_8());
+					skinnedButton.SetSkin(theme.method_8());
 				}
 				if (!(control2 is Label))
 				{

@@ -184,7 +184,7 @@ namespace ns6
 			this._activateManuallyNotice.method_3(ThemeFont.Medium);
 			this._copyToClipboard.Location = new Point(20, 163);
 			this._copyToClipboard.Name = "_copyToClipboard";
-			this._copyToClipboard.method_5(false);
+			this._copyToClipboard.SetShowFocusCues(false);
 			this._copyToClipboard.Size = new Size(130, 25);
 			this._copyToClipboard.TabIndex = 3;
 			this._copyToClipboard.Text = "#UI_CopyToClipboard";
@@ -192,7 +192,7 @@ namespace ns6
 			this._copyToClipboard.Click += this._copyToClipboard_Click;
 			this._copyToEmail.Location = new Point(20, 194);
 			this._copyToEmail.Name = "_copyToEmail";
-			this._copyToEmail.method_5(false);
+			this._copyToEmail.SetShowFocusCues(false);
 			this._copyToEmail.Size = new Size(130, 25);
 			this._copyToEmail.TabIndex = 3;
 			this._copyToEmail.Text = "#UI_CopyToEmail";

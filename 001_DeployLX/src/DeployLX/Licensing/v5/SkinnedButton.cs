@@ -19,11 +19,9 @@ namespace DeployLX.Licensing.v5
 			Invalidate();
 		}
 
-		public void method_1(object skin) { SetSkin(skin); }
+		public void SetShowFocusCues(bool showFocusCues) { this.focusCues = showFocusCues; }
 
-		public void method_5(bool showFocusCues) { this.focusCues = showFocusCues; }
-
-		public void method_6(bool framed)
+		public void SetFramed(bool framed)
 		{
 			this.framed = framed;
 			FlatAppearance.BorderSize = framed ? 1 : 0;
