@@ -58,7 +58,7 @@ namespace ns17
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 1;
 			this._activateTitle.Text = "#UI_AboutActivationTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
@@ -67,7 +67,7 @@ namespace ns17
 			this._summaryNotice.Name = "_summaryNotice";
 			this._summaryNotice.Size = new Size(482, 151);
 			this._summaryNotice.TabIndex = 2;
-			this._summaryNotice.method_3(ThemeFont.Medium);
+			this._summaryNotice.SetThemeFont(ThemeFont.Medium);
 			this._requiredSummary.Location = new Point(38, 356);
 			this._requiredSummary.Name = "_requiredSummary";
 			this._requiredSummary.Size = new Size(463, 52);

@@ -91,12 +91,12 @@ namespace ns18
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 0;
 			this._activateTitle.Text = "UI_ActivateTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
 			});
-			this._activateTitle.method_3(ThemeFont.Title);
+			this._activateTitle.SetThemeFont(ThemeFont.Title);
 			this._activateOnline.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._activateOnline.Cursor = Cursors.Hand;
 			this._activateOnline.Location = new Point(16, 204);
@@ -125,7 +125,7 @@ namespace ns18
 			this._notice.Name = "_notice";
 			this._notice.Size = new Size(482, 54);
 			this._notice.TabIndex = 0;
-			this._notice.method_3(ThemeFont.Medium);
+			this._notice.SetThemeFont(ThemeFont.Medium);
 			this._requiredSummary.Location = new Point(13, 367);
 			this._requiredSummary.Name = "_requiredSummary";
 			this._requiredSummary.Size = new Size(482, 17);
@@ -137,7 +137,7 @@ namespace ns18
 			this._newSerial.Size = new Size(261, 16);
 			this._newSerial.TabIndex = 17;
 			this._newSerial.Text = "#UI_EnterNewSerialActivation";
-			this._newSerial.method_10("#");
+			this._newSerial.SetLinkUrl("#");
 			this._newSerial.Click += this._newSerial_Click;
 			this._moreAboutActivationLink.Location = new Point(13, 392);
 			this._moreAboutActivationLink.Name = "_moreAboutActivationLink";
@@ -145,7 +145,7 @@ namespace ns18
 			this._moreAboutActivationLink.TabIndex = 18;
 			this._moreAboutActivationLink.Text = "#UI_TellMeMoreActivation";
 			this._moreAboutActivationLink.TextAlign = ContentAlignment.MiddleLeft;
-			this._moreAboutActivationLink.method_10("#");
+			this._moreAboutActivationLink.SetLinkUrl("#");
 			this._moreAboutActivationLink.Click += this._moreAboutActivationLink_Click;
 			this._registrationPanel.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._registrationPanel.BackColor = Color.Transparent;
@@ -292,7 +292,7 @@ namespace ns18
 						if (limits.Length < 4)
 						{
 							shadowLabel.Height = (int)(43f * DpiScale.sizeF_0.Height);
-							shadowLabel.method_3(ThemeFont.Medium);
+							shadowLabel.SetThemeFont(ThemeFont.Medium);
 						}
 						else
 						{

@@ -128,7 +128,7 @@ namespace ns25
 			this._extendingNotice.Name = "_extendingNotice";
 			this._extendingNotice.Size = new System.Drawing.Size(4, 17);
 			this._extendingNotice.TabIndex = 1;
-			this._extendingNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._extendingNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._extendingNotice.BackColor = System.Drawing.Color.Transparent;
 			this._errorPanel.BackColor = System.Drawing.Color.Transparent;
 			this._errorPanel.Controls.Add(this._errorImage);
@@ -154,14 +154,14 @@ namespace ns25
 			this._errorNotice.Name = "_errorNotice";
 			this._errorNotice.Size = new System.Drawing.Size(341, 72);
 			this._errorNotice.TabIndex = 2;
-			this._errorNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._errorNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._successLabel.AutoSize = true;
 			this._successLabel.Location = new System.Drawing.Point(144, 131);
 			this._successLabel.Name = "_successLabel";
 			this._successLabel.Size = new System.Drawing.Size(122, 17);
 			this._successLabel.TabIndex = 4;
 			this._successLabel.Text = "#UI_ExtensionSuccess";
-			this._successLabel.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._successLabel.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._successLabel.Visible = false;
 			this._successLabel.BackColor = System.Drawing.Color.Transparent;
 			this._successLabel.Scale(DpiScale.sizeF_0);

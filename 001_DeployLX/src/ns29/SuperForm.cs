@@ -275,7 +275,7 @@ namespace ns29
 			_supportLabel.Size = new Size(90, 15);
 			_supportLabel.TabIndex = 1;
 			_supportLabel.Text = "#UI_SupportInfo";
-			_supportLabel.method_3(ThemeFont.Bold);
+			_supportLabel.SetThemeFont(ThemeFont.Bold);
 			_hostPanel.BackgroundImageLayout = ImageLayout.None;
 			_hostPanel.Dock = DockStyle.Fill;
 			_hostPanel.Location = new Point(0, 59);
@@ -316,7 +316,7 @@ namespace ns29
 			_titleLabel.Name = "_titleLabel";
 			_titleLabel.Size = new Size(669, 30);
 			_titleLabel.TabIndex = 0;
-			_titleLabel.method_3(ThemeFont.Header);
+			_titleLabel.SetThemeFont(ThemeFont.Header);
 			_bottomPanel.BackColor = Color.White;
 			_bottomPanel.method_4(Color.FromArgb(204, 204, 220));
 			_bottomPanel.BackgroundImageLayout = ImageLayout.None;
@@ -1192,7 +1192,7 @@ namespace ns29
 			{
 				ShadowLabel shadowLabel2 = new ShadowLabel();
 				shadowLabel2.Text = Localization.Localizer.smethod_0("UI_EmailSupport");
-				shadowLabel2.method_10($"mailto:{licenseSession.method_21().Email}");
+				shadowLabel2.SetLinkUrl($"mailto:{licenseSession.method_21().Email}");
 				AddSupportItem(shadowLabel2, licenseSession.method_21().Email, 0);
 				flag = true;
 			}
@@ -1201,7 +1201,7 @@ namespace ns29
 				ShadowLabel shadowLabel3 = new ShadowLabel();
 				string text = licenseSession.method_21().Website;
 				shadowLabel3.Text = Localization.Localizer.smethod_0("UI_VisitSupportWebsite");
-				shadowLabel3.method_10(text);
+				shadowLabel3.SetLinkUrl(text);
 				if (text.StartsWith("http://"))
 				{
 					text = text.Substring(7);
@@ -1257,7 +1257,7 @@ namespace ns29
 			control.MouseLeave += _supportLabelGradient_MouseLeave;
 			if (control is Label label && label is ShadowLabel shadowLabel)
 			{
-				shadowLabel.method_11(new EventHandler(OnSupportLinkClicked));
+				shadowLabel.AddClickHandler(new EventHandler(OnSupportLinkClicked));
 				shadowLabel.method_15().method_12(32);
 			}
 			if (detail != null)
@@ -1321,7 +1321,7 @@ namespace ns29
 
 		private void OnSupportLinkClicked(object sender, EventArgs e)
 		{
-			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).method_9(), true);
+			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).GetLinkUrl(), true);
 		}
 
 		private void ApplyTheme()
@@ -1388,11 +1388,11 @@ namespace ns29
 					continue;
 				}
 				ThemeLabel themeLabel = control2 as ThemeLabel;
-				if (themeLabel?.method_0() != null)
+				if (themeLabel?.GetFirstColorName() != null)
 				{
-					control2.ForeColor = theme.method_7()["@", themeLabel.method_0()];
+					control2.ForeColor = theme.method_7()["@", themeLabel.GetFirstColorName()];
 				}
-				else if (themeLabel == null || themeLabel.method_9() == null)
+				else if (themeLabel == null || themeLabel.GetLinkUrl() == null)
 				{
 					control2.ForeColor = theme.method_7()["FooterText", "Text"];
 				}

@@ -92,12 +92,12 @@ namespace ns6
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 0;
 			this._activateTitle.Text = "#UI_ActivateManuallyTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
 			});
-			this._activateTitle.method_3(ThemeFont.Title);
+			this._activateTitle.SetThemeFont(ThemeFont.Title);
 			this._activationPanel.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._activationPanel.BackColor = Color.Transparent;
 			this._activationPanel.BackgroundImageLayout = ImageLayout.None;
@@ -139,12 +139,12 @@ namespace ns6
 			this._machineCodeLabel.Size = new Size(300, 20);
 			this._machineCodeLabel.TabIndex = 5;
 			this._machineCodeLabel.Text = "#UI_MachineCode";
-			this._machineCodeLabel.method_3(ThemeFont.Bold);
+			this._machineCodeLabel.SetThemeFont(ThemeFont.Bold);
 			this._machineCode.Location = new Point(28, 86);
 			this._machineCode.Name = "_machineCode";
 			this._machineCode.Size = new Size(445, 33);
 			this._machineCode.TabIndex = 4;
-			this._machineCode.method_1(new string[]
+			this._machineCode.SetColorNames(new string[]
 			{
 				"GlassPanelHighlightText",
 				"GlassPanelText"
@@ -160,18 +160,18 @@ namespace ns6
 			this._activationCodeLabel.Size = new Size(191, 20);
 			this._activationCodeLabel.TabIndex = 0;
 			this._activationCodeLabel.Text = "#UI_ActivationCode";
-			this._activationCodeLabel.method_3(ThemeFont.Bold);
+			this._activationCodeLabel.SetThemeFont(ThemeFont.Bold);
 			this._serialNumberLabel.Location = new Point(15, 15);
 			this._serialNumberLabel.Name = "_serialNumberLabel";
 			this._serialNumberLabel.Size = new Size(300, 20);
 			this._serialNumberLabel.TabIndex = 1;
 			this._serialNumberLabel.Text = "#UI_SerialNumber";
-			this._serialNumberLabel.method_3(ThemeFont.Bold);
+			this._serialNumberLabel.SetThemeFont(ThemeFont.Bold);
 			this._serialNumber.Location = new Point(28, 34);
 			this._serialNumber.Name = "_serialNumber";
 			this._serialNumber.Size = new Size(445, 33);
 			this._serialNumber.TabIndex = 0;
-			this._serialNumber.method_1(new string[]
+			this._serialNumber.SetColorNames(new string[]
 			{
 				"GlassPanelHighlightText",
 				"GlassPanelText"
@@ -181,7 +181,7 @@ namespace ns6
 			this._activateManuallyNotice.Size = new Size(482, 54);
 			this._activateManuallyNotice.TabIndex = 13;
 			this._activateManuallyNotice.Text = "UI_ActivateManuallyNotice";
-			this._activateManuallyNotice.method_3(ThemeFont.Medium);
+			this._activateManuallyNotice.SetThemeFont(ThemeFont.Medium);
 			this._copyToClipboard.Location = new Point(20, 163);
 			this._copyToClipboard.Name = "_copyToClipboard";
 			this._copyToClipboard.SetShowFocusCues(false);

@@ -82,7 +82,7 @@ namespace ns9
 			this._registerTitle.Size = new System.Drawing.Size(482, 34);
 			this._registerTitle.TabIndex = 0;
 			this._registerTitle.Text = "UI_RegistrationTitle";
-			this._registerTitle.method_1(new string[] {
+			this._registerTitle.SetColorNames(new string[] {
 			"PanelTitleText",
 			"Text"});
 			// 
@@ -118,7 +118,7 @@ namespace ns9
 			this._registrationNotice.Size = new System.Drawing.Size(482, 64);
 			this._registrationNotice.TabIndex = 13;
 			this._registrationNotice.Text = "UI_RegistrationNotice";
-			this._registrationNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._registrationNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			// 
 			// _privacyPolicyLink
 			// 
@@ -127,7 +127,7 @@ namespace ns9
 			this._privacyPolicyLink.Size = new System.Drawing.Size(130, 18);
 			this._privacyPolicyLink.TabIndex = 5;
 			this._privacyPolicyLink.Text = "#UI_PrivacyPolicy";
-			this._privacyPolicyLink.method_11(new System.EventHandler(this.PrivacyPolicyLink_Click));
+			this._privacyPolicyLink.AddClickHandler(new System.EventHandler(this.PrivacyPolicyLink_Click));
 			// 
 			// _activateOption
 			// 
@@ -178,7 +178,7 @@ namespace ns9
 			_regControlsPanel.AutoScroll = true;
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
-				_privacyPolicyLink.method_10(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
+				_privacyPolicyLink.SetLinkUrl(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
 				_privacyPolicyLink.Image = IconLibrary.smethod_15();
 			} else _privacyPolicyLink.Visible = false;
 			

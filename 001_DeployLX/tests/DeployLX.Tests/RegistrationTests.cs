@@ -185,7 +185,7 @@ namespace DeployLX.Tests
 					form =>
 					{
 						pages = form.CurrentPage.GetType().Name;
-						Raise(Find<ThemeLabel>(form.CurrentPage, label => label.method_9() != null), "OnClick", EventArgs.Empty);
+						Raise(Find<ThemeLabel>(form.CurrentPage, label => label.GetLinkUrl() != null), "OnClick", EventArgs.Empty);
 						return Click(form, "#UI_OK");
 					},
 					form =>

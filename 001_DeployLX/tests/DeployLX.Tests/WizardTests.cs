@@ -190,7 +190,7 @@ namespace DeployLX.Tests
 			string link = null;
 			using (User user = new User(session, form =>
 			{
-				link = Find<ThemeLabel>(form.CurrentPage, label => label.method_9() != null).method_9();
+				link = Find<ThemeLabel>(form.CurrentPage, label => label.GetLinkUrl() != null).GetLinkUrl();
 				Button(form, "#UI_OK").PerformClick();
 				return true;
 			}))

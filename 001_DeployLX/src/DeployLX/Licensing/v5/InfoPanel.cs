@@ -41,7 +41,7 @@ namespace DeployLX.Licensing.v5
 
 		private void OnLinkClicked(object sender, EventArgs e)
 		{
-			ClipboardHelper.OpenUrl(this.link.method_9(), true);
+			ClipboardHelper.OpenUrl(this.link.GetLinkUrl(), true);
 		}
 
 		private void OnOkClicked(object sender, EventArgs e)

@@ -40,18 +40,14 @@ namespace DeployLX.Licensing.v5
 
 		public void SetThemeFont(ThemeFont font) { this.themeFont = font; }
 
-		public void method_3(ThemeFont font) { SetThemeFont(font); }
-
 		public string[] GetColorNames() { return this.colorNames; }
 
 		public void SetColorNames(string[] names) { this.colorNames = names; }
 
-		public void method_1(string[] names) { SetColorNames(names); }
-
 		/// <summary>
 		/// The colour name tried first, or null.
 		/// </summary>
-		public string method_0()
+		public string GetFirstColorName()
 		{
 			return this.colorNames == null || this.colorNames.Length == 0 ? null : this.colorNames[0];
 		}
@@ -62,10 +58,8 @@ namespace DeployLX.Licensing.v5
 			Cursor = url == null ? Cursors.Default : Cursors.Hand;
 		}
 
-		public void method_10(string url) { SetLinkUrl(url); }
+		public string GetLinkUrl() { return this.linkUrl; }
 
-		public string method_9() { return this.linkUrl; }
-
-		public void method_11(EventHandler handler) { Click += handler; }
+		public void AddClickHandler(EventHandler handler) { Click += handler; }
 	}
 }
