@@ -59,7 +59,7 @@ namespace ns22
 			this.InitializeComponent();
 			this.SidePanel.BackgroundImageLayout = ImageLayout.None;
 			this.BodyPanel.BackgroundImageLayout = ImageLayout.None;
-			this.SidePanel.method_0(true);
+			this.SidePanel.SetShowBrand(true);
 			this.SidePanel.Paint += new PaintEventHandler(this.SidePanel_Paint);
 		}
 
@@ -91,16 +91,16 @@ namespace ns22
 			this.BodyPanel = new TranslatedBodyPanel();
 			this.SidePanel.SuspendLayout();
 			base.SuspendLayout();
-			this.SidePanel.method_4(Color.FromArgb(91, 151, 226));
+			this.SidePanel.SetFadeColor(Color.FromArgb(91, 151, 226));
 			this.SidePanel.Controls.Add(this._logo);
 			this.SidePanel.Controls.Add(this._icon);
 			this.SidePanel.Controls.Add(this._sideSplitter);
 			this.SidePanel.Dock = DockStyle.Left;
-			this.SidePanel.method_7(new Point(0, 30));
-			this.SidePanel.method_8(new Point(200, 75));
-			this.SidePanel.method_6(GradientStyle.Radial);
-			this.SidePanel.method_10(null);
-			this.SidePanel.method_11(new Point(15, 45));
+			this.SidePanel.SetGradientStart(new Point(0, 30));
+			this.SidePanel.SetGradientEnd(new Point(200, 75));
+			this.SidePanel.SetGradientStyle(GradientStyle.Radial);
+			this.SidePanel.SetBrand(null);
+			this.SidePanel.SetBrandPosition(new Point(15, 45));
 			this.SidePanel.Location = new Point(8, 8);
 			this.SidePanel.Name = "SidePanel";
 			this.SidePanel.Size = new Size(170, 405);
@@ -122,14 +122,14 @@ namespace ns22
 			this._icon.TabIndex = 1;
 			this._icon.TabStop = false;
 			this._icon.Visible = false;
-			this._sideSplitter.method_4(Color.FromArgb(233, 253, 255));
+			this._sideSplitter.SetFadeColor(Color.FromArgb(233, 253, 255));
 			this._sideSplitter.Dock = DockStyle.Right;
-			this._sideSplitter.method_5(90f);
-			this._sideSplitter.method_7(new Point(0, 25));
-			this._sideSplitter.method_8(new Point(100, 75));
-			this._sideSplitter.method_6(GradientStyle.Reflected);
-			this._sideSplitter.method_10(null);
-			this._sideSplitter.method_11(new Point(0, 0));
+			this._sideSplitter.SetGradientAngle(90f);
+			this._sideSplitter.SetGradientStart(new Point(0, 25));
+			this._sideSplitter.SetGradientEnd(new Point(100, 75));
+			this._sideSplitter.SetGradientStyle(GradientStyle.Reflected);
+			this._sideSplitter.SetBrand(null);
+			this._sideSplitter.SetBrandPosition(new Point(0, 0));
 			this._sideSplitter.Location = new Point(169, 0);
 			this._sideSplitter.Name = "_sideSplitter";
 			this._sideSplitter.Size = new Size(1, 405);
@@ -224,8 +224,8 @@ namespace ns22
 		{
 			base.ApplyTheme();
 			this.SidePanel.BackColor = this.HostForm.method_3().method_7()["SidePanel", "Panel", "Base"];
-			this.SidePanel.method_4(this.HostForm.method_3().method_7()["SideFade", "BaseHighHigh"]);
-			this._sideSplitter.method_4(this.HostForm.method_3().method_7()["SideSplitter", "BaseHighlight"]);
+			this.SidePanel.SetFadeColor(this.HostForm.method_3().method_7()["SideFade", "BaseHighHigh"]);
+			this._sideSplitter.SetFadeColor(this.HostForm.method_3().method_7()["SideSplitter", "BaseHighlight"]);
 			this._sideSplitter.BackColor = this.HostForm.method_3().method_7()["SideSplitterFade", "SidePanel", "Panel", "Base"];
 			Bitmap bitmap = this.HostForm.method_3().method_4()["Side"];
 			// Without a "Side" bitmap, the splitter line serves as the column edge.
@@ -239,7 +239,7 @@ namespace ns22
 				this._sideSplitter.Visible = false;
 				this.SidePanel.BackgroundImage = this.HostForm.method_34(bitmap, this.SidePanel.BackgroundImage);
 			}
-			this.SidePanel.method_10(this.HostForm.method_34(this.HostForm.method_3().method_4()["SideBrand"], this.SidePanel.method_9()));
+			this.SidePanel.SetBrand(this.HostForm.method_34(this.HostForm.method_3().method_4()["SideBrand"], this.SidePanel.GetBrand()));
 			// Theme images apply only when the current one came from the theme, or nothing is set
 			// or pending.
 			if (this._usingThemeIcon || (this._logo.Image == null && this._icon.Image == null && this._pendingLogo == null && this._pendingIcon == null))

@@ -252,19 +252,19 @@ namespace ns29
 			_clientPanel.Size = new Size(684, 463);
 			_clientPanel.TabIndex = 0;
 			_supportPanel.Anchor = AnchorStyles.Bottom | AnchorStyles.Left;
-			_supportPanel.method_4(Color.FromArgb(183, 213, 251));
+			_supportPanel.SetFadeColor(Color.FromArgb(183, 213, 251));
 			_supportPanel.BackgroundImageLayout = ImageLayout.None;
 			_supportPanel.Controls.Add(_supportLabelGradient);
-			_supportPanel.method_5(135f);
+			_supportPanel.SetGradientAngle(135f);
 			_supportPanel.Location = new Point(0, 401);
 			_supportPanel.Name = "_supportPanel";
 			_supportPanel.Size = new Size(170, 19);
 			_supportPanel.TabIndex = 5;
-			_supportLabelGradient.method_4(Color.FromArgb(55, 88, 148));
+			_supportLabelGradient.SetFadeColor(Color.FromArgb(55, 88, 148));
 			_supportLabelGradient.BackgroundImageLayout = ImageLayout.None;
 			_supportLabelGradient.Controls.Add(_supportLabel);
-			_supportLabelGradient.method_7(new Point(140, 0));
-			_supportLabelGradient.method_8(new Point(25, 0));
+			_supportLabelGradient.SetGradientStart(new Point(140, 0));
+			_supportLabelGradient.SetGradientEnd(new Point(25, 0));
 			_supportLabelGradient.Location = new Point(0, 1);
 			_supportLabelGradient.Name = "_supportLabelGradient";
 			_supportLabelGradient.Size = new Size(170, 20);
@@ -283,15 +283,15 @@ namespace ns29
 			_hostPanel.Size = new Size(684, 362);
 			_hostPanel.TabIndex = 0;
 			_headerPanel.BackColor = Color.FromArgb(1, 53, 103);
-			_headerPanel.method_4(Color.FromArgb(1, 36, 71));
+			_headerPanel.SetFadeColor(Color.FromArgb(1, 36, 71));
 			_headerPanel.BackgroundImageLayout = ImageLayout.None;
 			_headerPanel.Controls.Add(_subTitleLabel);
 			_headerPanel.Controls.Add(_headerPanelSplitter);
 			_headerPanel.Controls.Add(_titleLabel);
 			_headerPanel.Dock = DockStyle.Top;
-			_headerPanel.method_5(90f);
-			_headerPanel.method_7(new Point(0, 10));
-			_headerPanel.method_6(GradientStyle.Reflected);
+			_headerPanel.SetGradientAngle(90f);
+			_headerPanel.SetGradientStart(new Point(0, 10));
+			_headerPanel.SetGradientStyle(GradientStyle.Reflected);
 			_headerPanel.Location = new Point(0, 0);
 			_headerPanel.Name = "_headerPanel";
 			_headerPanel.Size = new Size(684, 59);
@@ -303,10 +303,10 @@ namespace ns29
 			_subTitleLabel.Size = new Size(660, 23);
 			_subTitleLabel.TabIndex = 1;
 			_headerPanelSplitter.BackColor = Color.FromArgb(64, 105, 174);
-			_headerPanelSplitter.method_4(Color.FromArgb(183, 213, 251));
+			_headerPanelSplitter.SetFadeColor(Color.FromArgb(183, 213, 251));
 			_headerPanelSplitter.BackgroundImageLayout = ImageLayout.None;
 			_headerPanelSplitter.Dock = DockStyle.Bottom;
-			_headerPanelSplitter.method_6(GradientStyle.Reflected);
+			_headerPanelSplitter.SetGradientStyle(GradientStyle.Reflected);
 			_headerPanelSplitter.Location = new Point(0, 57);
 			_headerPanelSplitter.Name = "_headerPanelSplitter";
 			_headerPanelSplitter.Size = new Size(684, 2);
@@ -318,21 +318,21 @@ namespace ns29
 			_titleLabel.TabIndex = 0;
 			_titleLabel.SetThemeFont(ThemeFont.Header);
 			_bottomPanel.BackColor = Color.White;
-			_bottomPanel.method_4(Color.FromArgb(204, 204, 220));
+			_bottomPanel.SetFadeColor(Color.FromArgb(204, 204, 220));
 			_bottomPanel.BackgroundImageLayout = ImageLayout.None;
 			_bottomPanel.Controls.Add(_controlPanel);
 			_bottomPanel.Dock = DockStyle.Bottom;
-			_bottomPanel.method_5(90f);
+			_bottomPanel.SetGradientAngle(90f);
 			_bottomPanel.Location = new Point(0, 421);
 			_bottomPanel.Name = "_bottomPanel";
 			_bottomPanel.Size = new Size(684, 42);
 			_bottomPanel.TabIndex = 0;
 			_controlPanel.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 			_controlPanel.BackColor = Color.FromArgb(204, 204, 220);
-			_controlPanel.method_4(Color.White);
+			_controlPanel.SetFadeColor(Color.White);
 			_controlPanel.BackgroundImageLayout = ImageLayout.None;
 			_controlPanel.Controls.Add(_helpIcon);
-			_controlPanel.method_5(-90f);
+			_controlPanel.SetGradientAngle(-90f);
 			_controlPanel.Location = new Point(0, 5);
 			_controlPanel.Name = "_controlPanel";
 			_controlPanel.Size = new Size(684, 32);
@@ -1345,7 +1345,7 @@ namespace ns29
 			}
 			Icon = theme.method_5();
 			_headerPanel.BackColor = theme.method_7()["Header", "BaseDark"];
-			_headerPanel.method_4(theme.method_7()["HeaderFade", "BaseDarkDark"]);
+			_headerPanel.SetFadeColor(theme.method_7()["HeaderFade", "BaseDarkDark"]);
 			_supportLabel.Font = BoldFont;
 			_supportLabel.method_15().method_4(flag);
 			_supportLabel.method_15().method_10(color);
@@ -1353,10 +1353,10 @@ namespace ns29
 			_titleLabel.method_15().method_4(flag);
 			_titleLabel.method_15().method_10(color);
 			_supportLabelGradient.BackColor = theme.method_7()["SupportLabel", "Base"];
-			_supportLabelGradient.method_4(theme.method_7()["SupportLabelFade", "BaseDark"]);
+			_supportLabelGradient.SetFadeColor(theme.method_7()["SupportLabelFade", "BaseDark"]);
 			_supportPanel.BackColor = theme.method_7()["SupportPanel", "Base"];
-			_supportPanel.method_4(theme.method_7()["SupportPanelFade", "BaseLightLight"]);
-			_headerPanelSplitter.method_4(theme.method_7()["HeaderSplitter", "BaseHighHighHigh"]);
+			_supportPanel.SetFadeColor(theme.method_7()["SupportPanelFade", "BaseLightLight"]);
+			_headerPanelSplitter.SetFadeColor(theme.method_7()["HeaderSplitter", "BaseHighHighHigh"]);
 			_headerPanelSplitter.BackColor = theme.method_7()["HeaderSplitterFade", "Header", "BaseDark"];
 			_titleLabel.ForeColor = theme.method_7()["TitleText", "HeaderText", "Text"];
 			_subTitleLabel.ForeColor = theme.method_7()["SubTitleText", "TitleText", "HeaderText", "Text"];
@@ -1424,15 +1424,15 @@ namespace ns29
 			if (footer != null)
 			{
 				_controlPanel.BackColor = Color.Transparent;
-				_controlPanel.method_4(Color.Empty);
+				_controlPanel.SetFadeColor(Color.Empty);
 				_bottomPanel.BackgroundImageLayout = ImageLayout.Stretch;
 			}
 			else
 			{
 				_bottomPanel.BackColor = theme.method_7()["Footer"];
-				_bottomPanel.method_4(theme.method_7()["FooterFade"]);
+				_bottomPanel.SetFadeColor(theme.method_7()["FooterFade"]);
 				_controlPanel.BackColor = _bottomPanel.BackColor;
-				_controlPanel.method_4(_bottomPanel.method_3());
+				_controlPanel.SetFadeColor(_bottomPanel.GetFadeColor());
 			}
 			_bottomPanel.BackgroundImage = SelectImage(footer, _bottomPanel.BackgroundImage);
 			_logoImage.Image = SelectImage(theme.method_4()["FooterLogo"], _logoImage.Image);

@@ -20,33 +20,33 @@ namespace DeployLX.Licensing.v5
 		private Point brandPosition;
 		private bool showBrand;
 
-		public void method_4(Color color)
+		public void SetFadeColor(Color color)
 		{
 			this.fade = color;
 			Invalidate();
 		}
 
-		public Color method_3() { return this.fade; }
+		public Color GetFadeColor() { return this.fade; }
 
-		public void method_5(float angle) { this.angle = angle; }
+		public void SetGradientAngle(float angle) { this.angle = angle; }
 
-		public void method_6(GradientStyle style) { this.style = style; }
+		public void SetGradientStyle(GradientStyle style) { this.style = style; }
 
-		public void method_7(Point start) { this.start = start; }
+		public void SetGradientStart(Point start) { this.start = start; }
 
-		public void method_8(Point end) { this.end = end; }
+		public void SetGradientEnd(Point end) { this.end = end; }
 
-		public void method_10(Image brand)
+		public void SetBrand(Image brand)
 		{
 			this.brand = brand;
 			Invalidate();
 		}
 
-		public Image method_9() { return this.brand; }
+		public Image GetBrand() { return this.brand; }
 
-		public void method_11(Point position) { this.brandPosition = position; }
+		public void SetBrandPosition(Point position) { this.brandPosition = position; }
 
-		public void method_0(bool showBrand) { this.showBrand = showBrand; }
+		public void SetShowBrand(bool showBrand) { this.showBrand = showBrand; }
 
 		protected override void OnPaintBackground(PaintEventArgs e)
 		{
