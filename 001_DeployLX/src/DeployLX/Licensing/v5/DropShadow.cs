@@ -16,17 +16,13 @@ namespace DeployLX.Licensing.v5
 
 		public void SetEnabled(bool value) { this.enabled = value; }
 
-		public void method_4(bool value) { SetEnabled(value); }
-
 		public void SetColor(Color value) { this.color = value; }
 
-		public void method_10(Color value) { SetColor(value); }
+		public void SetOpacity(int value) { this.opacity = value; }
 
-		public void method_12(int value) { this.opacity = value; }
+		public void SetBlur(int value) { this.blur = value; }
 
-		public void method_8(int value) { this.blur = value; }
-
-		public void method_6(int value) { this.distance = value; }
+		public void SetDistance(int value) { this.distance = value; }
 
 		internal void Draw(Graphics graphics, string text, Font font, RectangleF bounds, StringFormat format)
 		{
