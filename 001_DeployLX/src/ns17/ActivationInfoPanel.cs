@@ -133,7 +133,7 @@ namespace ns17
 			newLabel.Image = IconLibrary.smethod_5();
 			newLabel.BackColor = Color.Transparent;
 			newLabel.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
-			newLabel.method_6(new Point(0, -1));
+			newLabel.SetShadowOffset(new Point(0, -1));
 			newLabel.AutoSize = true;
 			newLabel.Text = text;
 			newLabel.TextAlign = ContentAlignment.TopLeft;

@@ -939,7 +939,7 @@ namespace ns29
 		/// </summary>
 		internal void AddControlPanelItem(Control control, int spacing)
 		{
-			(control as ShadowLabel)?.method_15().SetEnabled(false);
+			(control as ShadowLabel)?.GetShadow().SetEnabled(false);
 			_controlPanel.Controls.Add(control);
 			control.Left = _controlPanel.Right - controlPanelOffset - control.Width;
 			// -1 selects the default spacing of 8, which is then scaled for DPI.
@@ -1258,7 +1258,7 @@ namespace ns29
 			if (control is Label label && label is ShadowLabel shadowLabel)
 			{
 				shadowLabel.AddClickHandler(new EventHandler(OnSupportLinkClicked));
-				shadowLabel.method_15().SetOpacity(32);
+				shadowLabel.GetShadow().SetOpacity(32);
 			}
 			if (detail != null)
 			{
@@ -1347,11 +1347,11 @@ namespace ns29
 			_headerPanel.BackColor = theme.method_7()["Header", "BaseDark"];
 			_headerPanel.SetFadeColor(theme.method_7()["HeaderFade", "BaseDarkDark"]);
 			_supportLabel.Font = BoldFont;
-			_supportLabel.method_15().SetEnabled(flag);
-			_supportLabel.method_15().SetColor(color);
+			_supportLabel.GetShadow().SetEnabled(flag);
+			_supportLabel.GetShadow().SetColor(color);
 			_titleLabel.Font = BoldLargeFont;
-			_titleLabel.method_15().SetEnabled(flag);
-			_titleLabel.method_15().SetColor(color);
+			_titleLabel.GetShadow().SetEnabled(flag);
+			_titleLabel.GetShadow().SetColor(color);
 			_supportLabelGradient.BackColor = theme.method_7()["SupportLabel", "Base"];
 			_supportLabelGradient.SetFadeColor(theme.method_7()["SupportLabelFade", "BaseDark"]);
 			_supportPanel.BackColor = theme.method_7()["SupportPanel", "Base"];
@@ -1360,8 +1360,8 @@ namespace ns29
 			_headerPanelSplitter.BackColor = theme.method_7()["HeaderSplitterFade", "Header", "BaseDark"];
 			_titleLabel.ForeColor = theme.method_7()["TitleText", "HeaderText", "Text"];
 			_subTitleLabel.ForeColor = theme.method_7()["SubTitleText", "TitleText", "HeaderText", "Text"];
-			_subTitleLabel.method_15().SetEnabled(flag);
-			_subTitleLabel.method_15().SetColor(color);
+			_subTitleLabel.GetShadow().SetEnabled(flag);
+			_subTitleLabel.GetShadow().SetColor(color);
 			_supportLabel.ForeColor = theme.method_7()["SupportTitleText", "HeaderText", "Text"];
 			Color color2 = theme.method_7()["SupportLabelText", "Text"];
 			foreach (Control control in _supportPanel.Controls)
@@ -1371,8 +1371,8 @@ namespace ns29
 					control.ForeColor = color2;
 					if (control is ShadowLabel shadowLabel)
 					{
-						shadowLabel.method_15().SetEnabled(flag);
-						shadowLabel.method_15().SetColor(color);
+						shadowLabel.GetShadow().SetEnabled(flag);
+						shadowLabel.GetShadow().SetColor(color);
 					}
 				}
 			}
@@ -1402,8 +1402,8 @@ namespace ns29
 				}
 				if (control2 is ShadowLabel shadowLabel2)
 				{
-					shadowLabel2.method_15().SetEnabled(flag);
-					shadowLabel2.method_15().SetColor(color);
+					shadowLabel2.GetShadow().SetEnabled(flag);
+					shadowLabel2.GetShadow().SetColor(color);
 				}
 			}
 			_supportPanel.BackgroundImage = SelectImage(theme.method_4()["Support"], _supportPanel.BackgroundImage);

@@ -222,7 +222,7 @@ namespace ns6
 				ShadowLabel shadowLabel = obj as ShadowLabel;
 				if (shadowLabel != null)
 				{
-					shadowLabel.method_16(this.HostForm.method_11());
+					shadowLabel.SetShadow(this.HostForm.method_11());
 				}
 			}
 		}

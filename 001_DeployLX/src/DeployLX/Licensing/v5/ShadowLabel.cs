@@ -14,11 +14,9 @@ namespace DeployLX.Licensing.v5
 
 		public DropShadow GetShadow() { return this.shadow; }
 
-		public DropShadow method_15() { return GetShadow(); }
+		public void SetShadow(DropShadow shadow) { this.shadow = shadow; }
 
-		public void method_16(DropShadow shadow) { this.shadow = shadow; }
-
-		public void method_6(Point offset) { this.shadowOffset = offset; }
+		public void SetShadowOffset(Point offset) { this.shadowOffset = offset; }
 
 		protected override void OnPaint(PaintEventArgs e)
 		{
