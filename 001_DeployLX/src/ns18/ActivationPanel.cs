@@ -154,7 +154,7 @@ namespace ns18
 			this._registrationPanel.Controls.Add(this._nicknameText);
 			this._registrationPanel.Location = new Point(13, 106);
 			this._registrationPanel.Name = "_registrationPanel";
-			this._registrationPanel.method_1(true);
+			this._registrationPanel.SetFrosted(true);
 			this._registrationPanel.Size = new Size(488, 87);
 			this._registrationPanel.TabIndex = 19;
 			this._nicknameLabel.AutoSize = true;

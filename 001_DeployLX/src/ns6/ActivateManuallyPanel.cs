@@ -111,7 +111,7 @@ namespace ns6
 			this._activationPanel.Controls.Add(this._serialNumber);
 			this._activationPanel.Location = new Point(13, 107);
 			this._activationPanel.Name = "_activationPanel";
-			this._activationPanel.method_1(true);
+			this._activationPanel.SetFrosted(true);
 			this._activationPanel.Size = new Size(488, 198);
 			this._activationPanel.TabIndex = 0;
 			this._machineProfile.DropDownStyle = ComboBoxStyle.DropDownList;

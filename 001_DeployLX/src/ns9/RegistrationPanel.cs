@@ -94,7 +94,7 @@ namespace ns9
 			this._registrationPanel.Controls.Add(this._regControlsPanel);
 			this._registrationPanel.Location = new System.Drawing.Point(13, 122);
 			this._registrationPanel.Name = "_registrationPanel";
-			this._registrationPanel.method_1(true);
+			this._registrationPanel.SetFrosted(true);
 			this._registrationPanel.Size = new System.Drawing.Size(488, 30);
 			this._registrationPanel.TabIndex = 0;
 			// 

@@ -5,7 +5,7 @@ namespace DeployLX.Licensing.v5
 {
 	/// <summary>
 	/// The glass panel of a page: the theme's skin image stretched over it, or, when the theme has
-	/// none, frosted white if the panel is set to be frosted (method_1).
+	/// none, frosted white if the panel is set to be frosted (SetFrosted).
 	/// </summary>
 	internal class SkinnedPanel : Panel
 	{
@@ -17,7 +17,7 @@ namespace DeployLX.Licensing.v5
 			BackgroundImageLayout = ImageLayout.Stretch;
 		}
 
-		public void method_1(bool frosted)
+		public void SetFrosted(bool frosted)
 		{
 			this.frosted = frosted;
 			Invalidate();
