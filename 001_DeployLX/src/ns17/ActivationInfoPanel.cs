@@ -81,7 +81,7 @@ namespace ns17
 			this._requiredIcon.BackgroundImageLayout = ImageLayout.None;
 			this._requiredIcon.Location = new Point(16, 340);
 			this._requiredIcon.Name = "_requiredIcon";
-			this._requiredIcon.method_0(false);
+			this._requiredIcon.SetSmooth(false);
 			this._requiredIcon.Size = new Size(16, 16);
 			this._requiredIcon.TabIndex = 3;
 			this._requiredIcon.TabStop = false;

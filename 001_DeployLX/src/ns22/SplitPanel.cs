@@ -108,7 +108,7 @@ namespace ns22
 			this._logo.BackColor = Color.Transparent;
 			this._logo.Location = new Point(20, 20);
 			this._logo.Name = "_logo";
-			this._logo.method_0(false);
+			this._logo.SetSmooth(false);
 			this._logo.Size = new Size(130, 115);
 			this._logo.SizeMode = PictureBoxSizeMode.Zoom;
 			this._logo.TabIndex = 3;

@@ -16,7 +16,7 @@ namespace DeployLX.Licensing.v5
 			DoubleBuffered = true;
 		}
 
-		public void method_0(bool smooth)
+		public void SetSmooth(bool smooth)
 		{
 			this.smooth = smooth;
 			Invalidate();
