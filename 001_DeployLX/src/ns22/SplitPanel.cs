@@ -223,11 +223,11 @@ namespace ns22
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this.SidePanel.BackColor = this.HostForm.method_3().method_7()["SidePanel", "Panel", "Base"];
-			this.SidePanel.SetFadeColor(this.HostForm.method_3().method_7()["SideFade", "BaseHighHigh"]);
-			this._sideSplitter.SetFadeColor(this.HostForm.method_3().method_7()["SideSplitter", "BaseHighlight"]);
-			this._sideSplitter.BackColor = this.HostForm.method_3().method_7()["SideSplitterFade", "SidePanel", "Panel", "Base"];
-			Bitmap bitmap = this.HostForm.method_3().method_4()["Side"];
+			this.SidePanel.BackColor = this.HostForm.method_3().Colors["SidePanel", "Panel", "Base"];
+			this.SidePanel.SetFadeColor(this.HostForm.method_3().Colors["SideFade", "BaseHighHigh"]);
+			this._sideSplitter.SetFadeColor(this.HostForm.method_3().Colors["SideSplitter", "BaseHighlight"]);
+			this._sideSplitter.BackColor = this.HostForm.method_3().Colors["SideSplitterFade", "SidePanel", "Panel", "Base"];
+			Bitmap bitmap = this.HostForm.method_3().Images["Side"];
 			// Without a "Side" bitmap, the splitter line serves as the column edge.
 			if (bitmap == null)
 			{
@@ -239,7 +239,7 @@ namespace ns22
 				this._sideSplitter.Visible = false;
 				this.SidePanel.BackgroundImage = this.HostForm.method_34(bitmap, this.SidePanel.BackgroundImage);
 			}
-			this.SidePanel.SetBrand(this.HostForm.method_34(this.HostForm.method_3().method_4()["SideBrand"], this.SidePanel.GetBrand()));
+			this.SidePanel.SetBrand(this.HostForm.method_34(this.HostForm.method_3().Images["SideBrand"], this.SidePanel.GetBrand()));
 			// Theme images apply only when the current one came from the theme, or nothing is set
 			// or pending.
 			if (this._usingThemeIcon || (this._logo.Image == null && this._icon.Image == null && this._pendingLogo == null && this._pendingIcon == null))
@@ -252,7 +252,7 @@ namespace ns22
 					{
 						','
 					});
-					Image image = this.HostForm.method_3().method_4()[array[0], array];
+					Image image = this.HostForm.method_3().Images[array[0], array];
 					if (image != null)
 					{
 						// Up to 48×48 fits the 48-pixel icon box. Anything larger goes to the

@@ -128,7 +128,7 @@ namespace ns29
 			{
 				Text = null;
 			}
-			theme.imethod_0(new ChangeEventHandler(OnThemeChanged));
+			theme.AddChangedHandler(new ChangeEventHandler(OnThemeChanged));
 			_helpIcon.Image = ns20.IconLibrary.smethod_8();
 			BuildSupportPanel();
 		}
@@ -394,9 +394,9 @@ namespace ns29
 				}
 				if (!ReferenceEquals(theme, value))
 				{
-					theme.imethod_1(new ChangeEventHandler(OnThemeChanged));
+					theme.RemoveChangedHandler(new ChangeEventHandler(OnThemeChanged));
 					theme = value;
-					theme.imethod_0(new ChangeEventHandler(OnThemeChanged));
+					theme.AddChangedHandler(new ChangeEventHandler(OnThemeChanged));
 					ApplyTheme();
 				}
 			}
@@ -710,7 +710,7 @@ namespace ns29
 				if (push)
 				{
 					themeStack.Push(theme);
-					theme.imethod_2();
+					theme.Reset();
 					if (themeStack.Count > 1)
 					{
 						object[] array = themeStack.ToArray();
@@ -1151,7 +1151,7 @@ namespace ns29
 				Bitmap bitmap2 = ns16.ImageEffects.smethod_3(bitmap, ns16.ImageEffects.smethod_4(6f));
 				using (Graphics graphics = Graphics.FromImage(bitmap2))
 				{
-					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.method_7()["BaseDarkDark"]));
+					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.Colors["BaseDarkDark"]));
 					graphics.FillRectangle(brush, 0, 0, bitmap2.Width, bitmap2.Height);
 				}
 				transitionOverlay.method_4(bitmap, bitmap2, 50, true);
@@ -1334,36 +1334,36 @@ namespace ns29
 			bool flag = true;
 			// Only the exact string "false" turns text shadows off. An empty shadow color falls
 			// back to black.
-			if (theme.method_10()["UseTextDropShadows"] == "false")
+			if (theme.Settings["UseTextDropShadows"] == "false")
 			{
 				flag = false;
 			}
-			Color color = theme.method_7()["TextShadowColor"];
+			Color color = theme.Colors["TextShadowColor"];
 			if (color == Color.Empty)
 			{
 				color = Color.Black;
 			}
-			Icon = theme.method_5();
-			_headerPanel.BackColor = theme.method_7()["Header", "BaseDark"];
-			_headerPanel.SetFadeColor(theme.method_7()["HeaderFade", "BaseDarkDark"]);
+			Icon = theme.GetFormIcon();
+			_headerPanel.BackColor = theme.Colors["Header", "BaseDark"];
+			_headerPanel.SetFadeColor(theme.Colors["HeaderFade", "BaseDarkDark"]);
 			_supportLabel.Font = BoldFont;
 			_supportLabel.GetShadow().SetEnabled(flag);
 			_supportLabel.GetShadow().SetColor(color);
 			_titleLabel.Font = BoldLargeFont;
 			_titleLabel.GetShadow().SetEnabled(flag);
 			_titleLabel.GetShadow().SetColor(color);
-			_supportLabelGradient.BackColor = theme.method_7()["SupportLabel", "Base"];
-			_supportLabelGradient.SetFadeColor(theme.method_7()["SupportLabelFade", "BaseDark"]);
-			_supportPanel.BackColor = theme.method_7()["SupportPanel", "Base"];
-			_supportPanel.SetFadeColor(theme.method_7()["SupportPanelFade", "BaseLightLight"]);
-			_headerPanelSplitter.SetFadeColor(theme.method_7()["HeaderSplitter", "BaseHighHighHigh"]);
-			_headerPanelSplitter.BackColor = theme.method_7()["HeaderSplitterFade", "Header", "BaseDark"];
-			_titleLabel.ForeColor = theme.method_7()["TitleText", "HeaderText", "Text"];
-			_subTitleLabel.ForeColor = theme.method_7()["SubTitleText", "TitleText", "HeaderText", "Text"];
+			_supportLabelGradient.BackColor = theme.Colors["SupportLabel", "Base"];
+			_supportLabelGradient.SetFadeColor(theme.Colors["SupportLabelFade", "BaseDark"]);
+			_supportPanel.BackColor = theme.Colors["SupportPanel", "Base"];
+			_supportPanel.SetFadeColor(theme.Colors["SupportPanelFade", "BaseLightLight"]);
+			_headerPanelSplitter.SetFadeColor(theme.Colors["HeaderSplitter", "BaseHighHighHigh"]);
+			_headerPanelSplitter.BackColor = theme.Colors["HeaderSplitterFade", "Header", "BaseDark"];
+			_titleLabel.ForeColor = theme.Colors["TitleText", "HeaderText", "Text"];
+			_subTitleLabel.ForeColor = theme.Colors["SubTitleText", "TitleText", "HeaderText", "Text"];
 			_subTitleLabel.GetShadow().SetEnabled(flag);
 			_subTitleLabel.GetShadow().SetColor(color);
-			_supportLabel.ForeColor = theme.method_7()["SupportTitleText", "HeaderText", "Text"];
-			Color color2 = theme.method_7()["SupportLabelText", "Text"];
+			_supportLabel.ForeColor = theme.Colors["SupportTitleText", "HeaderText", "Text"];
+			Color color2 = theme.Colors["SupportLabelText", "Text"];
 			foreach (Control control in _supportPanel.Controls)
 			{
 				if (control is Label && control != _supportLabel)
@@ -1376,12 +1376,12 @@ namespace ns29
 					}
 				}
 			}
-			BackColor = theme.method_7()["Panel", "Base"];
+			BackColor = theme.Colors["Panel", "Base"];
 			foreach (Control control2 in _controlPanel.Controls)
 			{
 				if (control2 is SkinnedButton skinnedButton)
 				{
-					skinnedButton.SetSkin(theme.method_8());
+					skinnedButton.SetSkin(theme.ButtonSkin);
 				}
 				if (!(control2 is Label))
 				{
@@ -1390,15 +1390,15 @@ namespace ns29
 				ThemeLabel themeLabel = control2 as ThemeLabel;
 				if (themeLabel?.GetFirstColorName() != null)
 				{
-					control2.ForeColor = theme.method_7()["@", themeLabel.GetFirstColorName()];
+					control2.ForeColor = theme.Colors["@", themeLabel.GetFirstColorName()];
 				}
 				else if (themeLabel == null || themeLabel.GetLinkUrl() == null)
 				{
-					control2.ForeColor = theme.method_7()["FooterText", "Text"];
+					control2.ForeColor = theme.Colors["FooterText", "Text"];
 				}
 				else
 				{
-					control2.ForeColor = theme.method_7()["FooterLinkText", "FooterText", "Text"];
+					control2.ForeColor = theme.Colors["FooterLinkText", "FooterText", "Text"];
 				}
 				if (control2 is ShadowLabel shadowLabel2)
 				{
@@ -1406,9 +1406,9 @@ namespace ns29
 					shadowLabel2.GetShadow().SetColor(color);
 				}
 			}
-			_supportPanel.BackgroundImage = SelectImage(theme.method_4()["Support"], _supportPanel.BackgroundImage);
-			_supportLabelGradient.BackgroundImage = SelectImage(theme.method_4()["SupportHeader"], _supportLabelGradient.BackgroundImage);
-			Bitmap header = theme.method_4()["Header"];
+			_supportPanel.BackgroundImage = SelectImage(theme.Images["Support"], _supportPanel.BackgroundImage);
+			_supportLabelGradient.BackgroundImage = SelectImage(theme.Images["SupportHeader"], _supportLabelGradient.BackgroundImage);
+			Bitmap header = theme.Images["Header"];
 			if (header != null)
 			{
 				_headerPanelSplitter.Visible = false;
@@ -1418,7 +1418,7 @@ namespace ns29
 			{
 				_headerPanelSplitter.Visible = true;
 			}
-			Bitmap footer = theme.method_4()["Footer"];
+			Bitmap footer = theme.Images["Footer"];
 			// With a footer image, the control panel becomes transparent so the stretched image
 			// shows through. Without one, the control panel copies the bottom panel's gradient.
 			if (footer != null)
@@ -1429,19 +1429,19 @@ namespace ns29
 			}
 			else
 			{
-				_bottomPanel.BackColor = theme.method_7()["Footer"];
-				_bottomPanel.SetFadeColor(theme.method_7()["FooterFade"]);
+				_bottomPanel.BackColor = theme.Colors["Footer"];
+				_bottomPanel.SetFadeColor(theme.Colors["FooterFade"]);
 				_controlPanel.BackColor = _bottomPanel.BackColor;
 				_controlPanel.SetFadeColor(_bottomPanel.GetFadeColor());
 			}
 			_bottomPanel.BackgroundImage = SelectImage(footer, _bottomPanel.BackgroundImage);
-			_logoImage.Image = SelectImage(theme.method_4()["FooterLogo"], _logoImage.Image);
+			_logoImage.Image = SelectImage(theme.Images["FooterLogo"], _logoImage.Image);
 			if (_logoImage.Image != null)
 			{
 				_logoImage.Visible = true;
-				if (theme.method_10()["companyurl"] != null)
+				if (theme.Settings["companyurl"] != null)
 				{
-					_logoImage.Tag = Toolbox.smethod_22(theme.method_10()["companyurl"], licenseSession);
+					_logoImage.Tag = Toolbox.smethod_22(theme.Settings["companyurl"], licenseSession);
 				}
 				else
 				{

@@ -28,39 +28,31 @@ namespace DeployLX.Licensing.v5
 			this.colors = new ThemeTable<Color>(this);
 			this.images = new ThemeTable<Bitmap>(this);
 			this.settings = new ThemeTable<string>(this);
-			imethod_2();
+			Reset();
 		}
 
 		public ThemeTable<Color> Colors { get { return this.colors; } }
 
-		public ThemeTable<Color> method_7() { return Colors; }
-
 		public ThemeTable<Bitmap> Images { get { return this.images; } }
 
-		public ThemeTable<Bitmap> method_4() { return Images; }
-
 		public ThemeTable<string> Settings { get { return this.settings; } }
-
-		public ThemeTable<string> method_10() { return Settings; }
 
 		/// <summary>
 		/// The image buttons are drawn with, or null for plain buttons.
 		/// </summary>
 		public object ButtonSkin { get { return Images["ButtonSkin"]; } }
 
-		public object method_8() { return ButtonSkin; }
+		public Icon GetFormIcon() { return IconLibrary.smethod_13(); }
 
-		public Icon method_5() { return IconLibrary.smethod_13(); }
+		public void AddChangedHandler(ChangeEventHandler handler) { this.changed += handler; }
 
-		public void imethod_0(ChangeEventHandler handler) { this.changed += handler; }
-
-		public void imethod_1(ChangeEventHandler handler) { this.changed -= handler; }
+		public void RemoveChangedHandler(ChangeEventHandler handler) { this.changed -= handler; }
 
 		/// <summary>
 		/// Back to the palette of the base colour, without images or settings; listeners are not
 		/// told, as whoever resets the theme applies it.
 		/// </summary>
-		public void imethod_2()
+		public void Reset()
 		{
 			this.colors.Clear();
 			this.images.Clear();
