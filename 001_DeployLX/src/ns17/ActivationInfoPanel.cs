@@ -109,7 +109,7 @@ namespace ns17
 			ActivationLimit limit = this.License as ActivationLimit;
 			if (this._showRequired)
 			{
-				this._requiredIcon.Image = IconLibrary.smethod_10();
+				this._requiredIcon.Image = IconLibrary.GetSmallInfoIcon();
 				this._requiredSummary.Text = DeployLX.Licensing.v5.ActivationLimit.smethod_4(limit, context);
 			}
 			// These three lines always appear, in this order.
@@ -130,7 +130,7 @@ namespace ns17
 		private void AddInfoLine(string text)
 		{
 			ShadowLabel newLabel = new ShadowLabel();
-			newLabel.Image = IconLibrary.smethod_5();
+			newLabel.Image = IconLibrary.GetBulletIcon();
 			newLabel.BackColor = Color.Transparent;
 			newLabel.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
 			newLabel.SetShadowOffset(new Point(0, -1));

@@ -212,10 +212,10 @@ namespace ns18
 			catch (InvalidOperationException)
 			{
 			}
-			this._activateOnline.Image = IconLibrary.smethod_7();
-			this._activateManually.Image = IconLibrary.smethod_7();
-			this._requiredSummary.Image = IconLibrary.smethod_10();
-			this._moreAboutActivationLink.Image = IconLibrary.smethod_10();
+			this._activateOnline.Image = IconLibrary.GetActivateIcon();
+			this._activateManually.Image = IconLibrary.GetActivateIcon();
+			this._requiredSummary.Image = IconLibrary.GetSmallInfoIcon();
+			this._moreAboutActivationLink.Image = IconLibrary.GetSmallInfoIcon();
 			// The new-serial link is shown according to imethod_4().method_33().
 			this._newSerial.Visible = activationLimit.imethod_4().method_33();
 			// With no entries in imethod_2, the online button is hidden. The manual button then

@@ -276,15 +276,15 @@ namespace ns22
 							string name = array2[i];
 							if (name == "DefaultInfoIcon")
 							{
-								this.Icon = IconLibrary.smethod_2();
+								this.Icon = IconLibrary.GetInfoIcon();
 							}
 							else if (name == "DefaultWarningIcon")
 							{
-								this.Icon = IconLibrary.smethod_4();
+								this.Icon = IconLibrary.GetWarningIcon();
 							}
 							else
 							{
-								this.Icon = IconLibrary.smethod_3();
+								this.Icon = IconLibrary.GetDefaultIcon();
 							}
 							if (this.Icon != null)
 							{
@@ -295,7 +295,7 @@ namespace ns22
 				}
 				else
 				{
-					this.Icon = IconLibrary.smethod_3();
+					this.Icon = IconLibrary.GetDefaultIcon();
 				}
 				this._usingThemeIcon = true;
 			}

@@ -60,7 +60,7 @@ namespace ns25
 				this.progressTimer.Interval = 1000;
 				this.progressTimer.Tick += new EventHandler(this.ProgressTimer_Tick);
 			}
-			this._errorImage.Image = IconLibrary.smethod_1();
+			this._errorImage.Image = IconLibrary.GetErrorIcon();
 			this.limits = limits;
 			// Renewal wording applies only if every limit's imethod_12 returns true; an empty
 			// array keeps it true.
@@ -234,7 +234,7 @@ namespace ns25
 			this.retryButton.Click += new EventHandler(this.RetryButton_Click);
 			this.retryButton.Visible = !base.IsRunning;
 			this.backButton = base.CreateDefaultButton("UI_GoBack");
-			this.backButton.Image = IconLibrary.smethod_0();
+			this.backButton.Image = IconLibrary.GetLeftArrow();
 			this.backButton.TextImageRelation = TextImageRelation.ImageBeforeText;
 			this.backButton.Click += new EventHandler(this.BackButton_Click);
 			this.backButton.Visible = !base.IsRunning;

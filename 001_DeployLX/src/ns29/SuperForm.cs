@@ -109,7 +109,7 @@ namespace ns29
 			InitializeComponent();
 			AutoScaleMode = AutoScaleMode.Dpi;
 			BackColor = SuperFormTheme.DefaultBaseColor;
-			Icon = ns20.IconLibrary.smethod_13();
+			Icon = ns20.IconLibrary.GetFormIcon();
 			transitionOverlay = new ns10.Control0();
 			transitionOverlay.SetBounds(0, 0, _clientPanel.Width, _clientPanel.Height);
 			transitionOverlay.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
@@ -129,7 +129,7 @@ namespace ns29
 				Text = null;
 			}
 			theme.AddChangedHandler(new ChangeEventHandler(OnThemeChanged));
-			_helpIcon.Image = ns20.IconLibrary.smethod_8();
+			_helpIcon.Image = ns20.IconLibrary.GetHelpIcon();
 			BuildSupportPanel();
 		}
 

@@ -257,7 +257,7 @@ namespace ns6
 			button.Click += this.Activate_Click;
 			this.HostForm.AcceptButton = button;
 			button = this.CreateDefaultButton("UI_GoBack");
-			button.Image = IconLibrary.smethod_0();
+			button.Image = IconLibrary.GetLeftArrow();
 			button.TextImageRelation = TextImageRelation.ImageBeforeText;
 			button.Click += this.GoBack_Click;
 			this.HostForm.CancelButton = button;

@@ -179,7 +179,7 @@ namespace ns9
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
 				_privacyPolicyLink.SetLinkUrl(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
-				_privacyPolicyLink.Image = IconLibrary.smethod_15();
+				_privacyPolicyLink.Image = IconLibrary.GetPageIcon();
 			} else _privacyPolicyLink.Visible = false;
 			
 			this._activateOption.Visible = limit.GetShowActivationOption();
@@ -526,7 +526,7 @@ namespace ns9
 				this._regControlsPanel.Controls.Add(label);
 				this._nextRowTop += label.Height + 3;
 				if (required) {
-					BufferedPictureBox requiredMarker = new BufferedPictureBox() { Image = IconLibrary.smethod_12() };
+					BufferedPictureBox requiredMarker = new BufferedPictureBox() { Image = IconLibrary.GetRequiredIcon() };
 					// Centers the 8x8 required marker on the label. With a 16-pixel label the
 					// marker sits 4 pixels below label.Top.
 					requiredMarker.SetBounds(label.Right + 2, ((label.Height - 8) / 2) + label.Top, 8, 8);

@@ -42,7 +42,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		public object ButtonSkin { get { return Images["ButtonSkin"]; } }
 
-		public Icon GetFormIcon() { return IconLibrary.smethod_13(); }
+		public Icon GetFormIcon() { return IconLibrary.GetFormIcon(); }
 
 		public void AddChangedHandler(ChangeEventHandler handler) { this.changed += handler; }
 
