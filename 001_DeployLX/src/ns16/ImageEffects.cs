@@ -10,12 +10,12 @@ namespace ns16
 	/// </summary>
 	internal static class ImageEffects
 	{
-		public static BlurFilter smethod_4(float radius) { return new BlurFilter((int)Math.Round(radius)); }
+		public static BlurFilter CreateBlurFilter(float radius) { return new BlurFilter((int)Math.Round(radius)); }
 
 		/// <summary>
 		/// A blurred copy of source.
 		/// </summary>
-		public static Bitmap smethod_3(Bitmap source, BlurFilter filter)
+		public static Bitmap Blur(Bitmap source, BlurFilter filter)
 		{
 			Bitmap result = source.Clone(new Rectangle(0, 0, source.Width, source.Height), PixelFormat.Format32bppArgb);
 			BitmapData data = result.LockBits(new Rectangle(0, 0, result.Width, result.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb);

@@ -1148,7 +1148,7 @@ namespace ns29
 					return;
 				}
 				// Blur radius 6, then a 64/255 (about 25%) tint of BaseDarkDark.
-				Bitmap bitmap2 = ns16.ImageEffects.smethod_3(bitmap, ns16.ImageEffects.smethod_4(6f));
+				Bitmap bitmap2 = ns16.ImageEffects.Blur(bitmap, ns16.ImageEffects.CreateBlurFilter(6f));
 				using (Graphics graphics = Graphics.FromImage(bitmap2))
 				{
 					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.Colors["BaseDarkDark"]));
