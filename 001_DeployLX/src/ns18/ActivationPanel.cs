@@ -291,12 +291,12 @@ namespace ns18
 						// before scaling.
 						if (limits.Length < 4)
 						{
-							shadowLabel.Height = (int)(43f * DpiScale.sizeF_0.Height);
+							shadowLabel.Height = (int)(43f * DpiScale.Factor.Height);
 							shadowLabel.SetThemeFont(ThemeFont.Medium);
 						}
 						else
 						{
-							shadowLabel.Height = (int)(30f * DpiScale.sizeF_0.Height);
+							shadowLabel.Height = (int)(30f * DpiScale.Factor.Height);
 						}
 						shadowLabel.TextAlign = ContentAlignment.BottomLeft;
 						shadowLabel.Text = status;

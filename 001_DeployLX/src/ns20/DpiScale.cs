@@ -10,8 +10,6 @@ namespace ns20
 	{
 		public static readonly SizeF Factor = Measure();
 
-		public static SizeF sizeF_0 { get { return Factor; } }
-
 		private static SizeF Measure()
 		{
 			try

@@ -164,7 +164,7 @@ namespace ns25
 			this._successLabel.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._successLabel.Visible = false;
 			this._successLabel.BackColor = System.Drawing.Color.Transparent;
-			this._successLabel.Scale(DpiScale.sizeF_0);
+			this._successLabel.Scale(DpiScale.Factor);
 			base.Controls.Add(this._successLabel);
 			base.Controls.Add(this._errorPanel);
 			base.Controls.Add(this._extendingNotice);

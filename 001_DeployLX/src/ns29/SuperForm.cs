@@ -947,7 +947,7 @@ namespace ns29
 			{
 				spacing = 8;
 			}
-			spacing = (int)Math.Round((double)(spacing * ns20.DpiScale.sizeF_0.Width), 0);
+			spacing = (int)Math.Round((double)(spacing * ns20.DpiScale.Factor.Width), 0);
 			controlPanelOffset += spacing + control.Width;
 			// Top 0 means "center vertically in the panel".
 			if (control.Top == 0)
@@ -1015,13 +1015,13 @@ namespace ns29
 			// The title is 18 or 30 px scaled by DpiScale. At factor 1.5 that gives 27 or 45.
 			if (subTitle != null)
 			{
-				_titleLabel.Height = (int)(18f * ns20.DpiScale.sizeF_0.Height);
+				_titleLabel.Height = (int)(18f * ns20.DpiScale.Factor.Height);
 				_subTitleLabel.Visible = true;
 			}
 			else
 			{
 				_subTitleLabel.Visible = false;
-				_titleLabel.Height = (int)(30f * ns20.DpiScale.sizeF_0.Height);
+				_titleLabel.Height = (int)(30f * ns20.DpiScale.Factor.Height);
 			}
 		}
 
@@ -1032,11 +1032,11 @@ namespace ns29
 			// call.
 			if (!(form is ns25.ProxyForm proxyForm))
 			{
-				form.Scale(ns20.DpiScale.sizeF_0);
+				form.Scale(ns20.DpiScale.Factor);
 			}
 			else if (!proxyForm.bool_0)
 			{
-				proxyForm.Scale(ns20.DpiScale.sizeF_0);
+				proxyForm.Scale(ns20.DpiScale.Factor);
 				proxyForm.bool_0 = true;
 			}
 			if (licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4())
@@ -1250,8 +1250,8 @@ namespace ns29
 			// item height plus scaled spacing.
 			control.Top = _supportPanel.Height;
 			control.Width = _supportPanel.Width - 16;
-			control.Height = (int)(control.Height * ns20.DpiScale.sizeF_0.Height);
-			_supportPanel.Height += control.Height + (int)(spacing * ns20.DpiScale.sizeF_0.Height);
+			control.Height = (int)(control.Height * ns20.DpiScale.Factor.Height);
+			_supportPanel.Height += control.Height + (int)(spacing * ns20.DpiScale.Factor.Height);
 			_supportPanel.Controls.Add(control);
 			control.MouseEnter += _supportLabelGradient_MouseEnter;
 			control.MouseLeave += _supportLabelGradient_MouseLeave;
@@ -1266,11 +1266,11 @@ namespace ns29
 				label2.Text = detail;
 				label2.Font = new Font(Font.FontFamily, 7.5f, FontStyle.Regular);
 				label2.Left = 16;
-				label2.Top = (int)(_supportPanel.Height - Font.Size * ns20.DpiScale.sizeF_0.Height + 3f);
+				label2.Top = (int)(_supportPanel.Height - Font.Size * ns20.DpiScale.Factor.Height + 3f);
 				label2.Width = _supportPanel.Width - 24;
 				label2.BackColor = Color.Transparent;
 				label2.ForeColor = Color.White;
-				_supportPanel.Height = label2.Bottom + (int)(10f * ns20.DpiScale.sizeF_0.Height);
+				_supportPanel.Height = label2.Bottom + (int)(10f * ns20.DpiScale.Factor.Height);
 				_supportPanel.Controls.Add(label2);
 				label2.BringToFront();
 				label2.MouseEnter += _supportLabelGradient_MouseEnter;

@@ -546,7 +546,7 @@ namespace ns9
 			// Panel height grows with the rows plus 32 scaled pixels of padding, capped at 235
 			// scaled pixels. At scale 1.0 with _nextRowTop 180, the height is min(212, 235) = 212.
 			// Past 203 it stays at 235 and the inner panel scrolls.
-			this._registrationPanel.Height = Math.Min(this._nextRowTop + (int)(32f * DpiScale.sizeF_0.Height), (int)(235f * DpiScale.sizeF_0.Height));
+			this._registrationPanel.Height = Math.Min(this._nextRowTop + (int)(32f * DpiScale.Factor.Height), (int)(235f * DpiScale.Factor.Height));
 			// Keeps the activation checkbox 4 pixels below the panel, which moves on every added
 			// row.
 			this._activateOption.Top = this._registrationPanel.Bottom + 4;
