@@ -15,7 +15,7 @@ namespace ns25
 		/// <summary>
 		/// Set once the form has been scaled to the screen.
 		/// </summary>
-		public bool bool_0;
+		public bool Scaled;
 
 		private readonly TextBox address = new TextBox();
 		private readonly TextBox user = new TextBox();

@@ -1028,16 +1028,16 @@ namespace ns29
 		internal DialogResult ShowChildDialog(Form form)
 		{
 			ns3.Guard.smethod_1(form, "form");
-			// A ProxyForm is scaled only once, tracked by bool_0. Other forms are scaled on every
+			// A ProxyForm is scaled only once, tracked by Scaled. Other forms are scaled on every
 			// call.
 			if (!(form is ns25.ProxyForm proxyForm))
 			{
 				form.Scale(ns20.DpiScale.Factor);
 			}
-			else if (!proxyForm.bool_0)
+			else if (!proxyForm.Scaled)
 			{
 				proxyForm.Scale(ns20.DpiScale.Factor);
-				proxyForm.bool_0 = true;
+				proxyForm.Scaled = true;
 			}
 			if (licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4())
 			{
