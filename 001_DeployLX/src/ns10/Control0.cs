@@ -27,22 +27,22 @@ namespace ns10
 			this.timer.Tick += new EventHandler(OnTick);
 		}
 
-		public void method_0(EventHandler handler) { this.completed += handler; }
+		public void AddCompletedHandler(EventHandler handler) { this.completed += handler; }
 
 		/// <summary>
 		/// True while a fade runs.
 		/// </summary>
-		public bool method_3() { return this.timer.Enabled; }
+		public bool IsFading() { return this.timer.Enabled; }
 
 		/// <summary>
 		/// Shows from at once; with to, fades into it over milliseconds, then hides.
 		/// </summary>
-		public void method_5(Bitmap from, Bitmap to, int milliseconds) { method_4(from, to, milliseconds, false); }
+		public void ShowTransition(Bitmap from, Bitmap to, int milliseconds) { ShowTransition(from, to, milliseconds, false); }
 
 		/// <summary>
-		/// As method_5; with keep the overlay stays, showing to, when the fade ends.
+		/// As ShowTransition without keep; with keep the overlay stays, showing to, when the fade ends.
 		/// </summary>
-		public void method_4(Bitmap from, Bitmap to, int milliseconds, bool keep)
+		public void ShowTransition(Bitmap from, Bitmap to, int milliseconds, bool keep)
 		{
 			Release(this.from, from, to);
 			Release(this.to, from, to);

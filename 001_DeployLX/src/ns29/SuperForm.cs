@@ -114,7 +114,7 @@ namespace ns29
 			transitionOverlay.SetBounds(0, 0, _clientPanel.Width, _clientPanel.Height);
 			transitionOverlay.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
 			transitionOverlay.Visible = false;
-			transitionOverlay.method_0(new EventHandler(OnTransitionCompleted));
+			transitionOverlay.AddCompletedHandler(new EventHandler(OnTransitionCompleted));
 			Controls.Add(transitionOverlay);
 			startPage = new ns27.Control4();
 			startPage.HostForm = this;
@@ -702,7 +702,7 @@ namespace ns29
 				{
 					// The old frame is shown at once with duration 0, which hides the rebuild
 					// below.
-					transitionOverlay.method_5(before, null, 0);
+					transitionOverlay.ShowTransition(before, null, 0);
 				}
 				// Stack.ToArray lists the newest entry first, so the last element is the oldest
 				// saved theme. For example, pushing T2 onto [T1] gives {T2, T1}, and the theme
@@ -776,7 +776,7 @@ namespace ns29
 						_hostPanel.Controls.Add(page);
 						page.OnVisibleChanged(false);
 						after = CaptureClient();
-						transitionOverlay.method_5(before, after, 65);
+						transitionOverlay.ShowTransition(before, after, 65);
 					}
 					else
 					{
@@ -1002,7 +1002,7 @@ namespace ns29
 			headerRequested = true;
 			// The header is animated only when visible, its visibility actually changes, no
 			// transition is running and the page is idle. Otherwise it is set directly.
-			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.method_3() && currentPage != null && !currentPage.IsRunning)
+			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.IsFading() && currentPage != null && !currentPage.IsRunning)
 			{
 				SetControlsVisible(TriBool.smethod_2(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
 			}
@@ -1062,7 +1062,7 @@ namespace ns29
 					}
 					// After the dialog, the plain snapshot replaces the blur and the overlay is
 					// hidden.
-					transitionOverlay.method_5(bitmap, null, 0);
+					transitionOverlay.ShowTransition(bitmap, null, 0);
 					if (transitionOverlay.InvokeRequired)
 					{
 						transitionOverlay.Invoke(new MethodInvoker(transitionOverlay.Update));
@@ -1106,7 +1106,7 @@ namespace ns29
 				before = CaptureClient();
 				if (before != null)
 				{
-					transitionOverlay.method_5(before, null, 0);
+					transitionOverlay.ShowTransition(before, null, 0);
 				}
 			}
 			// Default toggles each control. Any other value sets all of them to that value.
@@ -1128,7 +1128,7 @@ namespace ns29
 			if (useEffects)
 			{
 				after = CaptureClient();
-				transitionOverlay.method_5(before, after, 100);
+				transitionOverlay.ShowTransition(before, after, 100);
 			}
 		}
 
@@ -1154,7 +1154,7 @@ namespace ns29
 					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.Colors["BaseDarkDark"]));
 					graphics.FillRectangle(brush, 0, 0, bitmap2.Width, bitmap2.Height);
 				}
-				transitionOverlay.method_4(bitmap, bitmap2, 50, true);
+				transitionOverlay.ShowTransition(bitmap, bitmap2, 50, true);
 			}
 		}
 
