@@ -839,7 +839,7 @@ namespace ns29
 			if (pageStack.Count > 0)
 			{
 				App.Collections.Control3 control = pageStack.Peek() as App.Collections.Control3;
-				control.delegate20_0 = OnPageResult;
+				control.PendingCallback = OnPageResult;
 				waitStack.Push(control);
 				int count = waitStack.Count;
 				while (waitStack.Count == count && !IsDisposed && !isClosed)
@@ -883,10 +883,10 @@ namespace ns29
 			if (pageStack.Count > 0)
 			{
 				App.Collections.Control3 control = pageStack.Pop() as App.Collections.Control3;
-				if (control.delegate20_0 != null)
+				if (control.PendingCallback != null)
 				{
-					ns2.ActivationCallback callback = control.delegate20_0;
-					control.delegate20_0 = null;
+					ns2.ActivationCallback callback = control.PendingCallback;
+					control.PendingCallback = null;
 					object obj = null;
 					// The page below is captured before the callback runs, so a page pushed by the
 					// callback can be detected afterwards.
