@@ -22,7 +22,7 @@ namespace ns17
 		/// </summary>
 		public ActivationInfoPanel(ActivationLimit limit, bool showRequired) : base(limit)
 		{
-			this.InitializeComponent_1();
+			this.InitializeComponent();
 			this._requiredIcon.Visible = showRequired;
 			this._requiredSummary.Visible = showRequired;
 			this._showRequired = showRequired;
@@ -34,7 +34,7 @@ namespace ns17
 			base.Dispose(disposing);
 		}
 
-		private void InitializeComponent_1()
+		private void InitializeComponent()
 		{
 			this._activateTitle = new ShadowLabel();  
 			this._summaryNotice = new ShadowLabel();  

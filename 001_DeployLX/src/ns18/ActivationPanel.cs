@@ -20,7 +20,7 @@ namespace ns18
 	{
 		public ActivationPanel(ActivationLimit limit) : base(limit)
 		{
-			this.InitializeComponent_1();
+			this.InitializeComponent();
 		}
 
 		/// <summary>
@@ -35,7 +35,7 @@ namespace ns18
 			base.Dispose(disposing);
 		}
 
-		private void InitializeComponent_1()
+		private void InitializeComponent()
 		{
 			this._statusPanel = new BufferedPanel();  
 			this._extend = new Button();  
