@@ -22,9 +22,9 @@ namespace ns24
 	{
 		OnlineActivationJob _requestJob;
 		System.Windows.Forms.Timer _timer;
-		private System.Windows.Forms.Button _cancel;
-		private System.Windows.Forms.Button button2;
-		private System.Windows.Forms.Button button3;
+		private System.Windows.Forms.Button _goBack;
+		private System.Windows.Forms.Button _stop;
+		private System.Windows.Forms.Button _retry;
 		private System.Windows.Forms.ProgressBar _progressing;
 		private ShadowLabel _activatingNotice;
 		private Panel _errorPanel;
@@ -185,32 +185,32 @@ namespace ns24
 
         /// <summary>
         /// The Stop/Cancel button label and the visibility of Retry and Go Back depend on whether
-        /// the page opens while the job is running. Esc maps to button2 and Enter to Retry.
+        /// the page opens while the job is running. Esc maps to Stop/Cancel and Enter to Retry.
         /// </summary>
         protected internal override void InitializePanel()
         {
             if (IsRunning)
             {
-                this.button2 = this.CreateButton("UI_Stop", 30);
+                this._stop = this.CreateButton("UI_Stop", 30);
             }
             else
             {
-                this.button2 = this.CreateButton("UI_Cancel", 30);
+                this._stop = this.CreateButton("UI_Cancel", 30);
             }
-            this.button2.Click += new System.EventHandler(button2_Click);
+            this._stop.Click += new System.EventHandler(_stop_Click);
 
-            this.button3 = this.CreateDefaultButton("UI_Retry");
-            this.button3.Click += new System.EventHandler(this.button3_Click);
-            this.button3.Visible = !IsRunning;
+            this._retry = this.CreateDefaultButton("UI_Retry");
+            this._retry.Click += new System.EventHandler(this._retry_Click);
+            this._retry.Visible = !IsRunning;
 
-			this._cancel = this.CreateDefaultButton("UI_GoBack");
-			this._cancel.Image = IconLibrary.GetLeftArrow();
-			this._cancel.TextImageRelation = TextImageRelation.ImageBeforeText;
-			this._cancel.Click += new System.EventHandler(this._cancel_Click);
-			this._cancel.Visible = !IsRunning;
+			this._goBack = this.CreateDefaultButton("UI_GoBack");
+			this._goBack.Image = IconLibrary.GetLeftArrow();
+			this._goBack.TextImageRelation = TextImageRelation.ImageBeforeText;
+			this._goBack.Click += new System.EventHandler(this._goBack_Click);
+			this._goBack.Visible = !IsRunning;
 
-			this.HostForm.CancelButton = this.button2;
-			this.HostForm.AcceptButton = this.button3;
+			this.HostForm.CancelButton = this._stop;
+			this.HostForm.AcceptButton = this._retry;
 		}
 
 		private void _requestJob_WorkerStopped(object sender, System.EventArgs e)
@@ -251,7 +251,7 @@ namespace ns24
 
 		private void _requestJob_WorkerStopped_Success()
 		{
-			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Default), new Control[] { this._successLabel, this._progressing, this.button2, this._activatingNotice });
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Default), new Control[] { this._successLabel, this._progressing, this._stop, this._activatingNotice });
 
 			this.RefreshHost();
 			
@@ -263,23 +263,23 @@ namespace ns24
 
 		private void _requestJob_WorkerStopped_ErrorsOccurred()
 		{
-			// The job has stopped, so button2 now navigates away rather than stopping anything.
+			// The job has stopped, so _stop now navigates away rather than stopping anything.
 			// Its label changes to match.
-			this.button2.Text = Localizer.GetString("UI_Cancel");
-			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Yes), new Control[] { _errorPanel, this.button3, this._cancel });
-			this.button3.Select();
+			this._stop.Text = Localizer.GetString("UI_Cancel");
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Yes), new Control[] { _errorPanel, this._retry, this._goBack });
+			this._retry.Select();
 			// Blocks style stops the marquee animation. A retry restores it only when no fallback
 			// timer exists.
 			_progressing.Style = ProgressBarStyle.Blocks;
 		}
 
-		private void button3_Click(object sender, System.EventArgs e)
+		private void _retry_Click(object sender, System.EventArgs e)
 		{
 			// Retry puts the page back into the running layout before the new job starts, so
-			// button2 stops the job again.
-			this.button2.Text = Localizer.GetString("UI_Stop");
+			// _stop stops the job again.
+			this._stop.Text = Localizer.GetString("UI_Stop");
 			// retry
-			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.No), new Control[] { this._errorPanel, this.button3, this._cancel });
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.No), new Control[] { this._errorPanel, this._retry, this._goBack });
 			if (this._timer != null) this._timer.Enabled = true;
 			else _progressing.Style = ProgressBarStyle.Marquee;
 			this.StartActivation();
@@ -304,7 +304,7 @@ namespace ns24
 			this.RequestTransition((ActivationChoice.CloseWithSuccessAndClearData | ActivationChoice.CloseWithSuccess));
 		}
 
-		private void _cancel_Click(object sender, EventArgs e)
+		private void _goBack_Click(object sender, EventArgs e)
 		{
 			this.RequestTransition(ActivationChoice.GoToFirstPanel);
 		}
@@ -323,7 +323,7 @@ namespace ns24
 			}
 		}
 
-		private void button2_Click(object sender, System.EventArgs e)
+		private void _stop_Click(object sender, System.EventArgs e)
 		{
 			// A first press stops the running job. A press after it has stopped goes back to the
 			// first panel.
