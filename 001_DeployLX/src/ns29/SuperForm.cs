@@ -142,9 +142,9 @@ namespace ns29
 		{
 			if (themeTimer == null)
 			{
-				themeTimer = new System.Threading.Timer(new TimerCallback(OnThemeTimer), null, -1, -1);
+				themeTimer = new System.Threading.Timer(new TimerCallback(OnThemeTimer), null, Timeout.Infinite, Timeout.Infinite);
 			}
-			themeTimer.Change(100, -1);
+			themeTimer.Change(100, Timeout.Infinite);
 		}
 
 		private void OnThemeTimer(object state)
@@ -260,7 +260,7 @@ namespace ns29
 			_supportPanel.Name = "_supportPanel";
 			_supportPanel.Size = new Size(170, 19);
 			_supportPanel.TabIndex = 5;
-			_supportLabelGradient.SetFadeColor(Color.FromArgb(55, 88, 148));
+			_supportLabelGradient.SetFadeColor(SuperFormTheme.DefaultBaseColor);
 			_supportLabelGradient.BackgroundImageLayout = ImageLayout.None;
 			_supportLabelGradient.Controls.Add(_supportLabel);
 			_supportLabelGradient.SetGradientStart(new Point(140, 0));
@@ -661,7 +661,6 @@ namespace ns29
 			{
 				Thread.CurrentThread.Priority = ThreadPriority.Highest;
 				Bitmap before = null;
-				Bitmap after = null;
 				if (InvokeRequired)
 				{
 					Invoke(new NavigateInvoker(ShowPage), page, push);
@@ -675,7 +674,6 @@ namespace ns29
 					resetNavigation = false;
 				}
 				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
-				bool flag2 = flag;
 				if (flag)
 				{
 					before = CaptureClient();
@@ -698,7 +696,7 @@ namespace ns29
 				// Cleared here so the header stays visible only if the new page calls SetHeader
 				// during InitializePanel.
 				headerRequested = false;
-				if (flag2 && before != null)
+				if (flag && before != null)
 				{
 					// The old frame is shown at once with duration 0, which hides the rebuild
 					// below.
@@ -770,13 +768,12 @@ namespace ns29
 				{
 					// With a transition, OnVisibleChanged(true) is delayed until
 					// OnTransitionCompleted. Without one, it runs here.
-					if (flag2 && before != null)
+					if (flag && before != null)
 					{
 						_hostPanel.Controls.Clear();
 						_hostPanel.Controls.Add(page);
 						page.OnVisibleChanged(false);
-						after = CaptureClient();
-						transitionOverlay.ShowTransition(before, after, 65);
+						transitionOverlay.ShowTransition(before, CaptureClient(), 65);
 					}
 					else
 					{
@@ -947,7 +944,7 @@ namespace ns29
 			{
 				spacing = 8;
 			}
-			spacing = (int)Math.Round((double)(spacing * ns20.DpiScale.Factor.Width), 0);
+			spacing = (int)Math.Round(spacing * ns20.DpiScale.Factor.Width, 0);
 			controlPanelOffset += spacing + control.Width;
 			// Top 0 means "center vertically in the panel".
 			if (control.Top == 0)
@@ -1100,7 +1097,6 @@ namespace ns29
 			}
 			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
 			Bitmap before = null;
-			Bitmap after = null;
 			if (useEffects)
 			{
 				before = CaptureClient();
@@ -1127,8 +1123,7 @@ namespace ns29
 			}
 			if (useEffects)
 			{
-				after = CaptureClient();
-				transitionOverlay.ShowTransition(before, after, 100);
+				transitionOverlay.ShowTransition(before, CaptureClient(), 100);
 			}
 		}
 
@@ -1255,7 +1250,7 @@ namespace ns29
 			_supportPanel.Controls.Add(control);
 			control.MouseEnter += _supportLabelGradient_MouseEnter;
 			control.MouseLeave += _supportLabelGradient_MouseLeave;
-			if (control is Label label && label is ShadowLabel shadowLabel)
+			if (control is ShadowLabel shadowLabel)
 			{
 				shadowLabel.AddClickHandler(new EventHandler(OnSupportLinkClicked));
 				shadowLabel.GetShadow().SetOpacity(32);
