@@ -26,7 +26,7 @@ namespace ns22
 				if (control != null)
 				{
 					GraphicsState gstate = e.Graphics.Save();
-					e.Graphics.TranslateTransform((float)(-this.Left), (float)(-this.Top));
+					e.Graphics.TranslateTransform(-this.Left, -this.Top);
 					control.PaintBackgroundImage(e);
 					e.Graphics.Restore(gstate);
 					return;
@@ -268,12 +268,11 @@ namespace ns22
 					}
 					else
 					{
-						string[] array2 = array;
 						// Maps each name to a built-in icon, with unknown names getting the
 						// default, and stops at the first non-null result.
-						for (int i = 0; i < array2.Length; i++)
+						for (int i = 0; i < array.Length; i++)
 						{
-							string name = array2[i];
+							string name = array[i];
 							if (name == "DefaultInfoIcon")
 							{
 								this.Icon = IconLibrary.GetInfoIcon();
