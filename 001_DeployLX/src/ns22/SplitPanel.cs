@@ -270,9 +270,8 @@ namespace ns22
 					{
 						// Maps each name to a built-in icon, with unknown names getting the
 						// default, and stops at the first non-null result.
-						for (int i = 0; i < array.Length; i++)
+						foreach (string name in array)
 						{
-							string name = array[i];
 							if (name == "DefaultInfoIcon")
 							{
 								this.Icon = IconLibrary.GetInfoIcon();

@@ -45,7 +45,7 @@ namespace ns25
 
 		private DeployLX.Licensing.v5.ShadowLabel _successLabel;
 
-		public ExtendOnlinePanel(DeployLX.Licensing.v5.Limit[] limits) : base((DeployLX.Licensing.v5.Limit)null)
+		public ExtendOnlinePanel(DeployLX.Licensing.v5.Limit[] limits) : base(null)
 		{
 			this.InitializeComponent();
 			// If setting Marquee throws, a one-second timer steps the bar instead. progressTimer
@@ -180,10 +180,8 @@ namespace ns25
 			base.DestroyHandle();
 			if (this.tasks != null)
 			{
-				ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-				for (int i = 0; i < array.Length; i++)
+				foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 				{
-					ExtendOnlinePanel.ExtensionTask task = array[i];
 					// Operations not yet finished get the same method_2 call the Stop button uses.
 					if (task.Operation != null && !task.Operation.method_0())
 					{
@@ -253,10 +251,8 @@ namespace ns25
 			bool allDone = true;
 			bool goBack = false;
 			bool finish = false;
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				if (task != null)
 				{
 					// The method returns while any operation is still running, so only the last
@@ -332,10 +328,8 @@ namespace ns25
 		private void StopButton_Click(object sender, EventArgs e)
 		{
 			bool allDone = true;
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				// When all operations are already finished, Stop acts as Cancel; otherwise it
 				// calls method_2 on each and the panel stays.
 				allDone &= task.Operation.method_0();
@@ -345,11 +339,9 @@ namespace ns25
 				this.RequestTransition(ActivationChoice.Cancel);
 				return;
 			}
-			ExtendOnlinePanel.ExtensionTask[] array2 = this.tasks;
-			for (int j = 0; j < array2.Length; j++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task2 = array2[j];
-				task2.Operation.method_2();
+				task.Operation.method_2();
 			}
 		}
 
@@ -362,10 +354,8 @@ namespace ns25
 			{
 				this._progressing.Value = this._progressing.Minimum;
 			}
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				if (task.Operation != null && !task.Operation.method_0())
 				{
 					return;
