@@ -271,7 +271,7 @@ namespace ns18
 			int top = 0;
 			// Cleared first so repeated initialization does not stack status rows.
 			this._statusPanel.Controls.Clear();
-			Limit[] limits = ((ActivationLimit)this.License).method_68("Unactivated").method_25();
+			Limit[] limits = activationLimit.method_68("Unactivated").method_25();
 			if (limits != null)
 			{
 				foreach (IExtendableLimit extendable in limits)
