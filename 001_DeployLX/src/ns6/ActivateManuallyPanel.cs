@@ -327,12 +327,7 @@ namespace ns6
 			string text = (this.License as ActivationLimit).method_47();
 			// The three values fill SerialNumber, MachineCode and ReferenceId by position, so the
 			// profile text becomes ReferenceId.
-			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.smethod_0(text, new string[]
-			{
-				"SerialNumber",
-				"MachineCode",
-				"ReferenceId"
-			}, new string[]
+			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.smethod_0(text, ActivationLimit.EmailTemplateVariables, new string[]
 			{
 				this._serialNumber.Text,
 				this._machineCode.Text,
