@@ -129,15 +129,14 @@ namespace ns17
 		/// </summary>
 		private void AddInfoLine(string text)
 		{
-			ShadowLabel newLabel = new ShadowLabel();
-			newLabel.Image = IconLibrary.GetBulletIcon();
-			newLabel.BackColor = Color.Transparent;
-			newLabel.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
-			newLabel.SetShadowOffset(new Point(0, -1));
-			newLabel.AutoSize = true;
-			newLabel.Text = text;
-			newLabel.TextAlign = ContentAlignment.TopLeft;
-			ShadowLabel label = newLabel;
+			ShadowLabel label = new ShadowLabel();
+			label.Image = IconLibrary.GetBulletIcon();
+			label.BackColor = Color.Transparent;
+			label.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
+			label.SetShadowOffset(new Point(0, -1));
+			label.AutoSize = true;
+			label.Text = text;
+			label.TextAlign = ContentAlignment.TopLeft;
 			// Each line is placed below the summary notice, offset by the height of the lines
 			// already added. The usable width is the body width less 62, so a 514-pixel body gives
 			// 452.
