@@ -30,7 +30,7 @@ namespace ns10
 			base.OnSessionLoaded(context);
 			LicenseInfo vendor = context.Settings;
 			string text = Localizer.smethod_0(this.expired ? "UI_ExtendExpired" : "UI_ExtendNotice", vendor.Company);
-			foreach (Limit limit in this.limits) text += Environment.NewLine + ((IExtendableLimit)limit).imethod_16(context);
+			foreach (IExtendableLimit limit in this.limits) text += Environment.NewLine + limit.imethod_16(context);
 			foreach (string contact in new[] { vendor.Email, vendor.Phone, vendor.Website })
 			{
 				if (contact != null) text += Environment.NewLine + contact;

@@ -32,11 +32,11 @@ namespace ns10
 			Image logo = Toolbox.GetExternalImage(this.limit.LogoResource, context);
 			if (logo != null) Logo = logo;
 			int top = AddText(this.limit.Terms ?? Localizer.smethod_0("UI_TrialTerms", context.Settings.Product), 16, ThemeFont.Medium);
-			foreach (Limit period in this.limit.method_9().method_12(typeof(IExtendableLimit), true))
+			foreach (IExtendableLimit period in this.limit.method_9().method_12(typeof(IExtendableLimit), true))
 			{
 				int minimum, maximum, remaining;
-				((IExtendableLimit)period).imethod_17(context, out minimum, out maximum, out remaining);
-				top = AddText(((IExtendableLimit)period).imethod_16(context), top, ThemeFont.Bold);
+				period.imethod_17(context, out minimum, out maximum, out remaining);
+				top = AddText(period.imethod_16(context), top, ThemeFont.Bold);
 				ProgressBar bar = new ProgressBar { Minimum = minimum, Maximum = maximum, Value = remaining };
 				bar.SetBounds(16, top, 466, 16);
 				BodyPanel.Controls.Add(bar);

@@ -65,9 +65,9 @@ namespace ns25
 			// Renewal wording applies only if every limit's imethod_12 returns true; an empty
 			// array keeps it true.
 			this.isRenewal = true;
-			foreach (DeployLX.Licensing.v5.Limit limit in limits)
+			foreach (IExtendableLimit limit in limits)
 			{
-				if (!((IExtendableLimit)limit).imethod_12())
+				if (!limit.imethod_12())
 				{
 					this.isRenewal = false;
 					break;
