@@ -87,12 +87,12 @@ namespace DeployLX.Licensing.v5
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 0;
 			this._activateTitle.Text = "#UI_ActivateManuallyTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
 			});
-			this._activateTitle.method_3(ThemeFont.Title);
+			this._activateTitle.SetThemeFont(ThemeFont.Title);
 			this._activationPanel.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._activationPanel.BackColor = Color.Transparent;
 			this._activationPanel.BackgroundImageLayout = ImageLayout.None;
@@ -106,7 +106,7 @@ namespace DeployLX.Licensing.v5
 			this._activationPanel.Controls.Add(this._serialNumber);
 			this._activationPanel.Location = new Point(13, 107);
 			this._activationPanel.Name = "_activationPanel";
-			this._activationPanel.method_1(true);
+			this._activationPanel.SetFrosted(true);
 			this._activationPanel.Size = new Size(488, 198);
 			this._activationPanel.TabIndex = 0;
 			this._machineProfile.DropDownStyle = ComboBoxStyle.DropDownList;
@@ -121,12 +121,12 @@ namespace DeployLX.Licensing.v5
 			this._machineProfile.Size = new Size(146, 23);
 			this._machineProfile.TabIndex = 6;
 			this._activationCode.BackColor = Color.White;
-			this._activationCode.method_23(null);
+			this._activationCode.SetCharacters(null);
 			this._activationCode.Location = new Point(15, 148);
-			this._activationCode.method_5("XSL2-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC");
-			this._activationCode.method_6(Color.FromArgb(200, 200, 200));
+			this._activationCode.SetMask("XSL2-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC-CCCCC");
+			this._activationCode.SetPromptColor(Color.FromArgb(200, 200, 200));
 			this._activationCode.Name = "_activationCode";
-			this._activationCode.method_3(null);
+			this._activationCode.SetPrompt(null);
 			this._activationCode.Size = new Size(458, 23);
 			this._activationCode.TabIndex = 1;
 			this._machineCodeLabel.Location = new Point(15, 67);
@@ -134,12 +134,12 @@ namespace DeployLX.Licensing.v5
 			this._machineCodeLabel.Size = new Size(300, 20);
 			this._machineCodeLabel.TabIndex = 5;
 			this._machineCodeLabel.Text = "#UI_MachineCode";
-			this._machineCodeLabel.method_3(ThemeFont.Bold);
+			this._machineCodeLabel.SetThemeFont(ThemeFont.Bold);
 			this._machineCode.Location = new Point(28, 86);
 			this._machineCode.Name = "_machineCode";
 			this._machineCode.Size = new Size(445, 33);
 			this._machineCode.TabIndex = 4;
-			this._machineCode.method_1(new string[]
+			this._machineCode.SetColorNames(new string[]
 			{
 				"GlassPanelHighlightText",
 				"GlassPanelText"
@@ -155,18 +155,18 @@ namespace DeployLX.Licensing.v5
 			this._activationCodeLabel.Size = new Size(191, 20);
 			this._activationCodeLabel.TabIndex = 0;
 			this._activationCodeLabel.Text = "#UI_ActivationCode";
-			this._activationCodeLabel.method_3(ThemeFont.Bold);
+			this._activationCodeLabel.SetThemeFont(ThemeFont.Bold);
 			this._serialNumberLabel.Location = new Point(15, 15);
 			this._serialNumberLabel.Name = "_serialNumberLabel";
 			this._serialNumberLabel.Size = new Size(300, 20);
 			this._serialNumberLabel.TabIndex = 1;
 			this._serialNumberLabel.Text = "#UI_SerialNumber";
-			this._serialNumberLabel.method_3(ThemeFont.Bold);
+			this._serialNumberLabel.SetThemeFont(ThemeFont.Bold);
 			this._serialNumber.Location = new Point(28, 34);
 			this._serialNumber.Name = "_serialNumber";
 			this._serialNumber.Size = new Size(445, 33);
 			this._serialNumber.TabIndex = 0;
-			this._serialNumber.method_1(new string[]
+			this._serialNumber.SetColorNames(new string[]
 			{
 				"GlassPanelHighlightText",
 				"GlassPanelText"
@@ -176,10 +176,10 @@ namespace DeployLX.Licensing.v5
 			this._activateManuallyNotice.Size = new Size(482, 54);
 			this._activateManuallyNotice.TabIndex = 13;
 			this._activateManuallyNotice.Text = "UI_ActivateManuallyNotice";
-			this._activateManuallyNotice.method_3(ThemeFont.Medium);
+			this._activateManuallyNotice.SetThemeFont(ThemeFont.Medium);
 			this._copyToClipboard.Location = new Point(20, 163);
 			this._copyToClipboard.Name = "_copyToClipboard";
-			this._copyToClipboard.method_5(false);
+			this._copyToClipboard.SetShowFocusCues(false);
 			this._copyToClipboard.Size = new Size(130, 25);
 			this._copyToClipboard.TabIndex = 3;
 			this._copyToClipboard.Text = "#UI_CopyToClipboard";
@@ -187,7 +187,7 @@ namespace DeployLX.Licensing.v5
 			this._copyToClipboard.Click += this._copyToClipboard_Click;
 			this._copyToEmail.Location = new Point(20, 194);
 			this._copyToEmail.Name = "_copyToEmail";
-			this._copyToEmail.method_5(false);
+			this._copyToEmail.SetShowFocusCues(false);
 			this._copyToEmail.Size = new Size(130, 25);
 			this._copyToEmail.TabIndex = 3;
 			this._copyToEmail.Text = "#UI_CopyToEmail";
@@ -217,7 +217,7 @@ namespace DeployLX.Licensing.v5
 				ShadowLabel shadowLabel = obj as ShadowLabel;
 				if (shadowLabel != null)
 				{
-					shadowLabel.method_16(this.HostForm.method_11());
+					shadowLabel.SetShadow(this.HostForm.method_11());
 				}
 			}
 		}
@@ -252,7 +252,7 @@ namespace DeployLX.Licensing.v5
 			button.Click += this.Activate_Click;
 			this.HostForm.AcceptButton = button;
 			button = this.CreateDefaultButton("UI_GoBack");
-			button.Image = IconLibrary.smethod_0();
+			button.Image = IconLibrary.GetLeftArrow();
 			button.TextImageRelation = TextImageRelation.ImageBeforeText;
 			button.Click += this.GoBack_Click;
 			this.HostForm.CancelButton = button;
@@ -268,8 +268,8 @@ namespace DeployLX.Licensing.v5
 			}
 			// A single profile is shown but cannot be changed. With none, SelectedItem stays null.
 			this._machineProfile.Enabled = (this._machineProfile.Items.Count > 1);
-			this._activationCode.method_5(activationLimit.method_39());
-			this._activationCode.method_23(activationLimit.imethod_4().method_30().method_12());
+			this._activationCode.SetMask(activationLimit.method_39());
+			this._activationCode.SetCharacters(activationLimit.imethod_4().method_30().method_12());
 			this._activationCode.Select();
 			this._activationCode.Focus();
 			this.AddLicenseAgreementLink();
@@ -322,12 +322,7 @@ namespace DeployLX.Licensing.v5
 			string text = (this.License as ActivationLimit).method_47();
 			// The three values fill SerialNumber, MachineCode and ReferenceId by position, so the
 			// profile text becomes ReferenceId.
-			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.smethod_0(text, new string[]
-			{
-				"SerialNumber",
-				"MachineCode",
-				"ReferenceId"
-			}, new string[]
+			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.smethod_0(text, ActivationLimit.EmailTemplateVariables, new string[]
 			{
 				this._serialNumber.Text,
 				this._machineCode.Text,

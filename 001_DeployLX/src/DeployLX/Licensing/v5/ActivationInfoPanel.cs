@@ -19,7 +19,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		public ActivationInfoPanel(ActivationLimit limit, bool showRequired) : base(limit)
 		{
-			this.InitializeComponent_1();
+			this.InitializeComponent();
 			this._requiredIcon.Visible = showRequired;
 			this._requiredSummary.Visible = showRequired;
 			this._showRequired = showRequired;
@@ -31,7 +31,7 @@ namespace DeployLX.Licensing.v5
 			base.Dispose(disposing);
 		}
 
-		private void InitializeComponent_1()
+		private void InitializeComponent()
 		{
 			this._activateTitle = new ShadowLabel();  
 			this._summaryNotice = new ShadowLabel();  
@@ -55,7 +55,7 @@ namespace DeployLX.Licensing.v5
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 1;
 			this._activateTitle.Text = "#UI_AboutActivationTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
@@ -64,7 +64,7 @@ namespace DeployLX.Licensing.v5
 			this._summaryNotice.Name = "_summaryNotice";
 			this._summaryNotice.Size = new Size(482, 151);
 			this._summaryNotice.TabIndex = 2;
-			this._summaryNotice.method_3(ThemeFont.Medium);
+			this._summaryNotice.SetThemeFont(ThemeFont.Medium);
 			this._requiredSummary.Location = new Point(38, 356);
 			this._requiredSummary.Name = "_requiredSummary";
 			this._requiredSummary.Size = new Size(463, 52);
@@ -78,7 +78,7 @@ namespace DeployLX.Licensing.v5
 			this._requiredIcon.BackgroundImageLayout = ImageLayout.None;
 			this._requiredIcon.Location = new Point(16, 340);
 			this._requiredIcon.Name = "_requiredIcon";
-			this._requiredIcon.method_0(false);
+			this._requiredIcon.SetSmooth(false);
 			this._requiredIcon.Size = new Size(16, 16);
 			this._requiredIcon.TabIndex = 3;
 			this._requiredIcon.TabStop = false;
@@ -106,7 +106,7 @@ namespace DeployLX.Licensing.v5
 			ActivationLimit limit = this.License as ActivationLimit;
 			if (this._showRequired)
 			{
-				this._requiredIcon.Image = IconLibrary.smethod_10();
+				this._requiredIcon.Image = IconLibrary.GetSmallInfoIcon();
 				this._requiredSummary.Text = DeployLX.Licensing.v5.ActivationLimit.smethod_4(limit, context);
 			}
 			// These three lines always appear, in this order.
@@ -126,15 +126,14 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		private void AddInfoLine(string text)
 		{
-			ShadowLabel newLabel = new ShadowLabel();
-			newLabel.Image = IconLibrary.smethod_5();
-			newLabel.BackColor = Color.Transparent;
-			newLabel.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
-			newLabel.method_6(new Point(0, -1));
-			newLabel.AutoSize = true;
-			newLabel.Text = text;
-			newLabel.TextAlign = ContentAlignment.TopLeft;
-			ShadowLabel label = newLabel;
+			ShadowLabel label = new ShadowLabel();
+			label.Image = IconLibrary.GetBulletIcon();
+			label.BackColor = Color.Transparent;
+			label.ForeColor = this.GetThemeColor(Color.White, "Text", new string[0]);
+			label.SetShadowOffset(new Point(0, -1));
+			label.AutoSize = true;
+			label.Text = text;
+			label.TextAlign = ContentAlignment.TopLeft;
 			// Each line is placed below the summary notice, offset by the height of the lines
 			// already added. The usable width is the body width less 62, so a 514-pixel body gives
 			// 452.

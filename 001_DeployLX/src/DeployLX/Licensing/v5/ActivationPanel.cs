@@ -15,7 +15,7 @@ namespace DeployLX.Licensing.v5
 	{
 		public ActivationPanel(ActivationLimit limit) : base(limit)
 		{
-			this.InitializeComponent_1();
+			this.InitializeComponent();
 		}
 
 		/// <summary>
@@ -30,7 +30,7 @@ namespace DeployLX.Licensing.v5
 			base.Dispose(disposing);
 		}
 
-		private void InitializeComponent_1()
+		private void InitializeComponent()
 		{
 			this._statusPanel = new BufferedPanel();  
 			this._extend = new Button();  
@@ -86,17 +86,17 @@ namespace DeployLX.Licensing.v5
 			this._activateTitle.Size = new Size(482, 34);
 			this._activateTitle.TabIndex = 0;
 			this._activateTitle.Text = "UI_ActivateTitle";
-			this._activateTitle.method_1(new string[]
+			this._activateTitle.SetColorNames(new string[]
 			{
 				"PanelTitleText",
 				"Text"
 			});
-			this._activateTitle.method_3(ThemeFont.Title);
+			this._activateTitle.SetThemeFont(ThemeFont.Title);
 			this._activateOnline.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._activateOnline.Cursor = Cursors.Hand;
 			this._activateOnline.Location = new Point(16, 204);
 			this._activateOnline.Name = "_activateOnline";
-			this._activateOnline.method_5(false);
+			this._activateOnline.SetShowFocusCues(false);
 			this._activateOnline.Size = new Size(482, 36);
 			this._activateOnline.TabIndex = 0;
 			this._activateOnline.Text = "#UI_ActivateOnline";
@@ -108,7 +108,7 @@ namespace DeployLX.Licensing.v5
 			this._activateManually.Cursor = Cursors.Hand;
 			this._activateManually.Location = new Point(16, 256);
 			this._activateManually.Name = "_activateManually";
-			this._activateManually.method_5(false);
+			this._activateManually.SetShowFocusCues(false);
 			this._activateManually.Size = new Size(482, 36);
 			this._activateManually.TabIndex = 1;
 			this._activateManually.Text = "#UI_ActivateManually";
@@ -120,7 +120,7 @@ namespace DeployLX.Licensing.v5
 			this._notice.Name = "_notice";
 			this._notice.Size = new Size(482, 54);
 			this._notice.TabIndex = 0;
-			this._notice.method_3(ThemeFont.Medium);
+			this._notice.SetThemeFont(ThemeFont.Medium);
 			this._requiredSummary.Location = new Point(13, 367);
 			this._requiredSummary.Name = "_requiredSummary";
 			this._requiredSummary.Size = new Size(482, 17);
@@ -132,7 +132,7 @@ namespace DeployLX.Licensing.v5
 			this._newSerial.Size = new Size(261, 16);
 			this._newSerial.TabIndex = 17;
 			this._newSerial.Text = "#UI_EnterNewSerialActivation";
-			this._newSerial.method_10("#");
+			this._newSerial.SetLinkUrl("#");
 			this._newSerial.Click += this._newSerial_Click;
 			this._moreAboutActivationLink.Location = new Point(13, 392);
 			this._moreAboutActivationLink.Name = "_moreAboutActivationLink";
@@ -140,7 +140,7 @@ namespace DeployLX.Licensing.v5
 			this._moreAboutActivationLink.TabIndex = 18;
 			this._moreAboutActivationLink.Text = "#UI_TellMeMoreActivation";
 			this._moreAboutActivationLink.TextAlign = ContentAlignment.MiddleLeft;
-			this._moreAboutActivationLink.method_10("#");
+			this._moreAboutActivationLink.SetLinkUrl("#");
 			this._moreAboutActivationLink.Click += this._moreAboutActivationLink_Click;
 			this._registrationPanel.Anchor = (AnchorStyles.Bottom | AnchorStyles.Left);
 			this._registrationPanel.BackColor = Color.Transparent;
@@ -149,7 +149,7 @@ namespace DeployLX.Licensing.v5
 			this._registrationPanel.Controls.Add(this._nicknameText);
 			this._registrationPanel.Location = new Point(13, 106);
 			this._registrationPanel.Name = "_registrationPanel";
-			this._registrationPanel.method_1(true);
+			this._registrationPanel.SetFrosted(true);
 			this._registrationPanel.Size = new Size(488, 87);
 			this._registrationPanel.TabIndex = 19;
 			this._nicknameLabel.AutoSize = true;
@@ -207,10 +207,10 @@ namespace DeployLX.Licensing.v5
 			catch (InvalidOperationException)
 			{
 			}
-			this._activateOnline.Image = IconLibrary.smethod_7();
-			this._activateManually.Image = IconLibrary.smethod_7();
-			this._requiredSummary.Image = IconLibrary.smethod_10();
-			this._moreAboutActivationLink.Image = IconLibrary.smethod_10();
+			this._activateOnline.Image = IconLibrary.GetActivateIcon();
+			this._activateManually.Image = IconLibrary.GetActivateIcon();
+			this._requiredSummary.Image = IconLibrary.GetSmallInfoIcon();
+			this._moreAboutActivationLink.Image = IconLibrary.GetSmallInfoIcon();
 			// The new-serial link is shown according to imethod_4().method_33().
 			this._newSerial.Visible = activationLimit.imethod_4().method_33();
 			// With no entries in imethod_2, the online button is hidden. The manual button then
@@ -266,7 +266,7 @@ namespace DeployLX.Licensing.v5
 			int top = 0;
 			// Cleared first so repeated initialization does not stack status rows.
 			this._statusPanel.Controls.Clear();
-			Limit[] limits = ((ActivationLimit)this.License).method_68("Unactivated").method_25();
+			Limit[] limits = activationLimit.method_68("Unactivated").method_25();
 			if (limits != null)
 			{
 				foreach (IExtendableLimit extendable in limits)
@@ -286,12 +286,12 @@ namespace DeployLX.Licensing.v5
 						// before scaling.
 						if (limits.Length < 4)
 						{
-							shadowLabel.Height = (int)(43f * DpiScale.sizeF_0.Height);
-							shadowLabel.method_3(ThemeFont.Medium);
+							shadowLabel.Height = (int)(43f * DpiScale.Factor.Height);
+							shadowLabel.SetThemeFont(ThemeFont.Medium);
 						}
 						else
 						{
-							shadowLabel.Height = (int)(30f * DpiScale.sizeF_0.Height);
+							shadowLabel.Height = (int)(30f * DpiScale.Factor.Height);
 						}
 						shadowLabel.TextAlign = ContentAlignment.BottomLeft;
 						shadowLabel.Text = status;

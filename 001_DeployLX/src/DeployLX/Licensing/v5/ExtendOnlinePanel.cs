@@ -39,7 +39,7 @@ namespace DeployLX.Licensing.v5
 
 		private DeployLX.Licensing.v5.ShadowLabel _successLabel;
 
-		public ExtendOnlinePanel(DeployLX.Licensing.v5.Limit[] limits) : base((DeployLX.Licensing.v5.Limit)null)
+		public ExtendOnlinePanel(DeployLX.Licensing.v5.Limit[] limits) : base(null)
 		{
 			this.InitializeComponent();
 			// If setting Marquee throws, a one-second timer steps the bar instead. progressTimer
@@ -54,14 +54,14 @@ namespace DeployLX.Licensing.v5
 				this.progressTimer.Interval = 1000;
 				this.progressTimer.Tick += new EventHandler(this.ProgressTimer_Tick);
 			}
-			this._errorImage.Image = IconLibrary.smethod_1();
+			this._errorImage.Image = IconLibrary.GetErrorIcon();
 			this.limits = limits;
 			// Renewal wording applies only if every limit's imethod_12 returns true; an empty
 			// array keeps it true.
 			this.isRenewal = true;
-			foreach (DeployLX.Licensing.v5.Limit limit in limits)
+			foreach (IExtendableLimit limit in limits)
 			{
-				if (!((IExtendableLimit)limit).imethod_12())
+				if (!limit.imethod_12())
 				{
 					this.isRenewal = false;
 					break;
@@ -122,7 +122,7 @@ namespace DeployLX.Licensing.v5
 			this._extendingNotice.Name = "_extendingNotice";
 			this._extendingNotice.Size = new System.Drawing.Size(4, 17);
 			this._extendingNotice.TabIndex = 1;
-			this._extendingNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._extendingNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._extendingNotice.BackColor = System.Drawing.Color.Transparent;
 			this._errorPanel.BackColor = System.Drawing.Color.Transparent;
 			this._errorPanel.Controls.Add(this._errorImage);
@@ -148,17 +148,17 @@ namespace DeployLX.Licensing.v5
 			this._errorNotice.Name = "_errorNotice";
 			this._errorNotice.Size = new System.Drawing.Size(341, 72);
 			this._errorNotice.TabIndex = 2;
-			this._errorNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._errorNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._successLabel.AutoSize = true;
 			this._successLabel.Location = new System.Drawing.Point(144, 131);
 			this._successLabel.Name = "_successLabel";
 			this._successLabel.Size = new System.Drawing.Size(122, 17);
 			this._successLabel.TabIndex = 4;
 			this._successLabel.Text = "#UI_ExtensionSuccess";
-			this._successLabel.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._successLabel.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			this._successLabel.Visible = false;
 			this._successLabel.BackColor = System.Drawing.Color.Transparent;
-			this._successLabel.Scale(DpiScale.sizeF_0);
+			this._successLabel.Scale(DpiScale.Factor);
 			base.Controls.Add(this._successLabel);
 			base.Controls.Add(this._errorPanel);
 			base.Controls.Add(this._extendingNotice);
@@ -174,10 +174,8 @@ namespace DeployLX.Licensing.v5
 			base.DestroyHandle();
 			if (this.tasks != null)
 			{
-				ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-				for (int i = 0; i < array.Length; i++)
+				foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 				{
-					ExtendOnlinePanel.ExtensionTask task = array[i];
 					// Operations not yet finished get the same method_2 call the Stop button uses.
 					if (task.Operation != null && !task.Operation.method_0())
 					{
@@ -228,7 +226,7 @@ namespace DeployLX.Licensing.v5
 			this.retryButton.Click += new EventHandler(this.RetryButton_Click);
 			this.retryButton.Visible = !base.IsRunning;
 			this.backButton = base.CreateDefaultButton("UI_GoBack");
-			this.backButton.Image = IconLibrary.smethod_0();
+			this.backButton.Image = IconLibrary.GetLeftArrow();
 			this.backButton.TextImageRelation = TextImageRelation.ImageBeforeText;
 			this.backButton.Click += new EventHandler(this.BackButton_Click);
 			this.backButton.Visible = !base.IsRunning;
@@ -247,10 +245,8 @@ namespace DeployLX.Licensing.v5
 			bool allDone = true;
 			bool goBack = false;
 			bool finish = false;
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				if (task != null)
 				{
 					// The method returns while any operation is still running, so only the last
@@ -326,10 +322,8 @@ namespace DeployLX.Licensing.v5
 		private void StopButton_Click(object sender, EventArgs e)
 		{
 			bool allDone = true;
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				// When all operations are already finished, Stop acts as Cancel; otherwise it
 				// calls method_2 on each and the panel stays.
 				allDone &= task.Operation.method_0();
@@ -339,11 +333,9 @@ namespace DeployLX.Licensing.v5
 				this.RequestTransition(ActivationChoice.Cancel);
 				return;
 			}
-			ExtendOnlinePanel.ExtensionTask[] array2 = this.tasks;
-			for (int j = 0; j < array2.Length; j++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task2 = array2[j];
-				task2.Operation.method_2();
+				task.Operation.method_2();
 			}
 		}
 
@@ -356,10 +348,8 @@ namespace DeployLX.Licensing.v5
 			{
 				this._progressing.Value = this._progressing.Minimum;
 			}
-			ExtendOnlinePanel.ExtensionTask[] array = this.tasks;
-			for (int i = 0; i < array.Length; i++)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
 			{
-				ExtendOnlinePanel.ExtensionTask task = array[i];
 				if (task.Operation != null && !task.Operation.method_0())
 				{
 					return;

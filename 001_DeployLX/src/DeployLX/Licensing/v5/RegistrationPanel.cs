@@ -73,7 +73,7 @@ namespace DeployLX.Licensing.v5
 			this._registerTitle.Size = new System.Drawing.Size(482, 34);
 			this._registerTitle.TabIndex = 0;
 			this._registerTitle.Text = "UI_RegistrationTitle";
-			this._registerTitle.method_1(new string[] {
+			this._registerTitle.SetColorNames(new string[] {
 			"PanelTitleText",
 			"Text"});
 			// 
@@ -85,7 +85,7 @@ namespace DeployLX.Licensing.v5
 			this._registrationPanel.Controls.Add(this._regControlsPanel);
 			this._registrationPanel.Location = new System.Drawing.Point(13, 122);
 			this._registrationPanel.Name = "_registrationPanel";
-			this._registrationPanel.method_1(true);
+			this._registrationPanel.SetFrosted(true);
 			this._registrationPanel.Size = new System.Drawing.Size(488, 30);
 			this._registrationPanel.TabIndex = 0;
 			// 
@@ -109,7 +109,7 @@ namespace DeployLX.Licensing.v5
 			this._registrationNotice.Size = new System.Drawing.Size(482, 64);
 			this._registrationNotice.TabIndex = 13;
 			this._registrationNotice.Text = "UI_RegistrationNotice";
-			this._registrationNotice.method_3(DeployLX.Licensing.v5.ThemeFont.Medium);
+			this._registrationNotice.SetThemeFont(DeployLX.Licensing.v5.ThemeFont.Medium);
 			// 
 			// _privacyPolicyLink
 			// 
@@ -118,7 +118,7 @@ namespace DeployLX.Licensing.v5
 			this._privacyPolicyLink.Size = new System.Drawing.Size(130, 18);
 			this._privacyPolicyLink.TabIndex = 5;
 			this._privacyPolicyLink.Text = "#UI_PrivacyPolicy";
-			this._privacyPolicyLink.method_11(new System.EventHandler(this.PrivacyPolicyLink_Click));
+			this._privacyPolicyLink.AddClickHandler(new System.EventHandler(this.PrivacyPolicyLink_Click));
 			// 
 			// _activateOption
 			// 
@@ -169,8 +169,8 @@ namespace DeployLX.Licensing.v5
 			_regControlsPanel.AutoScroll = true;
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
-				_privacyPolicyLink.method_10(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
-				_privacyPolicyLink.Image = IconLibrary.smethod_15();
+				_privacyPolicyLink.SetLinkUrl(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
+				_privacyPolicyLink.Image = IconLibrary.GetPageIcon();
 			} else _privacyPolicyLink.Visible = false;
 			
 			this._activateOption.Visible = limit.GetShowActivationOption();
@@ -185,13 +185,13 @@ namespace DeployLX.Licensing.v5
 			_organizationTextBox.Text = values["organization"];
 			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().method_8("Organization"));
 			_serialNumberTextBox = new LicenseCodeTextBox();
-			_serialNumberTextBox.method_5(limit.GetSerialNumberMask());
-			_serialNumberTextBox.method_23(limit.imethod_4().method_30().method_12());
+			_serialNumberTextBox.SetMask(limit.GetSerialNumberMask());
+			_serialNumberTextBox.SetCharacters(limit.imethod_4().method_30().method_12());
 			_serialNumberTextBox.Font = this.HostForm.method_7();
 			_serialNumberTextBox.Text = limit.imethod_4().method_31();
 			// A serial from the license wins. Stored values are used only when it is null.
 			if (limit.imethod_4().method_31() == null) _serialNumberTextBox.Text = values["serialnumber"];
-			_serialNumberTextBox.method_7(true);
+			_serialNumberTextBox.SetUpperCase(true);
 			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().method_8("SerialNumber"));
 			foreach (CustomRegistrationField field in limit.GetCustomFields()) this.AddCustomField(field);
 		}
@@ -517,7 +517,7 @@ namespace DeployLX.Licensing.v5
 				this._regControlsPanel.Controls.Add(label);
 				this._nextRowTop += label.Height + 3;
 				if (required) {
-					BufferedPictureBox requiredMarker = new BufferedPictureBox() { Image = IconLibrary.smethod_12() };
+					BufferedPictureBox requiredMarker = new BufferedPictureBox() { Image = IconLibrary.GetRequiredIcon() };
 					// Centers the 8x8 required marker on the label. With a 16-pixel label the
 					// marker sits 4 pixels below label.Top.
 					requiredMarker.SetBounds(label.Right + 2, ((label.Height - 8) / 2) + label.Top, 8, 8);
@@ -537,7 +537,7 @@ namespace DeployLX.Licensing.v5
 			// Panel height grows with the rows plus 32 scaled pixels of padding, capped at 235
 			// scaled pixels. At scale 1.0 with _nextRowTop 180, the height is min(212, 235) = 212.
 			// Past 203 it stays at 235 and the inner panel scrolls.
-			this._registrationPanel.Height = Math.Min(this._nextRowTop + (int)(32f * DpiScale.sizeF_0.Height), (int)(235f * DpiScale.sizeF_0.Height));
+			this._registrationPanel.Height = Math.Min(this._nextRowTop + (int)(32f * DpiScale.Factor.Height), (int)(235f * DpiScale.Factor.Height));
 			// Keeps the activation checkbox 4 pixels below the panel, which moves on every added
 			// row.
 			this._activateOption.Top = this._registrationPanel.Bottom + 4;

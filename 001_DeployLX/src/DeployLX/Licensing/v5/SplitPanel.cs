@@ -24,7 +24,7 @@ namespace DeployLX.Licensing.v5
 				if (control != null)
 				{
 					GraphicsState gstate = e.Graphics.Save();
-					e.Graphics.TranslateTransform((float)(-this.Left), (float)(-this.Top));
+					e.Graphics.TranslateTransform(-this.Left, -this.Top);
 					control.PaintBackgroundImage(e);
 					e.Graphics.Restore(gstate);
 					return;
@@ -57,7 +57,7 @@ namespace DeployLX.Licensing.v5
 			this.InitializeComponent();
 			this.SidePanel.BackgroundImageLayout = ImageLayout.None;
 			this.BodyPanel.BackgroundImageLayout = ImageLayout.None;
-			this.SidePanel.method_0(true);
+			this.SidePanel.SetShowBrand(true);
 			this.SidePanel.Paint += new PaintEventHandler(this.SidePanel_Paint);
 		}
 
@@ -89,16 +89,16 @@ namespace DeployLX.Licensing.v5
 			this.BodyPanel = new TranslatedBodyPanel();
 			this.SidePanel.SuspendLayout();
 			base.SuspendLayout();
-			this.SidePanel.method_4(Color.FromArgb(91, 151, 226));
+			this.SidePanel.SetFadeColor(Color.FromArgb(91, 151, 226));
 			this.SidePanel.Controls.Add(this._logo);
 			this.SidePanel.Controls.Add(this._icon);
 			this.SidePanel.Controls.Add(this._sideSplitter);
 			this.SidePanel.Dock = DockStyle.Left;
-			this.SidePanel.method_7(new Point(0, 30));
-			this.SidePanel.method_8(new Point(200, 75));
-			this.SidePanel.method_6(GradientStyle.Radial);
-			this.SidePanel.method_10(null);
-			this.SidePanel.method_11(new Point(15, 45));
+			this.SidePanel.SetGradientStart(new Point(0, 30));
+			this.SidePanel.SetGradientEnd(new Point(200, 75));
+			this.SidePanel.SetGradientStyle(GradientStyle.Radial);
+			this.SidePanel.SetBrand(null);
+			this.SidePanel.SetBrandPosition(new Point(15, 45));
 			this.SidePanel.Location = new Point(8, 8);
 			this.SidePanel.Name = "SidePanel";
 			this.SidePanel.Size = new Size(170, 405);
@@ -106,7 +106,7 @@ namespace DeployLX.Licensing.v5
 			this._logo.BackColor = Color.Transparent;
 			this._logo.Location = new Point(20, 20);
 			this._logo.Name = "_logo";
-			this._logo.method_0(false);
+			this._logo.SetSmooth(false);
 			this._logo.Size = new Size(130, 115);
 			this._logo.SizeMode = PictureBoxSizeMode.Zoom;
 			this._logo.TabIndex = 3;
@@ -120,14 +120,14 @@ namespace DeployLX.Licensing.v5
 			this._icon.TabIndex = 1;
 			this._icon.TabStop = false;
 			this._icon.Visible = false;
-			this._sideSplitter.method_4(Color.FromArgb(233, 253, 255));
+			this._sideSplitter.SetFadeColor(Color.FromArgb(233, 253, 255));
 			this._sideSplitter.Dock = DockStyle.Right;
-			this._sideSplitter.method_5(90f);
-			this._sideSplitter.method_7(new Point(0, 25));
-			this._sideSplitter.method_8(new Point(100, 75));
-			this._sideSplitter.method_6(GradientStyle.Reflected);
-			this._sideSplitter.method_10(null);
-			this._sideSplitter.method_11(new Point(0, 0));
+			this._sideSplitter.SetGradientAngle(90f);
+			this._sideSplitter.SetGradientStart(new Point(0, 25));
+			this._sideSplitter.SetGradientEnd(new Point(100, 75));
+			this._sideSplitter.SetGradientStyle(GradientStyle.Reflected);
+			this._sideSplitter.SetBrand(null);
+			this._sideSplitter.SetBrandPosition(new Point(0, 0));
 			this._sideSplitter.Location = new Point(169, 0);
 			this._sideSplitter.Name = "_sideSplitter";
 			this._sideSplitter.Size = new Size(1, 405);
@@ -221,11 +221,11 @@ namespace DeployLX.Licensing.v5
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this.SidePanel.BackColor = this.HostForm.method_3().method_7()["SidePanel", "Panel", "Base"];
-			this.SidePanel.method_4(this.HostForm.method_3().method_7()["SideFade", "BaseHighHigh"]);
-			this._sideSplitter.method_4(this.HostForm.method_3().method_7()["SideSplitter", "BaseHighlight"]);
-			this._sideSplitter.BackColor = this.HostForm.method_3().method_7()["SideSplitterFade", "SidePanel", "Panel", "Base"];
-			Bitmap bitmap = this.HostForm.method_3().method_4()["Side"];
+			this.SidePanel.BackColor = this.HostForm.method_3().Colors["SidePanel", "Panel", "Base"];
+			this.SidePanel.SetFadeColor(this.HostForm.method_3().Colors["SideFade", "BaseHighHigh"]);
+			this._sideSplitter.SetFadeColor(this.HostForm.method_3().Colors["SideSplitter", "BaseHighlight"]);
+			this._sideSplitter.BackColor = this.HostForm.method_3().Colors["SideSplitterFade", "SidePanel", "Panel", "Base"];
+			Bitmap bitmap = this.HostForm.method_3().Images["Side"];
 			// Without a "Side" bitmap, the splitter line serves as the column edge.
 			if (bitmap == null)
 			{
@@ -237,7 +237,7 @@ namespace DeployLX.Licensing.v5
 				this._sideSplitter.Visible = false;
 				this.SidePanel.BackgroundImage = this.HostForm.method_34(bitmap, this.SidePanel.BackgroundImage);
 			}
-			this.SidePanel.method_10(this.HostForm.method_34(this.HostForm.method_3().method_4()["SideBrand"], this.SidePanel.method_9()));
+			this.SidePanel.SetBrand(this.HostForm.method_34(this.HostForm.method_3().Images["SideBrand"], this.SidePanel.GetBrand()));
 			// Theme images apply only when the current one came from the theme, or nothing is set
 			// or pending.
 			if (this._usingThemeIcon || (this._logo.Image == null && this._icon.Image == null && this._pendingLogo == null && this._pendingIcon == null))
@@ -250,7 +250,7 @@ namespace DeployLX.Licensing.v5
 					{
 						','
 					});
-					Image image = this.HostForm.method_3().method_4()[array[0], array];
+					Image image = this.HostForm.method_3().Images[array[0], array];
 					if (image != null)
 					{
 						// Up to 48×48 fits the 48-pixel icon box. Anything larger goes to the
@@ -266,23 +266,21 @@ namespace DeployLX.Licensing.v5
 					}
 					else
 					{
-						string[] array2 = array;
 						// Maps each name to a built-in icon, with unknown names getting the
 						// default, and stops at the first non-null result.
-						for (int i = 0; i < array2.Length; i++)
+						foreach (string name in array)
 						{
-							string name = array2[i];
 							if (name == "DefaultInfoIcon")
 							{
-								this.Icon = IconLibrary.smethod_2();
+								this.Icon = IconLibrary.GetInfoIcon();
 							}
 							else if (name == "DefaultWarningIcon")
 							{
-								this.Icon = IconLibrary.smethod_4();
+								this.Icon = IconLibrary.GetWarningIcon();
 							}
 							else
 							{
-								this.Icon = IconLibrary.smethod_3();
+								this.Icon = IconLibrary.GetDefaultIcon();
 							}
 							if (this.Icon != null)
 							{
@@ -293,7 +291,7 @@ namespace DeployLX.Licensing.v5
 				}
 				else
 				{
-					this.Icon = IconLibrary.smethod_3();
+					this.Icon = IconLibrary.GetDefaultIcon();
 				}
 				this._usingThemeIcon = true;
 			}

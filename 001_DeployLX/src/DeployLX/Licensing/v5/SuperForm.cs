@@ -108,12 +108,12 @@ namespace DeployLX.Licensing.v5
 			InitializeComponent();
 			AutoScaleMode = AutoScaleMode.Dpi;
 			BackColor = SuperFormTheme.DefaultBaseColor;
-			Icon = IconLibrary.smethod_13();
+			Icon = IconLibrary.GetFormIcon();
 			transitionOverlay = new TransitionOverlay();
 			transitionOverlay.SetBounds(0, 0, _clientPanel.Width, _clientPanel.Height);
 			transitionOverlay.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
 			transitionOverlay.Visible = false;
-			transitionOverlay.method_0(new EventHandler(OnTransitionCompleted));
+			transitionOverlay.AddCompletedHandler(new EventHandler(OnTransitionCompleted));
 			Controls.Add(transitionOverlay);
 			startPage = new StartPage();
 			startPage.HostForm = this;
@@ -127,8 +127,8 @@ namespace DeployLX.Licensing.v5
 			{
 				Text = null;
 			}
-			theme.imethod_0(new ChangeEventHandler(OnThemeChanged));
-			_helpIcon.Image = IconLibrary.smethod_8();
+			theme.AddChangedHandler(new ChangeEventHandler(OnThemeChanged));
+			_helpIcon.Image = IconLibrary.GetHelpIcon();
 			BuildSupportPanel();
 		}
 
@@ -141,9 +141,9 @@ namespace DeployLX.Licensing.v5
 		{
 			if (themeTimer == null)
 			{
-				themeTimer = new System.Threading.Timer(new TimerCallback(OnThemeTimer), null, -1, -1);
+				themeTimer = new System.Threading.Timer(new TimerCallback(OnThemeTimer), null, Timeout.Infinite, Timeout.Infinite);
 			}
-			themeTimer.Change(100, -1);
+			themeTimer.Change(100, Timeout.Infinite);
 		}
 
 		private void OnThemeTimer(object state)
@@ -251,19 +251,19 @@ namespace DeployLX.Licensing.v5
 			_clientPanel.Size = new Size(684, 463);
 			_clientPanel.TabIndex = 0;
 			_supportPanel.Anchor = AnchorStyles.Bottom | AnchorStyles.Left;
-			_supportPanel.method_4(Color.FromArgb(183, 213, 251));
+			_supportPanel.SetFadeColor(Color.FromArgb(183, 213, 251));
 			_supportPanel.BackgroundImageLayout = ImageLayout.None;
 			_supportPanel.Controls.Add(_supportLabelGradient);
-			_supportPanel.method_5(135f);
+			_supportPanel.SetGradientAngle(135f);
 			_supportPanel.Location = new Point(0, 401);
 			_supportPanel.Name = "_supportPanel";
 			_supportPanel.Size = new Size(170, 19);
 			_supportPanel.TabIndex = 5;
-			_supportLabelGradient.method_4(Color.FromArgb(55, 88, 148));
+			_supportLabelGradient.SetFadeColor(SuperFormTheme.DefaultBaseColor);
 			_supportLabelGradient.BackgroundImageLayout = ImageLayout.None;
 			_supportLabelGradient.Controls.Add(_supportLabel);
-			_supportLabelGradient.method_7(new Point(140, 0));
-			_supportLabelGradient.method_8(new Point(25, 0));
+			_supportLabelGradient.SetGradientStart(new Point(140, 0));
+			_supportLabelGradient.SetGradientEnd(new Point(25, 0));
 			_supportLabelGradient.Location = new Point(0, 1);
 			_supportLabelGradient.Name = "_supportLabelGradient";
 			_supportLabelGradient.Size = new Size(170, 20);
@@ -274,7 +274,7 @@ namespace DeployLX.Licensing.v5
 			_supportLabel.Size = new Size(90, 15);
 			_supportLabel.TabIndex = 1;
 			_supportLabel.Text = "#UI_SupportInfo";
-			_supportLabel.method_3(ThemeFont.Bold);
+			_supportLabel.SetThemeFont(ThemeFont.Bold);
 			_hostPanel.BackgroundImageLayout = ImageLayout.None;
 			_hostPanel.Dock = DockStyle.Fill;
 			_hostPanel.Location = new Point(0, 59);
@@ -282,15 +282,15 @@ namespace DeployLX.Licensing.v5
 			_hostPanel.Size = new Size(684, 362);
 			_hostPanel.TabIndex = 0;
 			_headerPanel.BackColor = Color.FromArgb(1, 53, 103);
-			_headerPanel.method_4(Color.FromArgb(1, 36, 71));
+			_headerPanel.SetFadeColor(Color.FromArgb(1, 36, 71));
 			_headerPanel.BackgroundImageLayout = ImageLayout.None;
 			_headerPanel.Controls.Add(_subTitleLabel);
 			_headerPanel.Controls.Add(_headerPanelSplitter);
 			_headerPanel.Controls.Add(_titleLabel);
 			_headerPanel.Dock = DockStyle.Top;
-			_headerPanel.method_5(90f);
-			_headerPanel.method_7(new Point(0, 10));
-			_headerPanel.method_6(GradientStyle.Reflected);
+			_headerPanel.SetGradientAngle(90f);
+			_headerPanel.SetGradientStart(new Point(0, 10));
+			_headerPanel.SetGradientStyle(GradientStyle.Reflected);
 			_headerPanel.Location = new Point(0, 0);
 			_headerPanel.Name = "_headerPanel";
 			_headerPanel.Size = new Size(684, 59);
@@ -302,10 +302,10 @@ namespace DeployLX.Licensing.v5
 			_subTitleLabel.Size = new Size(660, 23);
 			_subTitleLabel.TabIndex = 1;
 			_headerPanelSplitter.BackColor = Color.FromArgb(64, 105, 174);
-			_headerPanelSplitter.method_4(Color.FromArgb(183, 213, 251));
+			_headerPanelSplitter.SetFadeColor(Color.FromArgb(183, 213, 251));
 			_headerPanelSplitter.BackgroundImageLayout = ImageLayout.None;
 			_headerPanelSplitter.Dock = DockStyle.Bottom;
-			_headerPanelSplitter.method_6(GradientStyle.Reflected);
+			_headerPanelSplitter.SetGradientStyle(GradientStyle.Reflected);
 			_headerPanelSplitter.Location = new Point(0, 57);
 			_headerPanelSplitter.Name = "_headerPanelSplitter";
 			_headerPanelSplitter.Size = new Size(684, 2);
@@ -315,32 +315,32 @@ namespace DeployLX.Licensing.v5
 			_titleLabel.Name = "_titleLabel";
 			_titleLabel.Size = new Size(669, 30);
 			_titleLabel.TabIndex = 0;
-			_titleLabel.method_3(ThemeFont.Header);
+			_titleLabel.SetThemeFont(ThemeFont.Header);
 			_bottomPanel.BackColor = Color.White;
-			_bottomPanel.method_4(Color.FromArgb(204, 204, 220));
+			_bottomPanel.SetFadeColor(Color.FromArgb(204, 204, 220));
 			_bottomPanel.BackgroundImageLayout = ImageLayout.None;
 			_bottomPanel.Controls.Add(_controlPanel);
 			_bottomPanel.Dock = DockStyle.Bottom;
-			_bottomPanel.method_5(90f);
+			_bottomPanel.SetGradientAngle(90f);
 			_bottomPanel.Location = new Point(0, 421);
 			_bottomPanel.Name = "_bottomPanel";
 			_bottomPanel.Size = new Size(684, 42);
 			_bottomPanel.TabIndex = 0;
 			_controlPanel.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 			_controlPanel.BackColor = Color.FromArgb(204, 204, 220);
-			_controlPanel.method_4(Color.White);
+			_controlPanel.SetFadeColor(Color.White);
 			_controlPanel.BackgroundImageLayout = ImageLayout.None;
 			_controlPanel.Controls.Add(_helpIcon);
-			_controlPanel.method_5(-90f);
+			_controlPanel.SetGradientAngle(-90f);
 			_controlPanel.Location = new Point(0, 5);
 			_controlPanel.Name = "_controlPanel";
 			_controlPanel.Size = new Size(684, 32);
 			_controlPanel.TabIndex = 0;
-			_helpIcon.method_6(false);
+			_helpIcon.SetFramed(false);
 			_helpIcon.FlatStyle = FlatStyle.Flat;
 			_helpIcon.Location = new Point(6, 4);
 			_helpIcon.Name = "_helpIcon";
-			_helpIcon.method_5(false);
+			_helpIcon.SetShowFocusCues(false);
 			_helpIcon.Size = new Size(24, 24);
 			_helpIcon.TabIndex = 0;
 			_helpIcon.UseVisualStyleBackColor = true;
@@ -393,9 +393,9 @@ namespace DeployLX.Licensing.v5
 				}
 				if (!ReferenceEquals(theme, value))
 				{
-					theme.imethod_1(new ChangeEventHandler(OnThemeChanged));
+					theme.RemoveChangedHandler(new ChangeEventHandler(OnThemeChanged));
 					theme = value;
-					theme.imethod_0(new ChangeEventHandler(OnThemeChanged));
+					theme.AddChangedHandler(new ChangeEventHandler(OnThemeChanged));
 					ApplyTheme();
 				}
 			}
@@ -501,9 +501,9 @@ namespace DeployLX.Licensing.v5
 				if (shadow == null)
 				{
 					DropShadow dropShadow = new DropShadow();
-					dropShadow.method_12(19);
-					dropShadow.method_8(2);
-					dropShadow.method_6(2);
+					dropShadow.SetOpacity(19);
+					dropShadow.SetBlur(2);
+					dropShadow.SetDistance(2);
 					shadow = dropShadow;
 				}
 				return shadow;
@@ -660,7 +660,6 @@ namespace DeployLX.Licensing.v5
 			{
 				Thread.CurrentThread.Priority = ThreadPriority.Highest;
 				Bitmap before = null;
-				Bitmap after = null;
 				if (InvokeRequired)
 				{
 					Invoke(new NavigateInvoker(ShowPage), page, push);
@@ -674,7 +673,6 @@ namespace DeployLX.Licensing.v5
 					resetNavigation = false;
 				}
 				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
-				bool flag2 = flag;
 				if (flag)
 				{
 					before = CaptureClient();
@@ -697,11 +695,11 @@ namespace DeployLX.Licensing.v5
 				// Cleared here so the header stays visible only if the new page calls SetHeader
 				// during InitializePanel.
 				headerRequested = false;
-				if (flag2 && before != null)
+				if (flag && before != null)
 				{
 					// The old frame is shown at once with duration 0, which hides the rebuild
 					// below.
-					transitionOverlay.method_5(before, null, 0);
+					transitionOverlay.ShowTransition(before, null, 0);
 				}
 				// Stack.ToArray lists the newest entry first, so the last element is the oldest
 				// saved theme. For example, pushing T2 onto [T1] gives {T2, T1}, and the theme
@@ -709,7 +707,7 @@ namespace DeployLX.Licensing.v5
 				if (push)
 				{
 					themeStack.Push(theme);
-					theme.imethod_2();
+					theme.Reset();
 					if (themeStack.Count > 1)
 					{
 						object[] array = themeStack.ToArray();
@@ -769,13 +767,12 @@ namespace DeployLX.Licensing.v5
 				{
 					// With a transition, OnVisibleChanged(true) is delayed until
 					// OnTransitionCompleted. Without one, it runs here.
-					if (flag2 && before != null)
+					if (flag && before != null)
 					{
 						_hostPanel.Controls.Clear();
 						_hostPanel.Controls.Add(page);
 						page.OnVisibleChanged(false);
-						after = CaptureClient();
-						transitionOverlay.method_5(before, after, 65);
+						transitionOverlay.ShowTransition(before, CaptureClient(), 65);
 					}
 					else
 					{
@@ -838,7 +835,7 @@ namespace DeployLX.Licensing.v5
 			if (pageStack.Count > 0)
 			{
 				App.Collections.Control3 control = pageStack.Peek() as App.Collections.Control3;
-				control.delegate20_0 = OnPageResult;
+				control.PendingCallback = OnPageResult;
 				waitStack.Push(control);
 				int count = waitStack.Count;
 				while (waitStack.Count == count && !IsDisposed && !isClosed)
@@ -882,10 +879,10 @@ namespace DeployLX.Licensing.v5
 			if (pageStack.Count > 0)
 			{
 				App.Collections.Control3 control = pageStack.Pop() as App.Collections.Control3;
-				if (control.delegate20_0 != null)
+				if (control.PendingCallback != null)
 				{
-					ActivationCallback callback = control.delegate20_0;
-					control.delegate20_0 = null;
+					ActivationCallback callback = control.PendingCallback;
+					control.PendingCallback = null;
 					object obj = null;
 					// The page below is captured before the callback runs, so a page pushed by the
 					// callback can be detected afterwards.
@@ -938,7 +935,7 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		internal void AddControlPanelItem(Control control, int spacing)
 		{
-			(control as ShadowLabel)?.method_15().method_4(false);
+			(control as ShadowLabel)?.GetShadow().SetEnabled(false);
 			_controlPanel.Controls.Add(control);
 			control.Left = _controlPanel.Right - controlPanelOffset - control.Width;
 			// -1 selects the default spacing of 8, which is then scaled for DPI.
@@ -946,7 +943,7 @@ namespace DeployLX.Licensing.v5
 			{
 				spacing = 8;
 			}
-			spacing = (int)Math.Round((double)(spacing * DpiScale.sizeF_0.Width), 0);
+			spacing = (int)Math.Round(spacing * DpiScale.Factor.Width, 0);
 			controlPanelOffset += spacing + control.Width;
 			// Top 0 means "center vertically in the panel".
 			if (control.Top == 0)
@@ -1001,7 +998,7 @@ namespace DeployLX.Licensing.v5
 			headerRequested = true;
 			// The header is animated only when visible, its visibility actually changes, no
 			// transition is running and the page is idle. Otherwise it is set directly.
-			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.method_3() && currentPage != null && !currentPage.IsRunning)
+			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.IsFading() && currentPage != null && !currentPage.IsRunning)
 			{
 				SetControlsVisible(TriBool.smethod_2(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
 			}
@@ -1014,29 +1011,29 @@ namespace DeployLX.Licensing.v5
 			// The title is 18 or 30 px scaled by DpiScale. At factor 1.5 that gives 27 or 45.
 			if (subTitle != null)
 			{
-				_titleLabel.Height = (int)(18f * DpiScale.sizeF_0.Height);
+				_titleLabel.Height = (int)(18f * DpiScale.Factor.Height);
 				_subTitleLabel.Visible = true;
 			}
 			else
 			{
 				_subTitleLabel.Visible = false;
-				_titleLabel.Height = (int)(30f * DpiScale.sizeF_0.Height);
+				_titleLabel.Height = (int)(30f * DpiScale.Factor.Height);
 			}
 		}
 
 		internal DialogResult ShowChildDialog(Form form)
 		{
 			Guard.smethod_1(form, "form");
-			// A ProxyForm is scaled only once, tracked by bool_0. Other forms are scaled on every
+			// A ProxyForm is scaled only once, tracked by Scaled. Other forms are scaled on every
 			// call.
 			if (!(form is ProxyForm proxyForm))
 			{
-				form.Scale(DpiScale.sizeF_0);
+				form.Scale(DpiScale.Factor);
 			}
-			else if (!proxyForm.bool_0)
+			else if (!proxyForm.Scaled)
 			{
-				proxyForm.Scale(DpiScale.sizeF_0);
-				proxyForm.bool_0 = true;
+				proxyForm.Scale(DpiScale.Factor);
+				proxyForm.Scaled = true;
 			}
 			if (licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4())
 			{
@@ -1061,7 +1058,7 @@ namespace DeployLX.Licensing.v5
 					}
 					// After the dialog, the plain snapshot replaces the blur and the overlay is
 					// hidden.
-					transitionOverlay.method_5(bitmap, null, 0);
+					transitionOverlay.ShowTransition(bitmap, null, 0);
 					if (transitionOverlay.InvokeRequired)
 					{
 						transitionOverlay.Invoke(new MethodInvoker(transitionOverlay.Update));
@@ -1099,13 +1096,12 @@ namespace DeployLX.Licensing.v5
 			}
 			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
 			Bitmap before = null;
-			Bitmap after = null;
 			if (useEffects)
 			{
 				before = CaptureClient();
 				if (before != null)
 				{
-					transitionOverlay.method_5(before, null, 0);
+					transitionOverlay.ShowTransition(before, null, 0);
 				}
 			}
 			// Default toggles each control. Any other value sets all of them to that value.
@@ -1126,8 +1122,7 @@ namespace DeployLX.Licensing.v5
 			}
 			if (useEffects)
 			{
-				after = CaptureClient();
-				transitionOverlay.method_5(before, after, 100);
+				transitionOverlay.ShowTransition(before, CaptureClient(), 100);
 			}
 		}
 
@@ -1147,13 +1142,13 @@ namespace DeployLX.Licensing.v5
 					return;
 				}
 				// Blur radius 6, then a 64/255 (about 25%) tint of BaseDarkDark.
-				Bitmap bitmap2 = ImageEffects.smethod_3(bitmap, ImageEffects.smethod_4(6f));
+				Bitmap bitmap2 = ImageEffects.Blur(bitmap, ImageEffects.CreateBlurFilter(6f));
 				using (Graphics graphics = Graphics.FromImage(bitmap2))
 				{
-					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.method_7()["BaseDarkDark"]));
+					using SolidBrush brush = new SolidBrush(Color.FromArgb(64, Theme.Colors["BaseDarkDark"]));
 					graphics.FillRectangle(brush, 0, 0, bitmap2.Width, bitmap2.Height);
 				}
-				transitionOverlay.method_4(bitmap, bitmap2, 50, true);
+				transitionOverlay.ShowTransition(bitmap, bitmap2, 50, true);
 			}
 		}
 
@@ -1191,7 +1186,7 @@ namespace DeployLX.Licensing.v5
 			{
 				ShadowLabel shadowLabel2 = new ShadowLabel();
 				shadowLabel2.Text = Localization.Localizer.smethod_0("UI_EmailSupport");
-				shadowLabel2.method_10($"mailto:{licenseSession.method_21().Email}");
+				shadowLabel2.SetLinkUrl($"mailto:{licenseSession.method_21().Email}");
 				AddSupportItem(shadowLabel2, licenseSession.method_21().Email, 0);
 				flag = true;
 			}
@@ -1200,7 +1195,7 @@ namespace DeployLX.Licensing.v5
 				ShadowLabel shadowLabel3 = new ShadowLabel();
 				string text = licenseSession.method_21().Website;
 				shadowLabel3.Text = Localization.Localizer.smethod_0("UI_VisitSupportWebsite");
-				shadowLabel3.method_10(text);
+				shadowLabel3.SetLinkUrl(text);
 				if (text.StartsWith("http://"))
 				{
 					text = text.Substring(7);
@@ -1249,15 +1244,15 @@ namespace DeployLX.Licensing.v5
 			// item height plus scaled spacing.
 			control.Top = _supportPanel.Height;
 			control.Width = _supportPanel.Width - 16;
-			control.Height = (int)(control.Height * DpiScale.sizeF_0.Height);
-			_supportPanel.Height += control.Height + (int)(spacing * DpiScale.sizeF_0.Height);
+			control.Height = (int)(control.Height * DpiScale.Factor.Height);
+			_supportPanel.Height += control.Height + (int)(spacing * DpiScale.Factor.Height);
 			_supportPanel.Controls.Add(control);
 			control.MouseEnter += _supportLabelGradient_MouseEnter;
 			control.MouseLeave += _supportLabelGradient_MouseLeave;
-			if (control is Label label && label is ShadowLabel shadowLabel)
+			if (control is ShadowLabel shadowLabel)
 			{
-				shadowLabel.method_11(new EventHandler(OnSupportLinkClicked));
-				shadowLabel.method_15().method_12(32);
+				shadowLabel.AddClickHandler(new EventHandler(OnSupportLinkClicked));
+				shadowLabel.GetShadow().SetOpacity(32);
 			}
 			if (detail != null)
 			{
@@ -1265,11 +1260,11 @@ namespace DeployLX.Licensing.v5
 				label2.Text = detail;
 				label2.Font = new Font(Font.FontFamily, 7.5f, FontStyle.Regular);
 				label2.Left = 16;
-				label2.Top = (int)(_supportPanel.Height - Font.Size * DpiScale.sizeF_0.Height + 3f);
+				label2.Top = (int)(_supportPanel.Height - Font.Size * DpiScale.Factor.Height + 3f);
 				label2.Width = _supportPanel.Width - 24;
 				label2.BackColor = Color.Transparent;
 				label2.ForeColor = Color.White;
-				_supportPanel.Height = label2.Bottom + (int)(10f * DpiScale.sizeF_0.Height);
+				_supportPanel.Height = label2.Bottom + (int)(10f * DpiScale.Factor.Height);
 				_supportPanel.Controls.Add(label2);
 				label2.BringToFront();
 				label2.MouseEnter += _supportLabelGradient_MouseEnter;
@@ -1320,7 +1315,7 @@ namespace DeployLX.Licensing.v5
 
 		private void OnSupportLinkClicked(object sender, EventArgs e)
 		{
-			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).method_9(), true);
+			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).GetLinkUrl(), true);
 		}
 
 		private void ApplyTheme()
@@ -1333,36 +1328,36 @@ namespace DeployLX.Licensing.v5
 			bool flag = true;
 			// Only the exact string "false" turns text shadows off. An empty shadow color falls
 			// back to black.
-			if (theme.method_10()["UseTextDropShadows"] == "false")
+			if (theme.Settings["UseTextDropShadows"] == "false")
 			{
 				flag = false;
 			}
-			Color color = theme.method_7()["TextShadowColor"];
+			Color color = theme.Colors["TextShadowColor"];
 			if (color == Color.Empty)
 			{
 				color = Color.Black;
 			}
-			Icon = theme.method_5();
-			_headerPanel.BackColor = theme.method_7()["Header", "BaseDark"];
-			_headerPanel.method_4(theme.method_7()["HeaderFade", "BaseDarkDark"]);
+			Icon = theme.GetFormIcon();
+			_headerPanel.BackColor = theme.Colors["Header", "BaseDark"];
+			_headerPanel.SetFadeColor(theme.Colors["HeaderFade", "BaseDarkDark"]);
 			_supportLabel.Font = BoldFont;
-			_supportLabel.method_15().method_4(flag);
-			_supportLabel.method_15().method_10(color);
+			_supportLabel.GetShadow().SetEnabled(flag);
+			_supportLabel.GetShadow().SetColor(color);
 			_titleLabel.Font = BoldLargeFont;
-			_titleLabel.method_15().method_4(flag);
-			_titleLabel.method_15().method_10(color);
-			_supportLabelGradient.BackColor = theme.method_7()["SupportLabel", "Base"];
-			_supportLabelGradient.method_4(theme.method_7()["SupportLabelFade", "BaseDark"]);
-			_supportPanel.BackColor = theme.method_7()["SupportPanel", "Base"];
-			_supportPanel.method_4(theme.method_7()["SupportPanelFade", "BaseLightLight"]);
-			_headerPanelSplitter.method_4(theme.method_7()["HeaderSplitter", "BaseHighHighHigh"]);
-			_headerPanelSplitter.BackColor = theme.method_7()["HeaderSplitterFade", "Header", "BaseDark"];
-			_titleLabel.ForeColor = theme.method_7()["TitleText", "HeaderText", "Text"];
-			_subTitleLabel.ForeColor = theme.method_7()["SubTitleText", "TitleText", "HeaderText", "Text"];
-			_subTitleLabel.method_15().method_4(flag);
-			_subTitleLabel.method_15().method_10(color);
-			_supportLabel.ForeColor = theme.method_7()["SupportTitleText", "HeaderText", "Text"];
-			Color color2 = theme.method_7()["SupportLabelText", "Text"];
+			_titleLabel.GetShadow().SetEnabled(flag);
+			_titleLabel.GetShadow().SetColor(color);
+			_supportLabelGradient.BackColor = theme.Colors["SupportLabel", "Base"];
+			_supportLabelGradient.SetFadeColor(theme.Colors["SupportLabelFade", "BaseDark"]);
+			_supportPanel.BackColor = theme.Colors["SupportPanel", "Base"];
+			_supportPanel.SetFadeColor(theme.Colors["SupportPanelFade", "BaseLightLight"]);
+			_headerPanelSplitter.SetFadeColor(theme.Colors["HeaderSplitter", "BaseHighHighHigh"]);
+			_headerPanelSplitter.BackColor = theme.Colors["HeaderSplitterFade", "Header", "BaseDark"];
+			_titleLabel.ForeColor = theme.Colors["TitleText", "HeaderText", "Text"];
+			_subTitleLabel.ForeColor = theme.Colors["SubTitleText", "TitleText", "HeaderText", "Text"];
+			_subTitleLabel.GetShadow().SetEnabled(flag);
+			_subTitleLabel.GetShadow().SetColor(color);
+			_supportLabel.ForeColor = theme.Colors["SupportTitleText", "HeaderText", "Text"];
+			Color color2 = theme.Colors["SupportLabelText", "Text"];
 			foreach (Control control in _supportPanel.Controls)
 			{
 				if (control is Label && control != _supportLabel)
@@ -1370,44 +1365,44 @@ namespace DeployLX.Licensing.v5
 					control.ForeColor = color2;
 					if (control is ShadowLabel shadowLabel)
 					{
-						shadowLabel.method_15().method_4(flag);
-						shadowLabel.method_15().method_10(color);
+						shadowLabel.GetShadow().SetEnabled(flag);
+						shadowLabel.GetShadow().SetColor(color);
 					}
 				}
 			}
-			BackColor = theme.method_7()["Panel", "Base"];
+			BackColor = theme.Colors["Panel", "Base"];
 			foreach (Control control2 in _controlPanel.Controls)
 			{
 				if (control2 is SkinnedButton skinnedButton)
 				{
-					skinnedButton.method_1(theme.method_8());
+					skinnedButton.SetSkin(theme.ButtonSkin);
 				}
 				if (!(control2 is Label))
 				{
 					continue;
 				}
 				ThemeLabel themeLabel = control2 as ThemeLabel;
-				if (themeLabel?.method_0() != null)
+				if (themeLabel?.GetFirstColorName() != null)
 				{
-					control2.ForeColor = theme.method_7()["@", themeLabel.method_0()];
+					control2.ForeColor = theme.Colors["@", themeLabel.GetFirstColorName()];
 				}
-				else if (themeLabel == null || themeLabel.method_9() == null)
+				else if (themeLabel == null || themeLabel.GetLinkUrl() == null)
 				{
-					control2.ForeColor = theme.method_7()["FooterText", "Text"];
+					control2.ForeColor = theme.Colors["FooterText", "Text"];
 				}
 				else
 				{
-					control2.ForeColor = theme.method_7()["FooterLinkText", "FooterText", "Text"];
+					control2.ForeColor = theme.Colors["FooterLinkText", "FooterText", "Text"];
 				}
 				if (control2 is ShadowLabel shadowLabel2)
 				{
-					shadowLabel2.method_15().method_4(flag);
-					shadowLabel2.method_15().method_10(color);
+					shadowLabel2.GetShadow().SetEnabled(flag);
+					shadowLabel2.GetShadow().SetColor(color);
 				}
 			}
-			_supportPanel.BackgroundImage = SelectImage(theme.method_4()["Support"], _supportPanel.BackgroundImage);
-			_supportLabelGradient.BackgroundImage = SelectImage(theme.method_4()["SupportHeader"], _supportLabelGradient.BackgroundImage);
-			Bitmap header = theme.method_4()["Header"];
+			_supportPanel.BackgroundImage = SelectImage(theme.Images["Support"], _supportPanel.BackgroundImage);
+			_supportLabelGradient.BackgroundImage = SelectImage(theme.Images["SupportHeader"], _supportLabelGradient.BackgroundImage);
+			Bitmap header = theme.Images["Header"];
 			if (header != null)
 			{
 				_headerPanelSplitter.Visible = false;
@@ -1417,30 +1412,30 @@ namespace DeployLX.Licensing.v5
 			{
 				_headerPanelSplitter.Visible = true;
 			}
-			Bitmap footer = theme.method_4()["Footer"];
+			Bitmap footer = theme.Images["Footer"];
 			// With a footer image, the control panel becomes transparent so the stretched image
 			// shows through. Without one, the control panel copies the bottom panel's gradient.
 			if (footer != null)
 			{
 				_controlPanel.BackColor = Color.Transparent;
-				_controlPanel.method_4(Color.Empty);
+				_controlPanel.SetFadeColor(Color.Empty);
 				_bottomPanel.BackgroundImageLayout = ImageLayout.Stretch;
 			}
 			else
 			{
-				_bottomPanel.BackColor = theme.method_7()["Footer"];
-				_bottomPanel.method_4(theme.method_7()["FooterFade"]);
+				_bottomPanel.BackColor = theme.Colors["Footer"];
+				_bottomPanel.SetFadeColor(theme.Colors["FooterFade"]);
 				_controlPanel.BackColor = _bottomPanel.BackColor;
-				_controlPanel.method_4(_bottomPanel.method_3());
+				_controlPanel.SetFadeColor(_bottomPanel.GetFadeColor());
 			}
 			_bottomPanel.BackgroundImage = SelectImage(footer, _bottomPanel.BackgroundImage);
-			_logoImage.Image = SelectImage(theme.method_4()["FooterLogo"], _logoImage.Image);
+			_logoImage.Image = SelectImage(theme.Images["FooterLogo"], _logoImage.Image);
 			if (_logoImage.Image != null)
 			{
 				_logoImage.Visible = true;
-				if (theme.method_10()["companyurl"] != null)
+				if (theme.Settings["companyurl"] != null)
 				{
-					_logoImage.Tag = Toolbox.smethod_22(theme.method_10()["companyurl"], licenseSession);
+					_logoImage.Tag = Toolbox.smethod_22(theme.Settings["companyurl"], licenseSession);
 				}
 				else
 				{
