@@ -183,7 +183,7 @@ namespace ns18
 			// Logo is replaced only when method_41 returns a value.
 			if (activationLimit.method_41() != null)
 			{
-				this.Logo = Toolbox.smethod_16(activationLimit.method_41(), context);
+				this.Logo = Toolbox.GetExternalImage(activationLimit.method_41(), context);
 			}
 			this._notice.Text = Localizer.smethod_0("UI_ActivationNotice", new object[]
 			{

@@ -595,7 +595,7 @@ namespace ns29
 			// With effects, hiding sets control state through reflection and skips the base call,
 			// save in a remote session or on Mono, where the base call hides the form. If that
 			// throws, the error is shown and base hiding runs instead.
-			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.smethod_4()))
+			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.FormEffectsUnsupported()))
 			{
 				if (!value)
 				{
@@ -657,7 +657,7 @@ namespace ns29
 				return;
 			}
 			pendingPage = null;
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
 				Thread.CurrentThread.Priority = ThreadPriority.Highest;
 				Bitmap before = null;
@@ -674,7 +674,7 @@ namespace ns29
 					push = false;
 					resetNavigation = false;
 				}
-				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
+				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported();
 				bool flag2 = flag;
 				if (flag)
 				{
@@ -811,16 +811,16 @@ namespace ns29
 		/// </summary>
 		private Bitmap CaptureClient()
 		{
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
-				Bitmap bitmap = Toolbox.smethod_23(_clientPanel);
+				Bitmap bitmap = Toolbox.CaptureControl(_clientPanel);
 				if (bitmap == null)
 				{
 					return null;
 				}
 				if (_supportPanel.Visible)
 				{
-					using Bitmap bitmap2 = Toolbox.smethod_23(_supportPanel);
+					using Bitmap bitmap2 = Toolbox.CaptureControl(_supportPanel);
 					using Graphics graphics = Graphics.FromImage(bitmap);
 					graphics.DrawImage(bitmap2, _supportPanel.Location);
 				}
@@ -1039,7 +1039,7 @@ namespace ns29
 				proxyForm.Scale(ns20.DpiScale.sizeF_0);
 				proxyForm.bool_0 = true;
 			}
-			if (licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4())
+			if (licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported())
 			{
 				if (InvokeRequired && !form.IsHandleCreated)
 				{
@@ -1098,7 +1098,7 @@ namespace ns29
 				Invoke(new SetVisibilityInvoker(SetControlsVisible), visibility, controls);
 				return;
 			}
-			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
+			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported();
 			Bitmap before = null;
 			Bitmap after = null;
 			if (useEffects)
@@ -1140,7 +1140,7 @@ namespace ns29
 			}
 			Thread.Sleep(10);
 			Application.DoEvents();
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
 				Bitmap bitmap = CaptureClient();
 				if (bitmap == null)
@@ -1441,7 +1441,7 @@ namespace ns29
 				_logoImage.Visible = true;
 				if (theme.method_10()["companyurl"] != null)
 				{
-					_logoImage.Tag = Toolbox.smethod_22(theme.method_10()["companyurl"], licenseSession);
+					_logoImage.Tag = Toolbox.ResolveUrl(theme.method_10()["companyurl"], licenseSession);
 				}
 				else
 				{
@@ -1501,7 +1501,7 @@ namespace ns29
 				e.Handled = true;
 				try
 				{
-					LimitEvents.ClipboardHelper.smethod_16(DataFormats.Text, Toolbox.smethod_37("", licenseSession.method_22(), licenseSession));
+					LimitEvents.ClipboardHelper.smethod_16(DataFormats.Text, Toolbox.GetSupportText("", licenseSession.method_22(), licenseSession));
 				}
 				catch (Exception ex2)
 				{

@@ -215,7 +215,7 @@ namespace ns6
 			ActivationLimit activationLimit = this.License as ActivationLimit;
 			if (activationLimit.method_41() != null)
 			{
-				base.Logo = Toolbox.smethod_16(activationLimit.method_41(), context);
+				base.Logo = Toolbox.GetExternalImage(activationLimit.method_41(), context);
 			}
 			foreach (object obj in this._activationPanel.Controls)
 			{

@@ -156,7 +156,7 @@ namespace ns9
 			base.OnSessionLoaded(context);
 			Form1 limit = this.License as Form1;
 			if (limit.GetLogoResource() != null)
-				this.Logo = Toolbox.smethod_16(limit.GetLogoResource(), context);
+				this.Logo = Toolbox.GetExternalImage(limit.GetLogoResource(), context);
 			
 			// The designer text is used as the localization key and is replaced by the localized
 			// string.
@@ -178,7 +178,7 @@ namespace ns9
 			_regControlsPanel.AutoScroll = true;
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
-				_privacyPolicyLink.method_10(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
+				_privacyPolicyLink.method_10(Toolbox.ResolveUrl(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
 				_privacyPolicyLink.Image = IconLibrary.smethod_15();
 			} else _privacyPolicyLink.Visible = false;
 			

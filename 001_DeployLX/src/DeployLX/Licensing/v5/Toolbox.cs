@@ -82,8 +82,6 @@ namespace DeployLX.Licensing.v5
 			}
 		}
 
-		public static Image smethod_16(string resource, LicenseContext context) { return GetExternalImage(resource, context); }
-
 		/// <summary>
 		/// The items of a comma-separated list in licence XML; none for null.
 		/// </summary>
@@ -107,12 +105,10 @@ namespace DeployLX.Licensing.v5
 
 		public static Uri CreateWebProcess(string url, LicenseContext context) { return ResolveUrl(url, context); }
 
-		public static Uri smethod_22(string url, LicenseContext context) { return ResolveUrl(url, context); }
-
 		/// <summary>
 		/// What the control shows, as a bitmap; null when it cannot be drawn.
 		/// </summary>
-		public static Bitmap smethod_23(Control control)
+		public static Bitmap CaptureControl(Control control)
 		{
 			if (control.Width <= 0 || control.Height <= 0) return null;
 			Bitmap bitmap = new Bitmap(control.Width, control.Height);
@@ -132,7 +128,7 @@ namespace DeployLX.Licensing.v5
 		/// True where form effects cannot run: in a remote session, or on Mono, whose controls lack
 		/// the state the effects set.
 		/// </summary>
-		public static bool smethod_4()
+		public static bool FormEffectsUnsupported()
 		{
 			return SystemInformation.TerminalServerSession || Type.GetType("Mono.Runtime") != null;
 		}
@@ -140,7 +136,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// Runs the current thread at priority until the result is disposed.
 		/// </summary>
-		public static IDisposable smethod_39(ThreadPriority priority)
+		public static IDisposable WithThreadPriority(ThreadPriority priority)
 		{
 			return new PriorityScope(priority);
 		}
@@ -149,7 +145,7 @@ namespace DeployLX.Licensing.v5
 		/// The support text of a session, as F8 copies it: the header, the record, the traces, then
 		/// the details of the licensed type.
 		/// </summary>
-		public static string smethod_37(string header, object record, LicenseContext context)
+		public static string GetSupportText(string header, object record, LicenseContext context)
 		{
 			return header + record + Environment.NewLine + context.Diagnostics + GetProviderReturnInfo(null, null, context);
 		}
