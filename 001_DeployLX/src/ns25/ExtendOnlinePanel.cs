@@ -296,7 +296,7 @@ namespace ns25
 
 		private void ShowSuccess()
 		{
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.Default), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Default), new Control[]
 			{
 				this._successLabel,
 				this._progressing,
@@ -313,7 +313,7 @@ namespace ns25
 		private void ShowErrors()
 		{
 			this.stopButton.Text = Localizer.smethod_0("UI_Cancel", new object[0]);
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.Yes), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Yes), new Control[]
 			{
 				this._errorPanel,
 				this.retryButton,
@@ -384,7 +384,7 @@ namespace ns25
 		private void RetryButton_Click(object sender, EventArgs e)
 		{
 			this.stopButton.Text = Localizer.smethod_0("UI_Stop", new object[0]);
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.No), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.No), new Control[]
 			{
 				this._errorPanel,
 				this.retryButton,

@@ -1004,7 +1004,7 @@ namespace ns29
 			// transition is running and the page is idle. Otherwise it is set directly.
 			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.method_3() && currentPage != null && !currentPage.IsRunning)
 			{
-				SetControlsVisible(TriBool.smethod_2(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
+				SetControlsVisible(TriBool.FromBool(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
 			}
 			else
 			{
@@ -1110,7 +1110,7 @@ namespace ns29
 				}
 			}
 			// Default toggles each control. Any other value sets all of them to that value.
-			if (TriBool.smethod_0(visibility, TriBool.smethod_3(TriBoolValue.Default)))
+			if (TriBool.AreEqual(visibility, TriBool.Create(TriBoolValue.Default)))
 			{
 				foreach (Control control in controls)
 				{
@@ -1119,7 +1119,7 @@ namespace ns29
 			}
 			else
 			{
-				bool flag = visibility.method_2(true);
+				bool flag = visibility.ToBool(true);
 				foreach (Control control in controls)
 				{
 					control.Visible = flag;

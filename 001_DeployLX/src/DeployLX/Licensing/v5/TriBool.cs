@@ -21,16 +21,14 @@ namespace DeployLX.Licensing.v5
 
 		public static TriBool Create(TriBoolValue value) { return new TriBool(value); }
 
-		public static TriBool smethod_3(TriBoolValue value) { return Create(value); }
+		public static TriBool FromBool(bool value) { return Create(value ? TriBoolValue.Yes : TriBoolValue.No); }
 
-		public static TriBool smethod_2(bool value) { return Create(value ? TriBoolValue.Yes : TriBoolValue.No); }
-
-		public static bool smethod_0(TriBool a, TriBool b) { return a.value == b.value; }
+		public static bool AreEqual(TriBool a, TriBool b) { return a.value == b.value; }
 
 		/// <summary>
 		/// Yes as true, No as false, Default as defaultValue.
 		/// </summary>
-		public bool method_2(bool defaultValue)
+		public bool ToBool(bool defaultValue)
 		{
 			return this.value == TriBoolValue.Default ? defaultValue : this.value == TriBoolValue.Yes;
 		}
