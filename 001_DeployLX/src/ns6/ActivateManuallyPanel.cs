@@ -313,7 +313,7 @@ namespace ns6
 		{
 			// Assumes a profile is selected, because SelectedItem.ToString() is called
 			// unconditionally here and in the e-mail handler.
-			ClipboardHelper.smethod_16(DataFormats.Text, TemplateEngine.smethod_0("M_CopyActivation", ActivationLimit.EmailTemplateVariables, new string[]
+			ClipboardHelper.smethod_16(DataFormats.Text, TemplateEngine.FillTemplate("M_CopyActivation", ActivationLimit.EmailTemplateVariables, new string[]
 			{
 				this._serialNumber.Text,
 				this._machineCode.Text,
@@ -327,7 +327,7 @@ namespace ns6
 			string text = (this.License as ActivationLimit).method_47();
 			// The three values fill SerialNumber, MachineCode and ReferenceId by position, so the
 			// profile text becomes ReferenceId.
-			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.smethod_0(text, new string[]
+			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.FillTemplate(text, new string[]
 			{
 				"SerialNumber",
 				"MachineCode",

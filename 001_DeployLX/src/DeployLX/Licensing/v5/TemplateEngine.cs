@@ -8,7 +8,7 @@ namespace DeployLX.Licensing.v5
 		/// The template (a message key, or the text itself) with each {name} replaced by the value at
 		/// the same place.
 		/// </summary>
-		public static string smethod_0(string template, string[] names, string[] values)
+		public static string FillTemplate(string template, string[] names, string[] values)
 		{
 			string text = Localizer.GetResString(template);
 			for (int i = 0; i < names.Length; i++) text = text.Replace("{" + names[i] + "}", values[i]);
