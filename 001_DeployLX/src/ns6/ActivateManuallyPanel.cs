@@ -327,7 +327,7 @@ namespace ns6
 			string text = (this.License as ActivationLimit).method_47();
 			// The three values fill SerialNumber, MachineCode and ReferenceId by position, so the
 			// profile text becomes ReferenceId.
-			if (!MailClient.smethod_0(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.FillTemplate(text, new string[]
+			if (!MailClient.ComposeMail(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.FillTemplate(text, new string[]
 			{
 				"SerialNumber",
 				"MachineCode",

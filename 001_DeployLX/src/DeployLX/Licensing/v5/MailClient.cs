@@ -11,7 +11,7 @@ namespace DeployLX.Licensing.v5
 		/// ClipboardHelper.OpenUrl hands on), with the cc, bcc and in-reply-to addresses, subject and
 		/// body that are given; false when there is no address or no program takes it.
 		/// </summary>
-		public static bool smethod_0(string to, string cc, string subject, string body, string bcc, string inReplyTo)
+		public static bool ComposeMail(string to, string cc, string subject, string body, string bcc, string inReplyTo)
 		{
 			if (string.IsNullOrEmpty(to)) return false;
 			StringBuilder address = new StringBuilder("mailto:").Append(Uri.EscapeDataString(to));
