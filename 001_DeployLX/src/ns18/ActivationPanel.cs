@@ -200,9 +200,9 @@ namespace ns18
 			try
 			{
 				ActivationProfileCollection profiles = activationLimit.method_66();
-				if (profiles.Count > 0 && profiles[0].method_12() != null)
+				if (profiles.Count > 0 && profiles[0].GetNickname() != null)
 				{
-					this._nicknameText.Text = profiles[0].method_12();
+					this._nicknameText.Text = profiles[0].GetNickname();
 				}
 				else
 				{

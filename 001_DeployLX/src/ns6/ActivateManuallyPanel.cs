@@ -290,7 +290,7 @@ namespace ns6
 				return;
 			}
 			// A non-string MachineName value is passed on as null.
-			activationProfile.method_13(this.HostForm.method_2().method_7()["MachineName"] as string);
+			activationProfile.SetNickname(this.HostForm.method_2().method_7()["MachineName"] as string);
 			if (!activationLimit.method_55(this.HostForm.method_2(), this._activationCode.Text, activationProfile))
 			{
 				this.ShowNotice("E_ActivationCodeInvalid", "UI_ValidationNoticeTitle", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);

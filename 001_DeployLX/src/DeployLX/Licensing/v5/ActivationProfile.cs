@@ -25,7 +25,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// The machine's nickname, or null before one is given.
 		/// </summary>
-		public string method_12()
+		public string GetNickname()
 		{
 			return (string)this.limit.GetPersistentData("Nickname." + this.reference, null, PersistentDataLocationType.SharedOrUser);
 		}
@@ -33,7 +33,7 @@ namespace DeployLX.Licensing.v5
 		/// <summary>
 		/// Keeps nickname as the machine's; null leaves the one kept.
 		/// </summary>
-		public void method_13(string nickname)
+		public void SetNickname(string nickname)
 		{
 			if (nickname != null) this.limit.SetPersistentData("Nickname." + this.reference, nickname, PersistentDataLocationType.SharedOrUser);
 		}
