@@ -385,20 +385,20 @@ namespace ns9
 			foreach (System.Windows.Forms.Control control in this._regControlsPanel.Controls) {
 				CustomRegistrationField field = control.Tag as CustomRegistrationField;
 				if (field != null)
-					switch (field.method_2()) {
+					switch (field.GetFieldType()) {
 							
 							case CustomFieldType.Custom:
-								(control as ICustomField).imethod_1(field.method_0(), values);
+								(control as ICustomField).imethod_1(field.GetName(), values);
 								break;
 							
 							case CustomFieldType.Checkbox:
-								values[field.method_0()] = (control as System.Windows.Forms.CheckBox).Checked.ToString();
+								values[field.GetName()] = (control as System.Windows.Forms.CheckBox).Checked.ToString();
 								break;
 							
 							case CustomFieldType.Password:
 							case CustomFieldType.MultiLine:
 							case CustomFieldType.Text:
-								values[field.method_0()] = this.NormalizeValue((control as TextBox).Text);
+								values[field.GetName()] = this.NormalizeValue((control as TextBox).Text);
 								break;
 							
 						}
@@ -555,24 +555,24 @@ namespace ns9
 		protected void AddCustomField(CustomRegistrationField field)
 		{
 			System.Windows.Forms.Control control = null;
-			switch (field.method_2()) {
+			switch (field.GetFieldType()) {
 					case CustomFieldType.Custom:
 						// An empty or unresolvable type name, a type that is not ICustomField, or
 						// one that is not a Control all throw the same E_CannotCreateCustomControl
 						// error.
-						Type controlType = (field.method_3() == null || field.method_3().Length == 0) ? null : AssemblyVersionReader.smethod_4(field.method_3(), false);
-						if (controlType == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
+						Type controlType = (field.GetCustomType() == null || field.GetCustomType().Length == 0) ? null : AssemblyVersionReader.smethod_4(field.GetCustomType(), false);
+						if (controlType == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						ICustomField customField = Activator.CreateInstance(controlType) as ICustomField;
-						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
+						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						control = customField as System.Windows.Forms.Control;
-						if (control == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
+						if (control == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						control.Font = this.HostForm.method_5();
-						customField.imethod_2(field.method_0(), this.HostForm.method_2().method_20().method_21());
+						customField.imethod_2(field.GetName(), this.HostForm.method_2().method_20().method_21());
 						break;
 					
 					case CustomFieldType.Text:
 						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.MultiLine:
@@ -582,40 +582,40 @@ namespace ns9
 						multiLineBox.AcceptsReturn = true;
 						multiLineBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
 						control = multiLineBox;
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.Checkbox:
 						System.Windows.Forms.CheckBox checkBox = new System.Windows.Forms.CheckBox();
-						checkBox.Text = field.method_1();
+						checkBox.Text = field.GetDisplayName();
 						checkBox.Font = this.HostForm.method_5();
 						checkBox.BackColor = Color.Transparent;
 						checkBox.Tag = field;
-						checkBox.Checked = this.HostForm.method_2().method_20().method_21()[field.method_0()] == "true";
-						this.AddFieldRow(checkBox, field.method_0(), null, (this.License as Form1).GetRequiredFields().method_8(field.method_0()));
+						checkBox.Checked = this.HostForm.method_2().method_20().method_21()[field.GetName()] == "true";
+						this.AddFieldRow(checkBox, field.GetName(), null, (this.License as Form1).GetRequiredFields().method_8(field.GetName()));
 						// Checkbox rows have no label, so they go straight to AddFieldRow. The Tag
 						// is set here because the shared tail below is skipped.
 						return;
 					
 					case CustomFieldType.Header:
 						ShadowLabel header = new ShadowLabel();
-						header.Text = field.method_1();
+						header.Text = field.GetDisplayName();
 						header.Font = this.HostForm.method_9();
 						header.Height = 24;
 						header.TextAlign = ContentAlignment.BottomLeft;
-						this.AddFieldRow(header, field.method_0(), null, false);
+						this.AddFieldRow(header, field.GetName(), null, false);
 						// Headers get no Tag, so ValidateInput and CollectValues skip them.
 						return;
 					
 					case CustomFieldType.Password:
 						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
 						(control as TextBox).PasswordChar = '●';
 						break;
 					
 				}
 			control.Tag = field;
-			this.AddFieldRow(control, field.method_0(), field.method_1(), (this.License as Form1).GetRequiredFields().method_8(field.method_0()));
+			this.AddFieldRow(control, field.GetName(), field.GetDisplayName(), (this.License as Form1).GetRequiredFields().method_8(field.GetName()));
 		}
 		
 		/// <inheritdoc/>
@@ -647,11 +647,11 @@ namespace ns9
 			// order. The first missing entry shows a notice, gets focus and stops validation.
 			foreach (System.Windows.Forms.Control control in _regControlsPanel.Controls) {
 				CustomRegistrationField field = control.Tag as CustomRegistrationField;
-				if ((field != null) && limit.GetRequiredFields().method_8(field.method_0())) {
+				if ((field != null) && limit.GetRequiredFields().method_8(field.GetName())) {
 					bool isFilled = true;
-					switch (field.method_2()) {
+					switch (field.GetFieldType()) {
 							case CustomFieldType.Custom:
-								isFilled = (control as ICustomField).imethod_0(field.method_0());
+								isFilled = (control as ICustomField).imethod_0(field.GetName());
 								break;
 							
 							case CustomFieldType.Checkbox:
@@ -668,7 +668,7 @@ namespace ns9
 							
 						}
 					if (!isFilled) {
-						ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0(field.method_1())), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+						ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0(field.GetDisplayName())), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						control.Select();
 						return false;
 					}

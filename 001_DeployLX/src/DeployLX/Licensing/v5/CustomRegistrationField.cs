@@ -22,18 +22,10 @@ namespace DeployLX.Licensing.v5
 
 		public string GetName() { return this.name; }
 
-		public string method_0() { return GetName(); }
-
 		public string GetDisplayName() { return this.displayName; }
-
-		public string method_1() { return GetDisplayName(); }
 
 		public CustomFieldType GetFieldType() { return this.fieldType; }
 
-		public CustomFieldType method_2() { return GetFieldType(); }
-
 		public string GetCustomType() { return this.customType; }
-
-		public string method_3() { return GetCustomType(); }
 	}
 }
