@@ -38,9 +38,7 @@ namespace ns1
 			if (show != null) show(null, e);
 		}
 
-		public static void smethod_4(LicenseEventArgs e) { OnBeforeErrorMessageShow(e); }
-
-		public static void smethod_6(LimitEventArgs e)
+		public static void OnHelpRequested(LimitEventArgs e)
 		{
 			EventHandler<LimitEventArgs> help = HelpRequested;
 			if (help != null) help(null, e);

@@ -1519,7 +1519,7 @@ namespace ns29
 		{
 			if (currentPage != null)
 			{
-				ns1.EventBroker.smethod_6(new LimitEvents.LimitEventArgs(currentPage));
+				ns1.EventBroker.OnHelpRequested(new LimitEvents.LimitEventArgs(currentPage));
 			}
 		}
 

@@ -357,7 +357,7 @@ namespace ns9
 					// reset.
 					default:
 						LicenseEventArgs args = new LicenseEventArgs(this.License.imethod_4(), this.HostForm.method_2(), this.HostForm.method_2().method_23());
-						EventBroker.smethod_4(args);
+						EventBroker.OnBeforeErrorMessageShow(args);
 						if (!args.IsHandled()) {
 							NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("E_CouldNotRegister"), new ValidationRecordCollection(new ValidationRecord[] { this.HostForm.method_2().method_23() })), null);
 							return;
