@@ -21,14 +21,14 @@ namespace ns23
 		}
 
 		/// <summary>
-		/// Windows NT 5.1 and 5.2 (XP, Server 2003) are const_5, NT 6 and later const_6; anything
-		/// else is Other.
+		/// Windows NT 5.1 and 5.2 (XP, Server 2003) are WindowsXP, NT 6 and later
+		/// WindowsVistaOrLater; anything else is Other.
 		/// </summary>
 		public PlatformKind method_1()
 		{
 			if (this.system.Platform != PlatformID.Win32NT) return PlatformKind.Other;
-			if (this.system.Version.Major >= 6) return PlatformKind.const_6;
-			return this.system.Version >= new Version(5, 1) ? PlatformKind.const_5 : PlatformKind.Other;
+			if (this.system.Version.Major >= 6) return PlatformKind.WindowsVistaOrLater;
+			return this.system.Version >= new Version(5, 1) ? PlatformKind.WindowsXP : PlatformKind.Other;
 		}
 	}
 }
