@@ -8,7 +8,7 @@ namespace ns23
 	/// </summary>
 	internal static class PlatformDetector
 	{
-		public static PlatformInfo smethod_0() { return new PlatformInfo(Environment.OSVersion); }
+		public static PlatformInfo GetCurrent() { return new PlatformInfo(Environment.OSVersion); }
 	}
 
 	internal sealed class PlatformInfo
@@ -24,7 +24,7 @@ namespace ns23
 		/// Windows NT 5.1 and 5.2 (XP, Server 2003) are WindowsXP, NT 6 and later
 		/// WindowsVistaOrLater; anything else is Other.
 		/// </summary>
-		public PlatformKind method_1()
+		public PlatformKind GetKind()
 		{
 			if (this.system.Platform != PlatformID.Win32NT) return PlatformKind.Other;
 			if (this.system.Version.Major >= 6) return PlatformKind.WindowsVistaOrLater;

@@ -518,7 +518,7 @@ namespace ns29
 			{
 				CreateParams createParams = base.CreateParams;
 				// The extra class style is added only on these two platform kinds.
-				if (ns23.PlatformDetector.smethod_0().method_1() == ns1.PlatformKind.WindowsXP || ns23.PlatformDetector.smethod_0().method_1() == ns1.PlatformKind.WindowsVistaOrLater)
+				if (ns23.PlatformDetector.GetCurrent().GetKind() == ns1.PlatformKind.WindowsXP || ns23.PlatformDetector.GetCurrent().GetKind() == ns1.PlatformKind.WindowsVistaOrLater)
 				{
 					createParams.ClassStyle |= 131072;
 				}
