@@ -15,7 +15,7 @@ namespace ns3
 		/// The type named typeName (assembly-qualified unless it is of this library or mscorlib);
 		/// null when there is none and throwOnError is not set.
 		/// </summary>
-		public static Type smethod_4(string typeName, bool throwOnError)
+		public static Type FindType(string typeName, bool throwOnError)
 		{
 			return Type.GetType(typeName, throwOnError);
 		}

@@ -560,7 +560,7 @@ namespace ns9
 						// An empty or unresolvable type name, a type that is not ICustomField, or
 						// one that is not a Control all throw the same E_CannotCreateCustomControl
 						// error.
-						Type controlType = (field.GetCustomType() == null || field.GetCustomType().Length == 0) ? null : AssemblyVersionReader.smethod_4(field.GetCustomType(), false);
+						Type controlType = (field.GetCustomType() == null || field.GetCustomType().Length == 0) ? null : AssemblyVersionReader.FindType(field.GetCustomType(), false);
 						if (controlType == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						ICustomField customField = Activator.CreateInstance(controlType) as ICustomField;
 						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
