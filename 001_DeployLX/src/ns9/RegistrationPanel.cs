@@ -189,10 +189,10 @@ namespace ns9
 				values = this.HostForm.method_2().method_20().method_22();
 			_nameTextBox = new TextBox();
 			_nameTextBox.Text = values["name"];
-			this.AddFieldRow(_nameTextBox, "name", "UI_Name", limit.GetRequiredFields().method_8("Name"));
+			this.AddFieldRow(_nameTextBox, "name", "UI_Name", limit.GetRequiredFields().ContainsIgnoreCase("Name"));
 			_organizationTextBox = new TextBox();
 			_organizationTextBox.Text = values["organization"];
-			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().method_8("Organization"));
+			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().ContainsIgnoreCase("Organization"));
 			_serialNumberTextBox = new LicenseCodeTextBox();
 			_serialNumberTextBox.method_5(limit.GetSerialNumberMask());
 			_serialNumberTextBox.method_23(limit.imethod_4().method_30().method_12());
@@ -201,7 +201,7 @@ namespace ns9
 			// A serial from the license wins. Stored values are used only when it is null.
 			if (limit.imethod_4().method_31() == null) _serialNumberTextBox.Text = values["serialnumber"];
 			_serialNumberTextBox.method_7(true);
-			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().method_8("SerialNumber"));
+			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().ContainsIgnoreCase("SerialNumber"));
 			foreach (CustomRegistrationField field in limit.GetCustomFields()) this.AddCustomField(field);
 		}
 		
@@ -592,7 +592,7 @@ namespace ns9
 						checkBox.BackColor = Color.Transparent;
 						checkBox.Tag = field;
 						checkBox.Checked = this.HostForm.method_2().method_20().method_21()[field.GetName()] == "true";
-						this.AddFieldRow(checkBox, field.GetName(), null, (this.License as Form1).GetRequiredFields().method_8(field.GetName()));
+						this.AddFieldRow(checkBox, field.GetName(), null, (this.License as Form1).GetRequiredFields().ContainsIgnoreCase(field.GetName()));
 						// Checkbox rows have no label, so they go straight to AddFieldRow. The Tag
 						// is set here because the shared tail below is skipped.
 						return;
@@ -615,7 +615,7 @@ namespace ns9
 					
 				}
 			control.Tag = field;
-			this.AddFieldRow(control, field.GetName(), field.GetDisplayName(), (this.License as Form1).GetRequiredFields().method_8(field.GetName()));
+			this.AddFieldRow(control, field.GetName(), field.GetDisplayName(), (this.License as Form1).GetRequiredFields().ContainsIgnoreCase(field.GetName()));
 		}
 		
 		/// <inheritdoc/>
@@ -628,17 +628,17 @@ namespace ns9
 		protected virtual bool ValidateInput()
 		{
 			Form1 limit = this.License as Form1;
-			if (limit.GetRequiredFields().method_8("name") && (_nameTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("name") && (_nameTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_Name")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_nameTextBox.Select();
 				return false;
 			}
-			if (limit.GetRequiredFields().method_8("organization") && (_organizationTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("organization") && (_organizationTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_Organization")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_organizationTextBox.Select();
 				return false;
 			}
-			if (limit.GetRequiredFields().method_8("serialNumber") && (_serialNumberTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("serialNumber") && (_serialNumberTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_SerialNumber")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_serialNumberTextBox.Select();
 				return false;
@@ -647,7 +647,7 @@ namespace ns9
 			// order. The first missing entry shows a notice, gets focus and stops validation.
 			foreach (System.Windows.Forms.Control control in _regControlsPanel.Controls) {
 				CustomRegistrationField field = control.Tag as CustomRegistrationField;
-				if ((field != null) && limit.GetRequiredFields().method_8(field.GetName())) {
+				if ((field != null) && limit.GetRequiredFields().ContainsIgnoreCase(field.GetName())) {
 					bool isFilled = true;
 					switch (field.GetFieldType()) {
 							case CustomFieldType.Custom:

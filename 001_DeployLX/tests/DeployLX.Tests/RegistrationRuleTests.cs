@@ -50,9 +50,9 @@ namespace DeployLX.Tests
 			Form1 registration = (Form1)Licences.FirstLimit(Full);
 
 			Assert.Equal("Seat Custom Tessel.SeatBox, News Checkbox ", string.Join(", ", registration.GetCustomFields().Select(field => field.GetName() + " " + field.GetFieldType() + " " + field.GetCustomType())));
-			Assert.True(registration.GetRequiredFields().method_8("Name"));
-			Assert.True(registration.GetRequiredFields().method_8("SEAT"));
-			Assert.False(registration.GetRequiredFields().method_8("News"));
+			Assert.True(registration.GetRequiredFields().ContainsIgnoreCase("Name"));
+			Assert.True(registration.GetRequiredFields().ContainsIgnoreCase("SEAT"));
+			Assert.False(registration.GetRequiredFields().ContainsIgnoreCase("News"));
 		}
 
 		[Fact]

@@ -13,7 +13,7 @@ namespace App.Collections
 		/// <summary>
 		/// Holds value, whatever its case: "Name" finds "name".
 		/// </summary>
-		public bool method_8(string value)
+		public bool ContainsIgnoreCase(string value)
 		{
 			foreach (string item in this)
 			{
