@@ -30,11 +30,9 @@ namespace LimitEvents
 			}
 		}
 
-		public static void smethod_15(string address, bool showErrors) { OpenUrl(address, showErrors); }
-
 		public static void OpenAddress(string address, bool showErrors) { OpenUrl(address, showErrors); }
 
-		public static void smethod_16(string format, string text)
+		public static void CopyToClipboard(string format, string text)
 		{
 			Clipboard.SetData(format, text);
 		}

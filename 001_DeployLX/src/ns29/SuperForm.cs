@@ -642,7 +642,7 @@ namespace ns29
 		{
 			if (_logoImage.Tag is Uri uri)
 			{
-				LimitEvents.ClipboardHelper.smethod_15(uri.ToString(), true);
+				LimitEvents.ClipboardHelper.OpenAddress(uri.ToString(), true);
 			}
 		}
 
@@ -1321,7 +1321,7 @@ namespace ns29
 
 		private void OnSupportLinkClicked(object sender, EventArgs e)
 		{
-			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).method_9(), true);
+			LimitEvents.ClipboardHelper.OpenAddress(((ShadowLabel)sender).method_9(), true);
 		}
 
 		private void ApplyTheme()
@@ -1501,7 +1501,7 @@ namespace ns29
 				e.Handled = true;
 				try
 				{
-					LimitEvents.ClipboardHelper.smethod_16(DataFormats.Text, Toolbox.GetSupportText("", licenseSession.method_22(), licenseSession));
+					LimitEvents.ClipboardHelper.CopyToClipboard(DataFormats.Text, Toolbox.GetSupportText("", licenseSession.method_22(), licenseSession));
 				}
 				catch (Exception ex2)
 				{

@@ -313,7 +313,7 @@ namespace ns6
 		{
 			// Assumes a profile is selected, because SelectedItem.ToString() is called
 			// unconditionally here and in the e-mail handler.
-			ClipboardHelper.smethod_16(DataFormats.Text, TemplateEngine.FillTemplate("M_CopyActivation", ActivationLimit.EmailTemplateVariables, new string[]
+			ClipboardHelper.CopyToClipboard(DataFormats.Text, TemplateEngine.FillTemplate("M_CopyActivation", ActivationLimit.EmailTemplateVariables, new string[]
 			{
 				this._serialNumber.Text,
 				this._machineCode.Text,

@@ -60,7 +60,7 @@ namespace ns9
 
 		private void OnCopyClicked(object sender, EventArgs e)
 		{
-			ClipboardHelper.smethod_16(DataFormats.Text, this.records.ToString());
+			ClipboardHelper.CopyToClipboard(DataFormats.Text, this.records.ToString());
 		}
 	}
 }
