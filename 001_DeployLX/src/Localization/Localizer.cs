@@ -29,11 +29,11 @@ namespace Localization
 		/// Replaces each "#key" text of control, and of the controls in it when recursive is set,
 		/// with the key's text.
 		/// </summary>
-		public static void smethod_1(Control control, bool recursive)
+		public static void LocalizeControl(Control control, bool recursive)
 		{
 			if (control.Text != null && control.Text.StartsWith("#")) control.Text = GetResString(control.Text);
 			if (!recursive) return;
-			foreach (Control child in control.Controls) smethod_1(child, true);
+			foreach (Control child in control.Controls) LocalizeControl(child, true);
 		}
 	}
 }

@@ -749,7 +749,7 @@ namespace ns29
 						}
 					}
 					ApplyTheme();
-					Localization.Localizer.smethod_1(page, true);
+					Localization.Localizer.LocalizeControl(page, true);
 					// Read-only pages pin the support panel open. Other pages collapse it.
 					SetSupportPinned(page.IsReadOnly);
 					if (!page.IsReadOnly)
@@ -1211,7 +1211,7 @@ namespace ns29
 			}
 			if (flag)
 			{
-				Localization.Localizer.smethod_1(_supportPanel, true);
+				Localization.Localizer.LocalizeControl(_supportPanel, true);
 				_supportPanel.Top = _bottomPanel.Top - _supportPanel.Height;
 				// The expanded bounds are stored for ExpandSupportPanel. Until then, Tag is null
 				// and expanding does nothing.
