@@ -12,9 +12,7 @@ namespace ns0
 		Retry,
 		Canceled,
 		const_0 = Invalid,
-		const_1 = Canceled,
 		const_2 = Retry,
-		const_3 = Valid,
 		Refresh = Retry,
 		Success = Valid
 	}

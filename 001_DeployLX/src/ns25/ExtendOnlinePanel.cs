@@ -206,8 +206,8 @@ namespace ns25
 			{
 				// A limit is started only if its imethod_2 collection is non-empty and it has no
 				// operation, or its operation finished with a result other than const_2 or
-				// const_3. Running and successful tasks are kept on retry.
-				if ((this.limits[i] as IExtendableLimit).imethod_2().Count != 0 && (this.tasks[i] == null || this.tasks[i].Operation == null || (this.tasks[i].Operation.method_0() && this.tasks[i].result != ValidationResult.const_3 && this.tasks[i].result != ValidationResult.const_2)))
+				// Valid. Running and successful tasks are kept on retry.
+				if ((this.limits[i] as IExtendableLimit).imethod_2().Count != 0 && (this.tasks[i] == null || this.tasks[i].Operation == null || (this.tasks[i].Operation.method_0() && this.tasks[i].result != ValidationResult.Valid && this.tasks[i].result != ValidationResult.const_2)))
 				{
 					this.tasks[i] = new ExtendOnlinePanel.ExtensionTask((IExtendableLimit)this.limits[i], this.HostForm.method_2(), new EventHandler(this.OnTaskCompleted));
 				}
@@ -265,13 +265,13 @@ namespace ns25
 					{
 						return;
 					}
-					// Precedence is any const_1 result, then any const_2, then all const_2 or
-					// const_3; allDone only decides when neither flag is set, so it means every
-					// task ended const_3. For example, {const_3, const_0} shows errors, and no
+					// Precedence is any Canceled result, then any const_2, then all const_2 or
+					// Valid; allDone only decides when neither flag is set, so it means every
+					// task ended Valid. For example, {Valid, const_0} shows errors, and no
 					// started tasks shows success.
-					goBack |= (task.result == ValidationResult.const_1);
+					goBack |= (task.result == ValidationResult.Canceled);
 					finish |= (task.result == ValidationResult.const_2);
-					allDone &= (task.result == ValidationResult.const_2 || task.result == ValidationResult.const_3);
+					allDone &= (task.result == ValidationResult.const_2 || task.result == ValidationResult.Valid);
 				}
 			}
 			if (goBack)

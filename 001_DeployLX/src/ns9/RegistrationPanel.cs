@@ -339,7 +339,7 @@ namespace ns9
 			// Success results leave the button disabled because the dialog moves on. Failure
 			// re-enables it before the notice so the user can retry.
 			switch (this._registerOperation.method_3()) {
-					case ns0.ValidationResult.const_1:
+					case ns0.ValidationResult.Canceled:
 						this.Invoke(new System.Windows.Forms.MethodInvoker(this.ResetBusyState), null);
 						ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						break;
@@ -348,7 +348,7 @@ namespace ns9
 						this.RequestTransition(ActivationChoice.const_5);
 						break;
 					
-					case ns0.ValidationResult.const_3:
+					case ns0.ValidationResult.Valid:
 						this.RequestTransition(ActivationChoice.const_1);
 						break;
 					
