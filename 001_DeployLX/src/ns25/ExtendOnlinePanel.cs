@@ -276,7 +276,7 @@ namespace ns25
 			}
 			if (goBack)
 			{
-				this.RequestTransition(ActivationChoice.const_3);
+				this.RequestTransition(ActivationChoice.GoBack);
 				return;
 			}
 			if (finish)
@@ -378,7 +378,7 @@ namespace ns25
 
 		private void BackButton_Click(object sender, EventArgs e)
 		{
-			this.RequestTransition(ActivationChoice.const_3);
+			this.RequestTransition(ActivationChoice.GoBack);
 		}
 
 		private void RetryButton_Click(object sender, EventArgs e)

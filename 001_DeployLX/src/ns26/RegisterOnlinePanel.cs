@@ -14,7 +14,7 @@ namespace ns26
 {
 	/// <summary>
 	/// Registers the values with the limit's servers while the user waits. Success closes the page
-	/// with const_1, a request to validate again with const_5, a refused serial with const_3 (the
+	/// with const_1, a request to validate again with const_5, a refused serial with GoBack (the
 	/// registration page tells of it); a refusal by the servers is shown here with its record, with
 	/// Retry and Back.
 	/// </summary>
@@ -75,7 +75,7 @@ namespace ns26
 					RequestTransition(ActivationChoice.const_5);
 					return;
 				case ValidationResult.Canceled:
-					RequestTransition(ActivationChoice.const_3);
+					RequestTransition(ActivationChoice.GoBack);
 					return;
 			}
 			ValidationRecord record = HostForm.LicenseSession.method_23();
@@ -95,7 +95,7 @@ namespace ns26
 
 		private void OnBackClicked(object sender, EventArgs e)
 		{
-			RequestTransition(ActivationChoice.const_3);
+			RequestTransition(ActivationChoice.GoBack);
 		}
 	}
 }

@@ -586,7 +586,7 @@ namespace ns29
 				// Clearing the stack first sends CloseWithResult down its empty-stack path, so no
 				// page callback runs, and const_6 is recorded as the result.
 				pageStack.Clear();
-				CloseWithResult(LimitEvents.ActivationChoice.const_7 | LimitEvents.ActivationChoice.const_6);
+				CloseWithResult(LimitEvents.ActivationChoice.DontShowAgain | LimitEvents.ActivationChoice.const_6);
 			}
 		}
 
@@ -875,10 +875,10 @@ namespace ns29
 				}
 				return;
 			}
-			// The const_7 bit is stripped from the result and kept apart. When set, it stops the
-			// popped page from being shown again.
-			bool flag = (result & LimitEvents.ActivationChoice.const_7) != 0;
-			result &= ~LimitEvents.ActivationChoice.const_7;
+			// The DontShowAgain bit is stripped from the result and kept apart. When set, it stops
+			// the popped page from being shown again.
+			bool flag = (result & LimitEvents.ActivationChoice.DontShowAgain) != 0;
+			result &= ~LimitEvents.ActivationChoice.DontShowAgain;
 			lastResult = result;
 			if (pageStack.Count > 0)
 			{

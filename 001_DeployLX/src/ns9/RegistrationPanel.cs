@@ -265,14 +265,14 @@ namespace ns9
 			// The dialog moves on only if the license accepts the change. Otherwise the panel
 			// stays open.
 			if ((this.License as Form1).MarkRegistered(this.HostForm.method_2()))
-				this.RequestTransition(ActivationChoice.const_3);
+				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
 		protected virtual void HandleRegisterLater()
 		{
 			// The dialog moves on only if the reminder was scheduled.
 			if ((this.License as Form1).ScheduleReminder(this.HostForm.method_2()))
-				this.RequestTransition(ActivationChoice.const_3);
+				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
 		protected virtual void TryRegister()
@@ -303,7 +303,7 @@ namespace ns9
 		private void OnOnlineRegistrationComplete(ActivationChoice choice)
 		{
 			switch (choice) {
-					case ActivationChoice.const_3:
+					case ActivationChoice.GoBack:
 						ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						break;
 					

@@ -242,7 +242,7 @@ namespace DeployLX.Tests
 				form => (notice = AnswerNotice()) != null,
 				form => form.CurrentPage is RegistrationPanel && Click(form, "UI_RegisterLater")))
 			{
-				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
+				Assert.Equal(ActivationChoice.GoBack, registration.ShowForm(session, "DEFAULT"));
 				user.Check();
 				Assert.Contains("&name=Ada%20Lovelace", server.Received);
 			}
@@ -276,7 +276,7 @@ namespace DeployLX.Tests
 					return Click(form, "UI_RegisterLater");
 				}))
 			{
-				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
+				Assert.Equal(ActivationChoice.GoBack, registration.ShowForm(session, "DEFAULT"));
 				user.Check();
 			}
 			Assert.Equal("UpgradePanel RegistrationPanel", pages);
