@@ -165,8 +165,8 @@ namespace ns17
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this._activateTitle.Font = this.HostForm.method_8();
-			this._requiredTitle.Font = this.HostForm.method_9();
+			this._activateTitle.Font = this.HostForm.LightTitleFont;
+			this._requiredTitle.Font = this.HostForm.BoldLargeFont;
 		}
 
 		private bool _showRequired;

@@ -187,13 +187,13 @@ namespace ns18
 			}
 			this._notice.Text = Localizer.smethod_0("UI_ActivationNotice", new object[]
 			{
-				this.HostForm.method_2().method_21().Product
+				this.HostForm.LicenseSession.method_21().Product
 			});
 			this._activateTitle.Text = Localizer.smethod_0("UI_ActivateTitle", new object[]
 			{
-				this.HostForm.method_2().method_21().Product
+				this.HostForm.LicenseSession.method_21().Product
 			});
-			this._nicknameText.Font = this.HostForm.method_6();
+			this._nicknameText.Font = this.HostForm.ExtraLargeFont;
 			// Nickname starts as the first profile's stored value. With no profiles, or a null
 			// value, it falls back to the computer name. An InvalidOperationException leaves the
 			// box unchanged and the page still loads.
@@ -247,7 +247,7 @@ namespace ns18
 			// Remind-later is hidden when method_56 is false. Otherwise a positive method_42
 			// starts a one-second countdown. The button stays disabled and AutoClose stays off
 			// until the countdown ends.
-			if (!activationLimit.method_56(this.HostForm.method_2()))
+			if (!activationLimit.method_56(this.HostForm.LicenseSession))
 			{
 				this._remindLater.Visible = false;
 				this._remindLater.Enabled = false;
@@ -279,9 +279,9 @@ namespace ns18
 					int minimum;
 					int maximum;
 					int remaining;
-					extendable.imethod_17(this.HostForm.method_2(), out minimum, out maximum, out remaining);
+					extendable.imethod_17(this.HostForm.LicenseSession, out minimum, out maximum, out remaining);
 					string status;
-					if ((status = extendable.imethod_16(this.HostForm.method_2())) != null)
+					if ((status = extendable.imethod_16(this.HostForm.LicenseSession)) != null)
 					{
 						ShadowLabel shadowLabel = new ShadowLabel();
 						shadowLabel.Width = this._statusPanel.Width;
@@ -356,7 +356,7 @@ namespace ns18
 		protected virtual void RemindLater()
 		{
 			// Rechecked at click time. If method_56 is now false, the click does nothing.
-			if (((ActivationLimit)this.License).method_56(this.HostForm.method_2()))
+			if (((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession))
 			{
 				this.RequestTransition(ActivationChoice.Success);
 			}
@@ -366,7 +366,7 @@ namespace ns18
 		{
 			// Nickname is stored under "MachineName" before the action starts, so the current text
 			// box value is in place when it runs.
-			this.HostForm.method_2().method_7()["MachineName"] = this._nicknameText.Text;
+			this.HostForm.LicenseSession.method_7()["MachineName"] = this._nicknameText.Text;
 			this.RunAction("ACTIVATEONLINE", delegate(ActivationChoice result)
 			{
 				// Any result other than Failure or Success leaves this page open.
@@ -384,7 +384,7 @@ namespace ns18
 
 		protected virtual void ActivateManually()
 		{
-			this.HostForm.method_2().method_7()["MachineName"] = this._nicknameText.Text;
+			this.HostForm.LicenseSession.method_7()["MachineName"] = this._nicknameText.Text;
 			this.RunAction("ACTIVATEMANUALLY", delegate(ActivationChoice result)
 			{
 				switch (result)
@@ -415,7 +415,7 @@ namespace ns18
 						case ActivationChoice.Success:
 							// Success stays on this page. Remind-later is re-enabled or disabled
 							// from method_56 as it stands after the extension.
-							this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.method_2());
+							this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession);
 							break;
 					}
 				});
@@ -442,7 +442,7 @@ namespace ns18
 			}
 			this._countdownTimer.Stop();
 			// Re-enabled only if method_56 still allows postponing at this moment.
-			this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.method_2());
+			this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession);
 			this._remindLater.Text = Localizer.smethod_0("UI_ActivateLater", new object[0]);
 			this.AutoClose = true;
 		}
@@ -480,8 +480,8 @@ namespace ns18
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this._activateOnline.Font = this.HostForm.method_5();
-			this._activateManually.Font = this.HostForm.method_5();
+			this._activateOnline.Font = this.HostForm.LargeFont;
+			this._activateManually.Font = this.HostForm.LargeFont;
 		}
 
 		protected internal override void OnHotKeyPressed(object sender, KeyEventArgs e)

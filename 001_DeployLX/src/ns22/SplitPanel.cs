@@ -162,12 +162,12 @@ namespace ns22
 				// Before the handle exists, the image is held and applied in OnHandleCreated.
 				if (base.IsHandleCreated)
 				{
-					this._icon.Image = this.HostForm.method_34(value, this._icon.Image);
+					this._icon.Image = this.HostForm.SelectImage(value, this._icon.Image);
 					// An icon replaces any logo, and the icon shows only while no logo is visible.
 					if (value != null)
 					{
 						this._logo.Visible = false;
-						this._logo.Image = this.HostForm.method_34(null, this._logo.Image);
+						this._logo.Image = this.HostForm.SelectImage(null, this._logo.Image);
 					}
 					this._icon.Visible = (!this._logo.Visible && this._icon.Image != null);
 				}
@@ -186,7 +186,7 @@ namespace ns22
 			{
 				if (base.IsHandleCreated)
 				{
-					this._logo.Image = this.HostForm.method_34(value, this._logo.Image);
+					this._logo.Image = this.HostForm.SelectImage(value, this._logo.Image);
 					this._logo.Visible = (value != null);
 					this._icon.Visible = (!this._logo.Visible && this._icon.Image != null);
 				}
@@ -223,11 +223,11 @@ namespace ns22
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this.SidePanel.BackColor = this.HostForm.method_3().method_7()["SidePanel", "Panel", "Base"];
-			this.SidePanel.method_4(this.HostForm.method_3().method_7()["SideFade", "BaseHighHigh"]);
-			this._sideSplitter.method_4(this.HostForm.method_3().method_7()["SideSplitter", "BaseHighlight"]);
-			this._sideSplitter.BackColor = this.HostForm.method_3().method_7()["SideSplitterFade", "SidePanel", "Panel", "Base"];
-			Bitmap bitmap = this.HostForm.method_3().method_4()["Side"];
+			this.SidePanel.BackColor = this.HostForm.Theme.method_7()["SidePanel", "Panel", "Base"];
+			this.SidePanel.method_4(this.HostForm.Theme.method_7()["SideFade", "BaseHighHigh"]);
+			this._sideSplitter.method_4(this.HostForm.Theme.method_7()["SideSplitter", "BaseHighlight"]);
+			this._sideSplitter.BackColor = this.HostForm.Theme.method_7()["SideSplitterFade", "SidePanel", "Panel", "Base"];
+			Bitmap bitmap = this.HostForm.Theme.method_4()["Side"];
 			// Without a "Side" bitmap, the splitter line serves as the column edge.
 			if (bitmap == null)
 			{
@@ -237,9 +237,9 @@ namespace ns22
 			else
 			{
 				this._sideSplitter.Visible = false;
-				this.SidePanel.BackgroundImage = this.HostForm.method_34(bitmap, this.SidePanel.BackgroundImage);
+				this.SidePanel.BackgroundImage = this.HostForm.SelectImage(bitmap, this.SidePanel.BackgroundImage);
 			}
-			this.SidePanel.method_10(this.HostForm.method_34(this.HostForm.method_3().method_4()["SideBrand"], this.SidePanel.method_9()));
+			this.SidePanel.method_10(this.HostForm.SelectImage(this.HostForm.Theme.method_4()["SideBrand"], this.SidePanel.method_9()));
 			// Theme images apply only when the current one came from the theme, or nothing is set
 			// or pending.
 			if (this._usingThemeIcon || (this._logo.Image == null && this._icon.Image == null && this._pendingLogo == null && this._pendingIcon == null))
@@ -252,7 +252,7 @@ namespace ns22
 					{
 						','
 					});
-					Image image = this.HostForm.method_3().method_4()[array[0], array];
+					Image image = this.HostForm.Theme.method_4()[array[0], array];
 					if (image != null)
 					{
 						// Up to 48×48 fits the 48-pixel icon box. Anything larger goes to the

@@ -37,7 +37,7 @@ namespace ns23
 			this.serial.method_5(((Form1)License).GetSerialNumberMask());
 			this.serial.method_23(this.license.method_30().method_12());
 			this.serial.method_7(true);
-			this.serial.Font = HostForm.method_7();
+			this.serial.Font = HostForm.CodeFont;
 			this.serial.Name = "_upgradeSerial";
 			this.serial.SetBounds(16, 112, 466, 23);
 			BodyPanel.Controls.Add(notice);

@@ -209,7 +209,7 @@ namespace ns25
 				// Valid. Running and successful tasks are kept on retry.
 				if ((this.limits[i] as IExtendableLimit).imethod_2().Count != 0 && (this.tasks[i] == null || this.tasks[i].Operation == null || (this.tasks[i].Operation.method_0() && this.tasks[i].result != ValidationResult.Valid && this.tasks[i].result != ValidationResult.const_2)))
 				{
-					this.tasks[i] = new ExtendOnlinePanel.ExtensionTask((IExtendableLimit)this.limits[i], this.HostForm.method_2(), new EventHandler(this.OnTaskCompleted));
+					this.tasks[i] = new ExtendOnlinePanel.ExtensionTask((IExtendableLimit)this.limits[i], this.HostForm.LicenseSession, new EventHandler(this.OnTaskCompleted));
 				}
 			}
 		}
@@ -405,7 +405,7 @@ namespace ns25
 		{
 			ValidationRecordCollection r = new ValidationRecordCollection(new ValidationRecord[]
 			{
-				this.HostForm.method_2().method_23()
+				this.HostForm.LicenseSession.method_23()
 			});
 			this.NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("UI_ErrorsConnectingToServer", new object[0]), r, true), null);
 		}

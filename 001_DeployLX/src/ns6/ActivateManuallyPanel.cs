@@ -222,7 +222,7 @@ namespace ns6
 				ShadowLabel shadowLabel = obj as ShadowLabel;
 				if (shadowLabel != null)
 				{
-					shadowLabel.method_16(this.HostForm.method_11());
+					shadowLabel.method_16(this.HostForm.Shadow);
 				}
 			}
 		}
@@ -232,24 +232,24 @@ namespace ns6
 		{
 			ActivationLimit activationLimit = this.License as ActivationLimit;
 			this._serialNumber.Text = ((activationLimit.imethod_4().method_31() == null) ? activationLimit.imethod_4().method_21() : activationLimit.imethod_4().method_31());
-			this._serialNumber.Font = this.HostForm.method_7();
+			this._serialNumber.Font = this.HostForm.CodeFont;
 			// Over 36 characters, the text drops to a 10-point font of the same family so it fits
 			// the 445-pixel-wide label.
 			if (this._serialNumber.Text.Length > 36)
 			{
-				this._serialNumber.Font = new Font(this.HostForm.method_7().FontFamily, 10f);
+				this._serialNumber.Font = new Font(this.HostForm.CodeFont.FontFamily, 10f);
 			}
-			this._machineCode.Font = this.HostForm.method_7();
+			this._machineCode.Font = this.HostForm.CodeFont;
 			// Takes the first entry of method_37, so that list must not be empty.
 			this._machineCode.Text = activationLimit.method_37()[0].method_22().method_1();
 			if (this._machineCode.Text.Length > 36)
 			{
-				this._machineCode.Font = new Font(this.HostForm.method_7().FontFamily, 10f);
+				this._machineCode.Font = new Font(this.HostForm.CodeFont.FontFamily, 10f);
 			}
-			this._activationCode.Font = this.HostForm.method_7();
+			this._activationCode.Font = this.HostForm.CodeFont;
 			this._activateManuallyNotice.Text = Localizer.smethod_0("UI_ActivateManuallyNotice", new object[]
 			{
-				this.HostForm.method_2().method_21().Product
+				this.HostForm.LicenseSession.method_21().Product
 			});
 			// Activate becomes the form's AcceptButton (Enter) and Go Back its CancelButton
 			// (Escape).
@@ -290,8 +290,8 @@ namespace ns6
 				return;
 			}
 			// A non-string MachineName value is passed on as null.
-			activationProfile.SetNickname(this.HostForm.method_2().method_7()["MachineName"] as string);
-			if (!activationLimit.method_55(this.HostForm.method_2(), this._activationCode.Text, activationProfile))
+			activationProfile.SetNickname(this.HostForm.LicenseSession.method_7()["MachineName"] as string);
+			if (!activationLimit.method_55(this.HostForm.LicenseSession, this._activationCode.Text, activationProfile))
 			{
 				this.ShowNotice("E_ActivationCodeInvalid", "UI_ValidationNoticeTitle", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
 				return;
@@ -327,7 +327,7 @@ namespace ns6
 			string text = (this.License as ActivationLimit).method_47();
 			// The three values fill SerialNumber, MachineCode and ReferenceId by position, so the
 			// profile text becomes ReferenceId.
-			if (!MailClient.ComposeMail(this.HostForm.method_2().method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.FillTemplate(text, new string[]
+			if (!MailClient.ComposeMail(this.HostForm.LicenseSession.method_21().Email, null, Localizer.smethod_0("M_ActivationRequest", new object[0]), TemplateEngine.FillTemplate(text, new string[]
 			{
 				"SerialNumber",
 				"MachineCode",
@@ -361,7 +361,7 @@ namespace ns6
 				// selection.
 				foreach (ActivationProfile activationProfile in this._machineProfile.Items)
 				{
-					string text = this.HostForm.method_2().method_87(activationProfile, this._machineCode.Text);
+					string text = this.HostForm.LicenseSession.method_87(activationProfile, this._machineCode.Text);
 					if (text != null)
 					{
 						try

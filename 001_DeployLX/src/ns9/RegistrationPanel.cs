@@ -160,33 +160,33 @@ namespace ns9
 			
 			// The designer text is used as the localization key and is replaced by the localized
 			// string.
-			_registerTitle.Text = Localizer.smethod_0(_registerTitle.Text, this.HostForm.method_2().method_21().Product);
+			_registerTitle.Text = Localizer.smethod_0(_registerTitle.Text, this.HostForm.LicenseSession.method_21().Product);
 			if (limit.IsMandatory()) {
-				_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.method_2().method_21().Product);
+				_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.LicenseSession.method_21().Product);
 			} else {
 				// If a Form2 limit exists, an active trial gets the "or trial" notice and an
 				// inactive one gets the mandatory notice. Without a Form2 limit the plain notice
 				// is used.
 				Form2 trialLimit = limit.imethod_4().method_22().method_14(typeof(Form2), true) as Form2;
 				if (trialLimit != null) {
-					if (trialLimit.IsTrialActive(this.HostForm.method_2()))
-						_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationOrTrialNotice", this.HostForm.method_2().method_21().Product);
-					else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.method_2().method_21().Product);
-				} else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationNotice", this.HostForm.method_2().method_21().Product);
+					if (trialLimit.IsTrialActive(this.HostForm.LicenseSession))
+						_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationOrTrialNotice", this.HostForm.LicenseSession.method_21().Product);
+					else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.LicenseSession.method_21().Product);
+				} else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationNotice", this.HostForm.LicenseSession.method_21().Product);
 			}
 
 			_regControlsPanel.AutoScroll = true;
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
-				_privacyPolicyLink.method_10(Toolbox.ResolveUrl(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
+				_privacyPolicyLink.method_10(Toolbox.ResolveUrl(limit.GetPrivacyPolicyAddress(), this.HostForm.LicenseSession).ToString());
 				_privacyPolicyLink.Image = IconLibrary.smethod_15();
 			} else _privacyPolicyLink.Visible = false;
 			
 			this._activateOption.Visible = limit.GetShowActivationOption();
 
-			LicenseValuesDictionary values = this.HostForm.method_2().method_20().method_21();
-			if (this.HostForm.method_2().method_20().bool_0)
-				values = this.HostForm.method_2().method_20().method_22();
+			LicenseValuesDictionary values = this.HostForm.LicenseSession.method_20().method_21();
+			if (this.HostForm.LicenseSession.method_20().bool_0)
+				values = this.HostForm.LicenseSession.method_20().method_22();
 			_nameTextBox = new TextBox();
 			_nameTextBox.Text = values["name"];
 			this.AddFieldRow(_nameTextBox, "name", "UI_Name", limit.GetRequiredFields().ContainsIgnoreCase("Name"));
@@ -196,7 +196,7 @@ namespace ns9
 			_serialNumberTextBox = new LicenseCodeTextBox();
 			_serialNumberTextBox.method_5(limit.GetSerialNumberMask());
 			_serialNumberTextBox.method_23(limit.imethod_4().method_30().method_12());
-			_serialNumberTextBox.Font = this.HostForm.method_7();
+			_serialNumberTextBox.Font = this.HostForm.CodeFont;
 			_serialNumberTextBox.Text = limit.imethod_4().method_31();
 			// A serial from the license wins. Stored values are used only when it is null.
 			if (limit.imethod_4().method_31() == null) _serialNumberTextBox.Text = values["serialnumber"];
@@ -217,7 +217,7 @@ namespace ns9
 				this._registerButton = this.CreateDefaultButton("UI_Register");
 				this._registerButton.Click += new EventHandler(this.RegisterButton_Click);
 				this.HostForm.AcceptButton = this._registerButton;
-			} else if (limit.imethod_4().method_42() && (this.HostForm.method_2().method_7()["ManualRegistration"] == null)) {
+			} else if (limit.imethod_4().method_42() && (this.HostForm.LicenseSession.method_7()["ManualRegistration"] == null)) {
 				Button button = this.CreateButton("UI_Try", 30);
 				button.Click += new EventHandler(this.RegisterLaterButton_Click);
 				this.HostForm.CancelButton = button;
@@ -264,14 +264,14 @@ namespace ns9
 		{
 			// The dialog moves on only if the license accepts the change. Otherwise the panel
 			// stays open.
-			if ((this.License as Form1).MarkRegistered(this.HostForm.method_2()))
+			if ((this.License as Form1).MarkRegistered(this.HostForm.LicenseSession))
 				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
 		protected virtual void HandleRegisterLater()
 		{
 			// The dialog moves on only if the reminder was scheduled.
-			if ((this.License as Form1).ScheduleReminder(this.HostForm.method_2()))
+			if ((this.License as Form1).ScheduleReminder(this.HostForm.LicenseSession))
 				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
@@ -282,7 +282,7 @@ namespace ns9
 			Form1 limit = this.License as Form1;
 			// The serial must match a license before upgrade handling or registration starts.
 			// HandleUpgradeRequired looks it up again with the same text.
-			if (limit.FindLicenseBySerial(this.HostForm.method_2(), this._serialNumberTextBox.Text) == null) {
+			if (limit.FindLicenseBySerial(this.HostForm.LicenseSession, this._serialNumberTextBox.Text) == null) {
 				this.ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				return;
 			}
@@ -292,7 +292,7 @@ namespace ns9
 			// With no servers, registration runs as an operation here. The Register button stays
 			// disabled until OnRegisterCompleted re-enables it.
 			if ((this.License as Form1).GetServers().Count == 0) {
-				this._registerOperation = limit.BeginRegister(this.HostForm.method_2(), true, values, new EventHandler(OnRegisterCompleted));
+				this._registerOperation = limit.BeginRegister(this.HostForm.LicenseSession, true, values, new EventHandler(OnRegisterCompleted));
 				this._registerButton.Enabled = false;
 				this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 			} else {
@@ -356,10 +356,10 @@ namespace ns9
 					// re-enabled. Otherwise the error report panel opens and the busy state is not
 					// reset.
 					default:
-						LicenseEventArgs args = new LicenseEventArgs(this.License.imethod_4(), this.HostForm.method_2(), this.HostForm.method_2().method_23());
+						LicenseEventArgs args = new LicenseEventArgs(this.License.imethod_4(), this.HostForm.LicenseSession, this.HostForm.LicenseSession.method_23());
 						EventBroker.OnBeforeErrorMessageShow(args);
 						if (!args.IsHandled()) {
-							NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("E_CouldNotRegister"), new ValidationRecordCollection(new ValidationRecord[] { this.HostForm.method_2().method_23() })), null);
+							NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("E_CouldNotRegister"), new ValidationRecordCollection(new ValidationRecord[] { this.HostForm.LicenseSession.method_23() })), null);
 							return;
 						}
 						this.Invoke(new System.Windows.Forms.MethodInvoker(this.ResetBusyState));
@@ -376,7 +376,7 @@ namespace ns9
 		
 		protected virtual LicenseValuesDictionary CollectValues()
 		{
-			LicenseValuesDictionary values = this.HostForm.method_2().method_20().method_21();
+			LicenseValuesDictionary values = this.HostForm.LicenseSession.method_20().method_21();
 			values["name"] = this.NormalizeValue(_nameTextBox.Text);
 			values["organization"] = this.NormalizeValue(_organizationTextBox.Text);
 			values["serialNumber"] = this.NormalizeValue(_serialNumberTextBox.Text);
@@ -423,7 +423,7 @@ namespace ns9
 		
 		protected virtual bool HandleUpgradeRequired(LicenseValuesDictionary values)
 		{
-			SecureLicense targetLicense = (this.License as Form1).FindLicenseBySerial(this.HostForm.method_2(), this._serialNumberTextBox.Text);
+			SecureLicense targetLicense = (this.License as Form1).FindLicenseBySerial(this.HostForm.LicenseSession, this._serialNumberTextBox.Text);
 			if (targetLicense != null) {
 				Limit[] upgradeLimits = targetLicense.method_22().method_12(typeof(UpgradeLimit), true);
 				if ((upgradeLimits != null) && (upgradeLimits.Length > 0)) {
@@ -432,13 +432,13 @@ namespace ns9
 					// non-empty serial returned by the upgrade limits is used.
 					if (upgradeSerial == null) {
 						foreach (UpgradeLimit upgradeLimit in upgradeLimits) {
-							upgradeSerial = upgradeLimit.method_37(this.HostForm.method_2());
+							upgradeSerial = upgradeLimit.method_37(this.HostForm.LicenseSession);
 							if ((upgradeSerial != null) && (upgradeSerial.Length > 0)) break;
 						}
 					}
 					// TargetLicense is stored before branching, so it is set whether or not the
 					// UPGRADE action runs.
-					this.HostForm.method_2().method_7()["TargetLicense"] = targetLicense;
+					this.HostForm.LicenseSession.method_7()["TargetLicense"] = targetLicense;
 					if ((upgradeSerial != null) && (upgradeSerial.Length > 0))
 						values["upgradeSerialNumber"] = upgradeSerial;
 					else {
@@ -503,7 +503,7 @@ namespace ns9
 			// Fills the serial box only when it is empty, so text the user typed is never
 			// replaced. Runs both before showing and on becoming visible.
 			if ((this._serialNumberTextBox != null) && (this._serialNumberTextBox.Text.Length == 0)) {
-				string serial = this.HostForm.method_2().method_86();
+				string serial = this.HostForm.LicenseSession.method_86();
 				// A serial the box rejects with ArgumentOutOfRangeException is dropped, leaving
 				// the box empty.
 				if (serial != null)
@@ -522,7 +522,7 @@ namespace ns9
 		protected void AddFieldRow(System.Windows.Forms.Control control, string name, string labelKey, bool required)
 		{
 			if (labelKey != null) {
-				ThemeLabel label = new ThemeLabel() { Text = Localizer.smethod_0(labelKey), AutoSize = true, Location = new System.Drawing.Point(0, _nextRowTop), BackColor = Color.Transparent, Font = this.HostForm.method_10() };
+				ThemeLabel label = new ThemeLabel() { Text = Localizer.smethod_0(labelKey), AutoSize = true, Location = new System.Drawing.Point(0, _nextRowTop), BackColor = Color.Transparent, Font = this.HostForm.BoldFont };
 				this._regControlsPanel.Controls.Add(label);
 				this._nextRowTop += label.Height + 3;
 				if (required) {
@@ -539,7 +539,7 @@ namespace ns9
 			control.Name = name;
 			// Only controls still using this panel's font get the host font, so fonts set earlier
 			// by AddCustomField are kept.
-			if (control.Font == this.Font) control.Font = this.HostForm.method_6();
+			if (control.Font == this.Font) control.Font = this.HostForm.ExtraLargeFont;
 			this._regControlsPanel.Controls.Add(control);
 			// Rows stack top to bottom, so fields appear in the order they are added.
 			this._nextRowTop += control.Height + 2;
@@ -566,32 +566,32 @@ namespace ns9
 						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						control = customField as System.Windows.Forms.Control;
 						if (control == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
-						control.Font = this.HostForm.method_5();
-						customField.imethod_2(field.GetName(), this.HostForm.method_2().method_20().method_21());
+						control.Font = this.HostForm.LargeFont;
+						customField.imethod_2(field.GetName(), this.HostForm.LicenseSession.method_20().method_21());
 						break;
 					
 					case CustomFieldType.Text:
-						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
+						control = new TextBox() { Font = this.HostForm.ExtraLargeFont };
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.MultiLine:
-						TextBox multiLineBox = new TextBox() { Font = this.HostForm.method_6(), Multiline = true };
+						TextBox multiLineBox = new TextBox() { Font = this.HostForm.ExtraLargeFont, Multiline = true };
 						// Multi-line fields are four lines of their font tall.
 						multiLineBox.Height = multiLineBox.Font.Height * 4;
 						multiLineBox.AcceptsReturn = true;
 						multiLineBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
 						control = multiLineBox;
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.Checkbox:
 						System.Windows.Forms.CheckBox checkBox = new System.Windows.Forms.CheckBox();
 						checkBox.Text = field.GetDisplayName();
-						checkBox.Font = this.HostForm.method_5();
+						checkBox.Font = this.HostForm.LargeFont;
 						checkBox.BackColor = Color.Transparent;
 						checkBox.Tag = field;
-						checkBox.Checked = this.HostForm.method_2().method_20().method_21()[field.GetName()] == "true";
+						checkBox.Checked = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()] == "true";
 						this.AddFieldRow(checkBox, field.GetName(), null, (this.License as Form1).GetRequiredFields().ContainsIgnoreCase(field.GetName()));
 						// Checkbox rows have no label, so they go straight to AddFieldRow. The Tag
 						// is set here because the shared tail below is skipped.
@@ -600,7 +600,7 @@ namespace ns9
 					case CustomFieldType.Header:
 						ShadowLabel header = new ShadowLabel();
 						header.Text = field.GetDisplayName();
-						header.Font = this.HostForm.method_9();
+						header.Font = this.HostForm.BoldLargeFont;
 						header.Height = 24;
 						header.TextAlign = ContentAlignment.BottomLeft;
 						this.AddFieldRow(header, field.GetName(), null, false);
@@ -608,8 +608,8 @@ namespace ns9
 						return;
 					
 					case CustomFieldType.Password:
-						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.GetName()];
+						control = new TextBox() { Font = this.HostForm.ExtraLargeFont };
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						(control as TextBox).PasswordChar = '●';
 						break;
 					
@@ -622,7 +622,7 @@ namespace ns9
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			_registerTitle.Font = this.HostForm.method_8();
+			_registerTitle.Font = this.HostForm.LightTitleFont;
 		}
 		
 		protected virtual bool ValidateInput()
