@@ -31,7 +31,7 @@ internal sealed class CursorState
 		// A null source leaves Position at 0, not -1.
 		if (source != (Segment)null)
 		{
-			Position = source.epg();
+			Position = source.GetStartPosition();
 		}
 	}
 

@@ -1,7 +1,7 @@
 /// <summary>
-/// A stretch a cursor can be placed on; epg() is the position it starts at.
+/// A stretch a cursor can be placed on; GetStartPosition() is the position it starts at.
 /// </summary>
 internal abstract class Segment
 {
-	public abstract int epg();
+	public abstract int GetStartPosition();
 }
