@@ -14,12 +14,12 @@ internal sealed class CursorState
 
 	static CursorState()
 	{
-		Unset = new CursorState((Segment)null);
+		Unset = new CursorState(null);
 		// Position -1 is what marks the cursor as not placed, because IsValid stays true here.
 		Unset.Position = -1;
 	}
 
-	public CursorState(Segment source) : this(source, (Scope)null)
+	public CursorState(Segment source) : this(source, null)
 	{
 	}
 
@@ -29,7 +29,7 @@ internal sealed class CursorState
 		ActiveScope = scope;
 		IsValid = true;
 		// A null source leaves Position at 0, not -1.
-		if (source != (Segment)null)
+		if (source != null)
 		{
 			Position = source.GetStartPosition();
 		}
@@ -67,6 +67,6 @@ internal sealed class CursorState
 
 	public override string ToString()
 	{
-		return string.Format(rv.dux(101997332), (object)Position);
+		return string.Format(rv.dux(101997332), Position);
 	}
 }
