@@ -7,29 +7,29 @@ using System.Drawing.Drawing2D;
 /// </summary>
 internal sealed partial class ImageResources
 {
-	internal static Image DefaultIcon { get { return image1 ?? (image1 = Padlock()); } }
+	internal static Image DefaultIcon { get { return defaultIcon ?? (defaultIcon = Padlock()); } }
 
-	internal static Image InfoIcon { get { return image2 ?? (image2 = Disc(48, Color.SteelBlue, "i")); } }
+	internal static Image InfoIcon { get { return infoIcon ?? (infoIcon = Disc(48, Color.SteelBlue, "i")); } }
 
-	internal static Image WarningIcon { get { return image3 ?? (image3 = Disc(48, Color.DarkOrange, "!")); } }
+	internal static Image WarningIcon { get { return warningIcon ?? (warningIcon = Disc(48, Color.DarkOrange, "!")); } }
 
-	internal static Image ErrorIcon { get { return image4 ?? (image4 = Disc(48, Color.Firebrick, "×")); } }
+	internal static Image ErrorIcon { get { return errorIcon ?? (errorIcon = Disc(48, Color.Firebrick, "×")); } }
 
-	internal static Image HelpIcon { get { return image5 ?? (image5 = Disc(16, Color.SteelBlue, "?")); } }
+	internal static Image HelpIcon { get { return helpIcon ?? (helpIcon = Disc(16, Color.SteelBlue, "?")); } }
 
-	internal static Image PageIcon { get { return image6 ?? (image6 = Page()); } }
+	internal static Image PageIcon { get { return pageIcon ?? (pageIcon = Page()); } }
 
-	internal static Image RequiredIcon { get { return image7 ?? (image7 = Disc(8, Color.Firebrick, "")); } }
+	internal static Image RequiredIcon { get { return requiredIcon ?? (requiredIcon = Disc(8, Color.Firebrick, "")); } }
 
-	internal static Icon FormIcon { get { return icon16 ?? (icon16 = Icon.FromHandle(((Bitmap)Disc(32, Color.SteelBlue, "L")).GetHicon())); } }
+	internal static Icon FormIcon { get { return formIcon ?? (formIcon = Icon.FromHandle(((Bitmap)Disc(32, Color.SteelBlue, "L")).GetHicon())); } }
 
-	internal static Image BackIcon { get { return image12 ?? (image12 = Disc(16, Color.DimGray, "<")); } }
+	internal static Image BackIcon { get { return backIcon ?? (backIcon = Disc(16, Color.DimGray, "<")); } }
 
-	internal static Image SmallInfoIcon { get { return image13 ?? (image13 = Disc(16, Color.SteelBlue, "i")); } }
+	internal static Image SmallInfoIcon { get { return smallInfoIcon ?? (smallInfoIcon = Disc(16, Color.SteelBlue, "i")); } }
 
-	internal static Image BulletIcon { get { return image14 ?? (image14 = Disc(10, Color.SteelBlue, "")); } }
+	internal static Image BulletIcon { get { return bulletIcon ?? (bulletIcon = Disc(10, Color.SteelBlue, "")); } }
 
-	internal static Image ActivateIcon { get { return image15 ?? (image15 = Disc(24, Color.SeaGreen, ">")); } }
+	internal static Image ActivateIcon { get { return activateIcon ?? (activateIcon = Disc(24, Color.SeaGreen, ">")); } }
 
 	private static Image Disc(int size, Color color, string sign)
 	{

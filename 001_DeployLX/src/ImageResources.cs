@@ -9,19 +9,19 @@ internal sealed partial class ImageResources {
     /// <summary>
     /// Each field starts null and is filled only on first use, then shared by every caller.
     /// </summary>
-    private static System.Drawing.Image image1;
+    private static System.Drawing.Image defaultIcon;
     
-    private static System.Drawing.Image image2;
+    private static System.Drawing.Image infoIcon;
     
-    private static System.Drawing.Image image3;
+    private static System.Drawing.Image warningIcon;
     
-    private static System.Drawing.Image image4;
+    private static System.Drawing.Image errorIcon;
     
-    private static System.Drawing.Image image5;
+    private static System.Drawing.Image helpIcon;
     
-    private static System.Drawing.Image image6;
+    private static System.Drawing.Image pageIcon;
     
-    private static System.Drawing.Image image7;
+    private static System.Drawing.Image requiredIcon;
     
     private static System.Drawing.Image image8;
     
@@ -31,18 +31,18 @@ internal sealed partial class ImageResources {
     
     private static System.Drawing.Image image11;
     
-    private static System.Drawing.Image image12;
+    private static System.Drawing.Image backIcon;
     
-    private static System.Drawing.Image image13;
+    private static System.Drawing.Image smallInfoIcon;
     
-    private static System.Drawing.Image image14;
+    private static System.Drawing.Image bulletIcon;
     
-    private static System.Drawing.Image image15;
+    private static System.Drawing.Image activateIcon;
     
     /// <summary>
     /// Only this entry is an Icon rather than an Image.
     /// </summary>
-    private static System.Drawing.Icon icon16;
+    private static System.Drawing.Icon formIcon;
     
     private static System.Drawing.Image image17;
     
