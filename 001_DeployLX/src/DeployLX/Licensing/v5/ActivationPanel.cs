@@ -178,26 +178,26 @@ namespace DeployLX.Licensing.v5
 			// Logo is replaced only when method_41 returns a value.
 			if (activationLimit.method_41() != null)
 			{
-				this.Logo = Toolbox.smethod_16(activationLimit.method_41(), context);
+				this.Logo = Toolbox.GetExternalImage(activationLimit.method_41(), context);
 			}
 			this._notice.Text = Localizer.smethod_0("UI_ActivationNotice", new object[]
 			{
-				this.HostForm.method_2().method_21().Product
+				this.HostForm.LicenseSession.method_21().Product
 			});
 			this._activateTitle.Text = Localizer.smethod_0("UI_ActivateTitle", new object[]
 			{
-				this.HostForm.method_2().method_21().Product
+				this.HostForm.LicenseSession.method_21().Product
 			});
-			this._nicknameText.Font = this.HostForm.method_6();
+			this._nicknameText.Font = this.HostForm.ExtraLargeFont;
 			// Nickname starts as the first profile's stored value. With no profiles, or a null
 			// value, it falls back to the computer name. An InvalidOperationException leaves the
 			// box unchanged and the page still loads.
 			try
 			{
 				ActivationProfileCollection profiles = activationLimit.method_66();
-				if (profiles.Count > 0 && profiles[0].method_12() != null)
+				if (profiles.Count > 0 && profiles[0].GetNickname() != null)
 				{
-					this._nicknameText.Text = profiles[0].method_12();
+					this._nicknameText.Text = profiles[0].GetNickname();
 				}
 				else
 				{
@@ -242,7 +242,7 @@ namespace DeployLX.Licensing.v5
 			// Remind-later is hidden when method_56 is false. Otherwise a positive method_42
 			// starts a one-second countdown. The button stays disabled and AutoClose stays off
 			// until the countdown ends.
-			if (!activationLimit.method_56(this.HostForm.method_2()))
+			if (!activationLimit.method_56(this.HostForm.LicenseSession))
 			{
 				this._remindLater.Visible = false;
 				this._remindLater.Enabled = false;
@@ -274,9 +274,9 @@ namespace DeployLX.Licensing.v5
 					int minimum;
 					int maximum;
 					int remaining;
-					extendable.imethod_17(this.HostForm.method_2(), out minimum, out maximum, out remaining);
+					extendable.imethod_17(this.HostForm.LicenseSession, out minimum, out maximum, out remaining);
 					string status;
-					if ((status = extendable.imethod_16(this.HostForm.method_2())) != null)
+					if ((status = extendable.imethod_16(this.HostForm.LicenseSession)) != null)
 					{
 						ShadowLabel shadowLabel = new ShadowLabel();
 						shadowLabel.Width = this._statusPanel.Width;
@@ -351,7 +351,7 @@ namespace DeployLX.Licensing.v5
 		protected virtual void RemindLater()
 		{
 			// Rechecked at click time. If method_56 is now false, the click does nothing.
-			if (((ActivationLimit)this.License).method_56(this.HostForm.method_2()))
+			if (((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession))
 			{
 				this.RequestTransition(ActivationChoice.Success);
 			}
@@ -361,7 +361,7 @@ namespace DeployLX.Licensing.v5
 		{
 			// Nickname is stored under "MachineName" before the action starts, so the current text
 			// box value is in place when it runs.
-			this.HostForm.method_2().method_7()["MachineName"] = this._nicknameText.Text;
+			this.HostForm.LicenseSession.method_7()["MachineName"] = this._nicknameText.Text;
 			this.RunAction("ACTIVATEONLINE", delegate(ActivationChoice result)
 			{
 				// Any result other than Failure or Success leaves this page open.
@@ -379,7 +379,7 @@ namespace DeployLX.Licensing.v5
 
 		protected virtual void ActivateManually()
 		{
-			this.HostForm.method_2().method_7()["MachineName"] = this._nicknameText.Text;
+			this.HostForm.LicenseSession.method_7()["MachineName"] = this._nicknameText.Text;
 			this.RunAction("ACTIVATEMANUALLY", delegate(ActivationChoice result)
 			{
 				switch (result)
@@ -410,7 +410,7 @@ namespace DeployLX.Licensing.v5
 						case ActivationChoice.Success:
 							// Success stays on this page. Remind-later is re-enabled or disabled
 							// from method_56 as it stands after the extension.
-							this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.method_2());
+							this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession);
 							break;
 					}
 				});
@@ -437,7 +437,7 @@ namespace DeployLX.Licensing.v5
 			}
 			this._countdownTimer.Stop();
 			// Re-enabled only if method_56 still allows postponing at this moment.
-			this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.method_2());
+			this._remindLater.Enabled = ((ActivationLimit)this.License).method_56(this.HostForm.LicenseSession);
 			this._remindLater.Text = Localizer.smethod_0("UI_ActivateLater", new object[0]);
 			this.AutoClose = true;
 		}
@@ -475,8 +475,8 @@ namespace DeployLX.Licensing.v5
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this._activateOnline.Font = this.HostForm.method_5();
-			this._activateManually.Font = this.HostForm.method_5();
+			this._activateOnline.Font = this.HostForm.LargeFont;
+			this._activateManually.Font = this.HostForm.LargeFont;
 		}
 
 		protected internal override void OnHotKeyPressed(object sender, KeyEventArgs e)

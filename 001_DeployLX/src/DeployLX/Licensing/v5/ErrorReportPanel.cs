@@ -57,7 +57,7 @@ namespace DeployLX.Licensing.v5
 
 		private void OnCopyClicked(object sender, EventArgs e)
 		{
-			ClipboardHelper.smethod_16(DataFormats.Text, this.records.ToString());
+			ClipboardHelper.CopyToClipboard(DataFormats.Text, this.records.ToString());
 		}
 	}
 }

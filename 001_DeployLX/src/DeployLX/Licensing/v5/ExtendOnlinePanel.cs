@@ -198,10 +198,10 @@ namespace DeployLX.Licensing.v5
 			{
 				// A limit is started only if its imethod_2 collection is non-empty and it has no
 				// operation, or its operation finished with a result other than const_2 or
-				// const_3. Running and successful tasks are kept on retry.
-				if ((this.limits[i] as IExtendableLimit).imethod_2().Count != 0 && (this.tasks[i] == null || this.tasks[i].Operation == null || (this.tasks[i].Operation.method_0() && this.tasks[i].result != ValidationResult.const_3 && this.tasks[i].result != ValidationResult.const_2)))
+				// Valid. Running and successful tasks are kept on retry.
+				if ((this.limits[i] as IExtendableLimit).imethod_2().Count != 0 && (this.tasks[i] == null || this.tasks[i].Operation == null || (this.tasks[i].Operation.method_0() && this.tasks[i].result != ValidationResult.Valid && this.tasks[i].result != ValidationResult.const_2)))
 				{
-					this.tasks[i] = new ExtendOnlinePanel.ExtensionTask((IExtendableLimit)this.limits[i], this.HostForm.method_2(), new EventHandler(this.OnTaskCompleted));
+					this.tasks[i] = new ExtendOnlinePanel.ExtensionTask((IExtendableLimit)this.limits[i], this.HostForm.LicenseSession, new EventHandler(this.OnTaskCompleted));
 				}
 			}
 		}
@@ -255,18 +255,18 @@ namespace DeployLX.Licensing.v5
 					{
 						return;
 					}
-					// Precedence is any const_1 result, then any const_2, then all const_2 or
-					// const_3; allDone only decides when neither flag is set, so it means every
-					// task ended const_3. For example, {const_3, const_0} shows errors, and no
+					// Precedence is any Canceled result, then any const_2, then all const_2 or
+					// Valid; allDone only decides when neither flag is set, so it means every
+					// task ended Valid. For example, {Valid, const_0} shows errors, and no
 					// started tasks shows success.
-					goBack |= (task.result == ValidationResult.const_1);
+					goBack |= (task.result == ValidationResult.Canceled);
 					finish |= (task.result == ValidationResult.const_2);
-					allDone &= (task.result == ValidationResult.const_2 || task.result == ValidationResult.const_3);
+					allDone &= (task.result == ValidationResult.const_2 || task.result == ValidationResult.Valid);
 				}
 			}
 			if (goBack)
 			{
-				this.RequestTransition(ActivationChoice.const_3);
+				this.RequestTransition(ActivationChoice.GoBack);
 				return;
 			}
 			if (finish)
@@ -286,7 +286,7 @@ namespace DeployLX.Licensing.v5
 
 		private void ShowSuccess()
 		{
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.Default), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Default), new Control[]
 			{
 				this._successLabel,
 				this._progressing,
@@ -303,7 +303,7 @@ namespace DeployLX.Licensing.v5
 		private void ShowErrors()
 		{
 			this.stopButton.Text = Localizer.smethod_0("UI_Cancel", new object[0]);
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.Yes), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.Yes), new Control[]
 			{
 				this._errorPanel,
 				this.retryButton,
@@ -362,13 +362,13 @@ namespace DeployLX.Licensing.v5
 
 		private void BackButton_Click(object sender, EventArgs e)
 		{
-			this.RequestTransition(ActivationChoice.const_3);
+			this.RequestTransition(ActivationChoice.GoBack);
 		}
 
 		private void RetryButton_Click(object sender, EventArgs e)
 		{
 			this.stopButton.Text = Localizer.smethod_0("UI_Stop", new object[0]);
-			this.ApplyVisibilityRule(TriBool.smethod_3(TriBoolValue.No), new Control[]
+			this.ApplyVisibilityRule(TriBool.Create(TriBoolValue.No), new Control[]
 			{
 				this._errorPanel,
 				this.retryButton,
@@ -389,7 +389,7 @@ namespace DeployLX.Licensing.v5
 		{
 			ValidationRecordCollection r = new ValidationRecordCollection(new ValidationRecord[]
 			{
-				this.HostForm.method_2().method_23()
+				this.HostForm.LicenseSession.method_23()
 			});
 			this.NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("UI_ErrorsConnectingToServer", new object[0]), r, true), null);
 		}

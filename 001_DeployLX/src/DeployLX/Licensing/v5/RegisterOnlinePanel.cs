@@ -9,7 +9,7 @@ namespace DeployLX.Licensing.v5
 {
 	/// <summary>
 	/// Registers the values with the limit's servers while the user waits. Success closes the page
-	/// with const_1, a request to validate again with const_5, a refused serial with const_3 (the
+	/// with const_1, a request to validate again with const_5, a refused serial with GoBack (the
 	/// registration page tells of it); a refusal by the servers is shown here with its record, with
 	/// Retry and Back.
 	/// </summary>
@@ -70,7 +70,7 @@ namespace DeployLX.Licensing.v5
 					RequestTransition(ActivationChoice.const_5);
 					return;
 				case ValidationResult.Canceled:
-					RequestTransition(ActivationChoice.const_3);
+					RequestTransition(ActivationChoice.GoBack);
 					return;
 			}
 			ValidationRecord record = HostForm.LicenseSession.method_23();
@@ -90,7 +90,7 @@ namespace DeployLX.Licensing.v5
 
 		private void OnBackClicked(object sender, EventArgs e)
 		{
-			RequestTransition(ActivationChoice.const_3);
+			RequestTransition(ActivationChoice.GoBack);
 		}
 	}
 }

@@ -147,52 +147,52 @@ namespace DeployLX.Licensing.v5
 			base.OnSessionLoaded(context);
 			Form1 limit = this.License as Form1;
 			if (limit.GetLogoResource() != null)
-				this.Logo = Toolbox.smethod_16(limit.GetLogoResource(), context);
+				this.Logo = Toolbox.GetExternalImage(limit.GetLogoResource(), context);
 			
 			// The designer text is used as the localization key and is replaced by the localized
 			// string.
-			_registerTitle.Text = Localizer.smethod_0(_registerTitle.Text, this.HostForm.method_2().method_21().Product);
+			_registerTitle.Text = Localizer.smethod_0(_registerTitle.Text, this.HostForm.LicenseSession.method_21().Product);
 			if (limit.IsMandatory()) {
-				_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.method_2().method_21().Product);
+				_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.LicenseSession.method_21().Product);
 			} else {
 				// If a TrialLimit exists, an active trial gets the "or trial" notice and an
 				// inactive one gets the mandatory notice. Without a TrialLimit the plain notice
 				// is used.
 				TrialLimit trialLimit = limit.imethod_4().method_22().method_14(typeof(TrialLimit), true) as TrialLimit;
 				if (trialLimit != null) {
-					if (trialLimit.IsTrialActive(this.HostForm.method_2()))
-						_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationOrTrialNotice", this.HostForm.method_2().method_21().Product);
-					else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.method_2().method_21().Product);
-				} else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationNotice", this.HostForm.method_2().method_21().Product);
+					if (trialLimit.IsTrialActive(this.HostForm.LicenseSession))
+						_registrationNotice.Text = Localizer.smethod_0("UI_RegistrationOrTrialNotice", this.HostForm.LicenseSession.method_21().Product);
+					else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationMandatoryNotice", this.HostForm.LicenseSession.method_21().Product);
+				} else _registrationNotice.Text = Localizer.smethod_0("UI_RegistrationNotice", this.HostForm.LicenseSession.method_21().Product);
 			}
 
 			_regControlsPanel.AutoScroll = true;
 			
 			if (limit.GetPrivacyPolicyAddress() != null) {
-				_privacyPolicyLink.SetLinkUrl(Toolbox.smethod_22(limit.GetPrivacyPolicyAddress(), this.HostForm.method_2()).ToString());
+				_privacyPolicyLink.SetLinkUrl(Toolbox.ResolveUrl(limit.GetPrivacyPolicyAddress(), this.HostForm.LicenseSession).ToString());
 				_privacyPolicyLink.Image = IconLibrary.GetPageIcon();
 			} else _privacyPolicyLink.Visible = false;
 			
 			this._activateOption.Visible = limit.GetShowActivationOption();
 
-			LicenseValuesDictionary values = this.HostForm.method_2().method_20().method_21();
-			if (this.HostForm.method_2().method_20().bool_0)
-				values = this.HostForm.method_2().method_20().method_22();
+			LicenseValuesDictionary values = this.HostForm.LicenseSession.method_20().method_21();
+			if (this.HostForm.LicenseSession.method_20().bool_0)
+				values = this.HostForm.LicenseSession.method_20().method_22();
 			_nameTextBox = new TextBox();
 			_nameTextBox.Text = values["name"];
-			this.AddFieldRow(_nameTextBox, "name", "UI_Name", limit.GetRequiredFields().method_8("Name"));
+			this.AddFieldRow(_nameTextBox, "name", "UI_Name", limit.GetRequiredFields().ContainsIgnoreCase("Name"));
 			_organizationTextBox = new TextBox();
 			_organizationTextBox.Text = values["organization"];
-			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().method_8("Organization"));
+			this.AddFieldRow(_organizationTextBox, "organization", "UI_Organization", limit.GetRequiredFields().ContainsIgnoreCase("Organization"));
 			_serialNumberTextBox = new LicenseCodeTextBox();
 			_serialNumberTextBox.SetMask(limit.GetSerialNumberMask());
 			_serialNumberTextBox.SetCharacters(limit.imethod_4().method_30().method_12());
-			_serialNumberTextBox.Font = this.HostForm.method_7();
+			_serialNumberTextBox.Font = this.HostForm.CodeFont;
 			_serialNumberTextBox.Text = limit.imethod_4().method_31();
 			// A serial from the license wins. Stored values are used only when it is null.
 			if (limit.imethod_4().method_31() == null) _serialNumberTextBox.Text = values["serialnumber"];
 			_serialNumberTextBox.SetUpperCase(true);
-			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().method_8("SerialNumber"));
+			this.AddFieldRow(_serialNumberTextBox, "serialNumber", "UI_SerialNumber", limit.GetRequiredFields().ContainsIgnoreCase("SerialNumber"));
 			foreach (CustomRegistrationField field in limit.GetCustomFields()) this.AddCustomField(field);
 		}
 		
@@ -208,7 +208,7 @@ namespace DeployLX.Licensing.v5
 				this._registerButton = this.CreateDefaultButton("UI_Register");
 				this._registerButton.Click += new EventHandler(this.RegisterButton_Click);
 				this.HostForm.AcceptButton = this._registerButton;
-			} else if (limit.imethod_4().method_42() && (this.HostForm.method_2().method_7()["ManualRegistration"] == null)) {
+			} else if (limit.imethod_4().method_42() && (this.HostForm.LicenseSession.method_7()["ManualRegistration"] == null)) {
 				Button button = this.CreateButton("UI_Try", 30);
 				button.Click += new EventHandler(this.RegisterLaterButton_Click);
 				this.HostForm.CancelButton = button;
@@ -255,15 +255,15 @@ namespace DeployLX.Licensing.v5
 		{
 			// The dialog moves on only if the license accepts the change. Otherwise the panel
 			// stays open.
-			if ((this.License as Form1).MarkRegistered(this.HostForm.method_2()))
-				this.RequestTransition(ActivationChoice.const_3);
+			if ((this.License as Form1).MarkRegistered(this.HostForm.LicenseSession))
+				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
 		protected virtual void HandleRegisterLater()
 		{
 			// The dialog moves on only if the reminder was scheduled.
-			if ((this.License as Form1).ScheduleReminder(this.HostForm.method_2()))
-				this.RequestTransition(ActivationChoice.const_3);
+			if ((this.License as Form1).ScheduleReminder(this.HostForm.LicenseSession))
+				this.RequestTransition(ActivationChoice.GoBack);
 		}
 		
 		protected virtual void TryRegister()
@@ -273,7 +273,7 @@ namespace DeployLX.Licensing.v5
 			Form1 limit = this.License as Form1;
 			// The serial must match a license before upgrade handling or registration starts.
 			// HandleUpgradeRequired looks it up again with the same text.
-			if (limit.FindLicenseBySerial(this.HostForm.method_2(), this._serialNumberTextBox.Text) == null) {
+			if (limit.FindLicenseBySerial(this.HostForm.LicenseSession, this._serialNumberTextBox.Text) == null) {
 				this.ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				return;
 			}
@@ -283,7 +283,7 @@ namespace DeployLX.Licensing.v5
 			// With no servers, registration runs as an operation here. The Register button stays
 			// disabled until OnRegisterCompleted re-enables it.
 			if ((this.License as Form1).GetServers().Count == 0) {
-				this._registerOperation = limit.BeginRegister(this.HostForm.method_2(), true, values, new EventHandler(OnRegisterCompleted));
+				this._registerOperation = limit.BeginRegister(this.HostForm.LicenseSession, true, values, new EventHandler(OnRegisterCompleted));
 				this._registerButton.Enabled = false;
 				this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 			} else {
@@ -294,7 +294,7 @@ namespace DeployLX.Licensing.v5
 		private void OnOnlineRegistrationComplete(ActivationChoice choice)
 		{
 			switch (choice) {
-					case ActivationChoice.const_3:
+					case ActivationChoice.GoBack:
 						ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						break;
 					
@@ -330,7 +330,7 @@ namespace DeployLX.Licensing.v5
 			// Success results leave the button disabled because the dialog moves on. Failure
 			// re-enables it before the notice so the user can retry.
 			switch (this._registerOperation.method_3()) {
-					case ValidationResult.const_1:
+					case ValidationResult.Canceled:
 						this.Invoke(new System.Windows.Forms.MethodInvoker(this.ResetBusyState), null);
 						ShowNotice("E_InvalidSerialOrFailure", null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						break;
@@ -339,7 +339,7 @@ namespace DeployLX.Licensing.v5
 						this.RequestTransition(ActivationChoice.const_5);
 						break;
 					
-					case ValidationResult.const_3:
+					case ValidationResult.Valid:
 						this.RequestTransition(ActivationChoice.const_1);
 						break;
 					
@@ -347,10 +347,10 @@ namespace DeployLX.Licensing.v5
 					// re-enabled. Otherwise the error report panel opens and the busy state is not
 					// reset.
 					default:
-						LicenseEventArgs args = new LicenseEventArgs(this.License.imethod_4(), this.HostForm.method_2(), this.HostForm.method_2().method_23());
-						EventBroker.smethod_4(args);
+						LicenseEventArgs args = new LicenseEventArgs(this.License.imethod_4(), this.HostForm.LicenseSession, this.HostForm.LicenseSession.method_23());
+						EventBroker.OnBeforeErrorMessageShow(args);
 						if (!args.IsHandled()) {
-							NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("E_CouldNotRegister"), new ValidationRecordCollection(new ValidationRecord[] { this.HostForm.method_2().method_23() })), null);
+							NavigateTo(new ErrorReportPanel(null, null, Localizer.smethod_0("E_CouldNotRegister"), new ValidationRecordCollection(new ValidationRecord[] { this.HostForm.LicenseSession.method_23() })), null);
 							return;
 						}
 						this.Invoke(new System.Windows.Forms.MethodInvoker(this.ResetBusyState));
@@ -367,7 +367,7 @@ namespace DeployLX.Licensing.v5
 		
 		protected virtual LicenseValuesDictionary CollectValues()
 		{
-			LicenseValuesDictionary values = this.HostForm.method_2().method_20().method_21();
+			LicenseValuesDictionary values = this.HostForm.LicenseSession.method_20().method_21();
 			values["name"] = this.NormalizeValue(_nameTextBox.Text);
 			values["organization"] = this.NormalizeValue(_organizationTextBox.Text);
 			values["serialNumber"] = this.NormalizeValue(_serialNumberTextBox.Text);
@@ -376,20 +376,20 @@ namespace DeployLX.Licensing.v5
 			foreach (System.Windows.Forms.Control control in this._regControlsPanel.Controls) {
 				CustomRegistrationField field = control.Tag as CustomRegistrationField;
 				if (field != null)
-					switch (field.method_2()) {
+					switch (field.GetFieldType()) {
 							
 							case CustomFieldType.Custom:
-								(control as ICustomField).imethod_1(field.method_0(), values);
+								(control as ICustomField).imethod_1(field.GetName(), values);
 								break;
 							
 							case CustomFieldType.Checkbox:
-								values[field.method_0()] = (control as System.Windows.Forms.CheckBox).Checked.ToString();
+								values[field.GetName()] = (control as System.Windows.Forms.CheckBox).Checked.ToString();
 								break;
 							
 							case CustomFieldType.Password:
 							case CustomFieldType.MultiLine:
 							case CustomFieldType.Text:
-								values[field.method_0()] = this.NormalizeValue((control as TextBox).Text);
+								values[field.GetName()] = this.NormalizeValue((control as TextBox).Text);
 								break;
 							
 						}
@@ -414,7 +414,7 @@ namespace DeployLX.Licensing.v5
 		
 		protected virtual bool HandleUpgradeRequired(LicenseValuesDictionary values)
 		{
-			SecureLicense targetLicense = (this.License as Form1).FindLicenseBySerial(this.HostForm.method_2(), this._serialNumberTextBox.Text);
+			SecureLicense targetLicense = (this.License as Form1).FindLicenseBySerial(this.HostForm.LicenseSession, this._serialNumberTextBox.Text);
 			if (targetLicense != null) {
 				Limit[] upgradeLimits = targetLicense.method_22().method_12(typeof(UpgradeLimit), true);
 				if ((upgradeLimits != null) && (upgradeLimits.Length > 0)) {
@@ -423,13 +423,13 @@ namespace DeployLX.Licensing.v5
 					// non-empty serial returned by the upgrade limits is used.
 					if (upgradeSerial == null) {
 						foreach (UpgradeLimit upgradeLimit in upgradeLimits) {
-							upgradeSerial = upgradeLimit.method_37(this.HostForm.method_2());
+							upgradeSerial = upgradeLimit.method_37(this.HostForm.LicenseSession);
 							if ((upgradeSerial != null) && (upgradeSerial.Length > 0)) break;
 						}
 					}
 					// TargetLicense is stored before branching, so it is set whether or not the
 					// UPGRADE action runs.
-					this.HostForm.method_2().method_7()["TargetLicense"] = targetLicense;
+					this.HostForm.LicenseSession.method_7()["TargetLicense"] = targetLicense;
 					if ((upgradeSerial != null) && (upgradeSerial.Length > 0))
 						values["upgradeSerialNumber"] = upgradeSerial;
 					else {
@@ -494,7 +494,7 @@ namespace DeployLX.Licensing.v5
 			// Fills the serial box only when it is empty, so text the user typed is never
 			// replaced. Runs both before showing and on becoming visible.
 			if ((this._serialNumberTextBox != null) && (this._serialNumberTextBox.Text.Length == 0)) {
-				string serial = this.HostForm.method_2().method_86();
+				string serial = this.HostForm.LicenseSession.method_86();
 				// A serial the box rejects with ArgumentOutOfRangeException is dropped, leaving
 				// the box empty.
 				if (serial != null)
@@ -513,7 +513,7 @@ namespace DeployLX.Licensing.v5
 		protected void AddFieldRow(System.Windows.Forms.Control control, string name, string labelKey, bool required)
 		{
 			if (labelKey != null) {
-				ThemeLabel label = new ThemeLabel() { Text = Localizer.smethod_0(labelKey), AutoSize = true, Location = new System.Drawing.Point(0, _nextRowTop), BackColor = Color.Transparent, Font = this.HostForm.method_10() };
+				ThemeLabel label = new ThemeLabel() { Text = Localizer.smethod_0(labelKey), AutoSize = true, Location = new System.Drawing.Point(0, _nextRowTop), BackColor = Color.Transparent, Font = this.HostForm.BoldFont };
 				this._regControlsPanel.Controls.Add(label);
 				this._nextRowTop += label.Height + 3;
 				if (required) {
@@ -530,7 +530,7 @@ namespace DeployLX.Licensing.v5
 			control.Name = name;
 			// Only controls still using this panel's font get the host font, so fonts set earlier
 			// by AddCustomField are kept.
-			if (control.Font == this.Font) control.Font = this.HostForm.method_6();
+			if (control.Font == this.Font) control.Font = this.HostForm.ExtraLargeFont;
 			this._regControlsPanel.Controls.Add(control);
 			// Rows stack top to bottom, so fields appear in the order they are added.
 			this._nextRowTop += control.Height + 2;
@@ -546,90 +546,90 @@ namespace DeployLX.Licensing.v5
 		protected void AddCustomField(CustomRegistrationField field)
 		{
 			System.Windows.Forms.Control control = null;
-			switch (field.method_2()) {
+			switch (field.GetFieldType()) {
 					case CustomFieldType.Custom:
 						// An empty or unresolvable type name, a type that is not ICustomField, or
 						// one that is not a Control all throw the same E_CannotCreateCustomControl
 						// error.
-						Type controlType = (field.method_3() == null || field.method_3().Length == 0) ? null : AssemblyVersionReader.smethod_4(field.method_3(), false);
-						if (controlType == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
+						Type controlType = (field.GetCustomType() == null || field.GetCustomType().Length == 0) ? null : AssemblyVersionReader.FindType(field.GetCustomType(), false);
+						if (controlType == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						ICustomField customField = Activator.CreateInstance(controlType) as ICustomField;
-						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
+						if (customField == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
 						control = customField as System.Windows.Forms.Control;
-						if (control == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.method_0() });
-						control.Font = this.HostForm.method_5();
-						customField.imethod_2(field.method_0(), this.HostForm.method_2().method_20().method_21());
+						if (control == null) throw new SecureLicenseException("E_CannotCreateCustomControl", new object[] { field.GetName() });
+						control.Font = this.HostForm.LargeFont;
+						customField.imethod_2(field.GetName(), this.HostForm.LicenseSession.method_20().method_21());
 						break;
 					
 					case CustomFieldType.Text:
-						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control = new TextBox() { Font = this.HostForm.ExtraLargeFont };
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.MultiLine:
-						TextBox multiLineBox = new TextBox() { Font = this.HostForm.method_6(), Multiline = true };
+						TextBox multiLineBox = new TextBox() { Font = this.HostForm.ExtraLargeFont, Multiline = true };
 						// Multi-line fields are four lines of their font tall.
 						multiLineBox.Height = multiLineBox.Font.Height * 4;
 						multiLineBox.AcceptsReturn = true;
 						multiLineBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
 						control = multiLineBox;
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						break;
 					
 					case CustomFieldType.Checkbox:
 						System.Windows.Forms.CheckBox checkBox = new System.Windows.Forms.CheckBox();
-						checkBox.Text = field.method_1();
-						checkBox.Font = this.HostForm.method_5();
+						checkBox.Text = field.GetDisplayName();
+						checkBox.Font = this.HostForm.LargeFont;
 						checkBox.BackColor = Color.Transparent;
 						checkBox.Tag = field;
-						checkBox.Checked = this.HostForm.method_2().method_20().method_21()[field.method_0()] == "true";
-						this.AddFieldRow(checkBox, field.method_0(), null, (this.License as Form1).GetRequiredFields().method_8(field.method_0()));
+						checkBox.Checked = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()] == "true";
+						this.AddFieldRow(checkBox, field.GetName(), null, (this.License as Form1).GetRequiredFields().ContainsIgnoreCase(field.GetName()));
 						// Checkbox rows have no label, so they go straight to AddFieldRow. The Tag
 						// is set here because the shared tail below is skipped.
 						return;
 					
 					case CustomFieldType.Header:
 						ShadowLabel header = new ShadowLabel();
-						header.Text = field.method_1();
-						header.Font = this.HostForm.method_9();
+						header.Text = field.GetDisplayName();
+						header.Font = this.HostForm.BoldLargeFont;
 						header.Height = 24;
 						header.TextAlign = ContentAlignment.BottomLeft;
-						this.AddFieldRow(header, field.method_0(), null, false);
+						this.AddFieldRow(header, field.GetName(), null, false);
 						// Headers get no Tag, so ValidateInput and CollectValues skip them.
 						return;
 					
 					case CustomFieldType.Password:
-						control = new TextBox() { Font = this.HostForm.method_6() };
-						control.Text = this.HostForm.method_2().method_20().method_21()[field.method_0()];
+						control = new TextBox() { Font = this.HostForm.ExtraLargeFont };
+						control.Text = this.HostForm.LicenseSession.method_20().method_21()[field.GetName()];
 						(control as TextBox).PasswordChar = '●';
 						break;
 					
 				}
 			control.Tag = field;
-			this.AddFieldRow(control, field.method_0(), field.method_1(), (this.License as Form1).GetRequiredFields().method_8(field.method_0()));
+			this.AddFieldRow(control, field.GetName(), field.GetDisplayName(), (this.License as Form1).GetRequiredFields().ContainsIgnoreCase(field.GetName()));
 		}
 		
 		/// <inheritdoc/>
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			_registerTitle.Font = this.HostForm.method_8();
+			_registerTitle.Font = this.HostForm.LightTitleFont;
 		}
 		
 		protected virtual bool ValidateInput()
 		{
 			Form1 limit = this.License as Form1;
-			if (limit.GetRequiredFields().method_8("name") && (_nameTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("name") && (_nameTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_Name")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_nameTextBox.Select();
 				return false;
 			}
-			if (limit.GetRequiredFields().method_8("organization") && (_organizationTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("organization") && (_organizationTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_Organization")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_organizationTextBox.Select();
 				return false;
 			}
-			if (limit.GetRequiredFields().method_8("serialNumber") && (_serialNumberTextBox.Text.Trim().Length == 0)) {
+			if (limit.GetRequiredFields().ContainsIgnoreCase("serialNumber") && (_serialNumberTextBox.Text.Trim().Length == 0)) {
 				ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0("UI_SerialNumber")), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 				_serialNumberTextBox.Select();
 				return false;
@@ -638,11 +638,11 @@ namespace DeployLX.Licensing.v5
 			// order. The first missing entry shows a notice, gets focus and stops validation.
 			foreach (System.Windows.Forms.Control control in _regControlsPanel.Controls) {
 				CustomRegistrationField field = control.Tag as CustomRegistrationField;
-				if ((field != null) && limit.GetRequiredFields().method_8(field.method_0())) {
+				if ((field != null) && limit.GetRequiredFields().ContainsIgnoreCase(field.GetName())) {
 					bool isFilled = true;
-					switch (field.method_2()) {
+					switch (field.GetFieldType()) {
 							case CustomFieldType.Custom:
-								isFilled = (control as ICustomField).imethod_0(field.method_0());
+								isFilled = (control as ICustomField).imethod_0(field.GetName());
 								break;
 							
 							case CustomFieldType.Checkbox:
@@ -659,7 +659,7 @@ namespace DeployLX.Licensing.v5
 							
 						}
 					if (!isFilled) {
-						ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0(field.method_1())), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+						ShowNotice(Localizer.smethod_0("UI_FieldRequiredNotice", Localizer.smethod_0(field.GetDisplayName())), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						control.Select();
 						return false;
 					}

@@ -160,12 +160,12 @@ namespace DeployLX.Licensing.v5
 				// Before the handle exists, the image is held and applied in OnHandleCreated.
 				if (base.IsHandleCreated)
 				{
-					this._icon.Image = this.HostForm.method_34(value, this._icon.Image);
+					this._icon.Image = this.HostForm.SelectImage(value, this._icon.Image);
 					// An icon replaces any logo, and the icon shows only while no logo is visible.
 					if (value != null)
 					{
 						this._logo.Visible = false;
-						this._logo.Image = this.HostForm.method_34(null, this._logo.Image);
+						this._logo.Image = this.HostForm.SelectImage(null, this._logo.Image);
 					}
 					this._icon.Visible = (!this._logo.Visible && this._icon.Image != null);
 				}
@@ -184,7 +184,7 @@ namespace DeployLX.Licensing.v5
 			{
 				if (base.IsHandleCreated)
 				{
-					this._logo.Image = this.HostForm.method_34(value, this._logo.Image);
+					this._logo.Image = this.HostForm.SelectImage(value, this._logo.Image);
 					this._logo.Visible = (value != null);
 					this._icon.Visible = (!this._logo.Visible && this._icon.Image != null);
 				}
@@ -221,11 +221,11 @@ namespace DeployLX.Licensing.v5
 		protected internal override void ApplyTheme()
 		{
 			base.ApplyTheme();
-			this.SidePanel.BackColor = this.HostForm.method_3().Colors["SidePanel", "Panel", "Base"];
-			this.SidePanel.SetFadeColor(this.HostForm.method_3().Colors["SideFade", "BaseHighHigh"]);
-			this._sideSplitter.SetFadeColor(this.HostForm.method_3().Colors["SideSplitter", "BaseHighlight"]);
-			this._sideSplitter.BackColor = this.HostForm.method_3().Colors["SideSplitterFade", "SidePanel", "Panel", "Base"];
-			Bitmap bitmap = this.HostForm.method_3().Images["Side"];
+			this.SidePanel.BackColor = this.HostForm.Theme.Colors["SidePanel", "Panel", "Base"];
+			this.SidePanel.SetFadeColor(this.HostForm.Theme.Colors["SideFade", "BaseHighHigh"]);
+			this._sideSplitter.SetFadeColor(this.HostForm.Theme.Colors["SideSplitter", "BaseHighlight"]);
+			this._sideSplitter.BackColor = this.HostForm.Theme.Colors["SideSplitterFade", "SidePanel", "Panel", "Base"];
+			Bitmap bitmap = this.HostForm.Theme.Images["Side"];
 			// Without a "Side" bitmap, the splitter line serves as the column edge.
 			if (bitmap == null)
 			{
@@ -235,9 +235,9 @@ namespace DeployLX.Licensing.v5
 			else
 			{
 				this._sideSplitter.Visible = false;
-				this.SidePanel.BackgroundImage = this.HostForm.method_34(bitmap, this.SidePanel.BackgroundImage);
+				this.SidePanel.BackgroundImage = this.HostForm.SelectImage(bitmap, this.SidePanel.BackgroundImage);
 			}
-			this.SidePanel.SetBrand(this.HostForm.method_34(this.HostForm.method_3().Images["SideBrand"], this.SidePanel.GetBrand()));
+			this.SidePanel.SetBrand(this.HostForm.SelectImage(this.HostForm.Theme.Images["SideBrand"], this.SidePanel.GetBrand()));
 			// Theme images apply only when the current one came from the theme, or nothing is set
 			// or pending.
 			if (this._usingThemeIcon || (this._logo.Image == null && this._icon.Image == null && this._pendingLogo == null && this._pendingIcon == null))
@@ -250,7 +250,7 @@ namespace DeployLX.Licensing.v5
 					{
 						','
 					});
-					Image image = this.HostForm.method_3().Images[array[0], array];
+					Image image = this.HostForm.Theme.Images[array[0], array];
 					if (image != null)
 					{
 						// Up to 48×48 fits the 48-pixel icon box. Anything larger goes to the

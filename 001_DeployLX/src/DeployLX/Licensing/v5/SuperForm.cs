@@ -517,7 +517,7 @@ namespace DeployLX.Licensing.v5
 			{
 				CreateParams createParams = base.CreateParams;
 				// The extra class style is added only on these two platform kinds.
-				if (PlatformDetector.smethod_0().method_1() == PlatformKind.const_5 || PlatformDetector.smethod_0().method_1() == PlatformKind.const_6)
+				if (PlatformDetector.GetCurrent().GetKind() == PlatformKind.WindowsXP || PlatformDetector.GetCurrent().GetKind() == PlatformKind.WindowsVistaOrLater)
 				{
 					createParams.ClassStyle |= 131072;
 				}
@@ -585,7 +585,7 @@ namespace DeployLX.Licensing.v5
 				// Clearing the stack first sends CloseWithResult down its empty-stack path, so no
 				// page callback runs, and const_6 is recorded as the result.
 				pageStack.Clear();
-				CloseWithResult(LimitEvents.ActivationChoice.const_7 | LimitEvents.ActivationChoice.const_6);
+				CloseWithResult(LimitEvents.ActivationChoice.DontShowAgain | LimitEvents.ActivationChoice.const_6);
 			}
 		}
 
@@ -594,7 +594,7 @@ namespace DeployLX.Licensing.v5
 			// With effects, hiding sets control state through reflection and skips the base call,
 			// save in a remote session or on Mono, where the base call hides the form. If that
 			// throws, the error is shown and base hiding runs instead.
-			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.smethod_4()))
+			if (licenseSession.method_21().UseFormEffects && (value || !Toolbox.FormEffectsUnsupported()))
 			{
 				if (!value)
 				{
@@ -641,7 +641,7 @@ namespace DeployLX.Licensing.v5
 		{
 			if (_logoImage.Tag is Uri uri)
 			{
-				LimitEvents.ClipboardHelper.smethod_15(uri.ToString(), true);
+				LimitEvents.ClipboardHelper.OpenAddress(uri.ToString(), true);
 			}
 		}
 
@@ -656,7 +656,7 @@ namespace DeployLX.Licensing.v5
 				return;
 			}
 			pendingPage = null;
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
 				Thread.CurrentThread.Priority = ThreadPriority.Highest;
 				Bitmap before = null;
@@ -672,7 +672,7 @@ namespace DeployLX.Licensing.v5
 					push = false;
 					resetNavigation = false;
 				}
-				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
+				bool flag = licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported();
 				if (flag)
 				{
 					before = CaptureClient();
@@ -746,7 +746,7 @@ namespace DeployLX.Licensing.v5
 						}
 					}
 					ApplyTheme();
-					Localization.Localizer.smethod_1(page, true);
+					Localization.Localizer.LocalizeControl(page, true);
 					// Read-only pages pin the support panel open. Other pages collapse it.
 					SetSupportPinned(page.IsReadOnly);
 					if (!page.IsReadOnly)
@@ -807,16 +807,16 @@ namespace DeployLX.Licensing.v5
 		/// </summary>
 		private Bitmap CaptureClient()
 		{
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
-				Bitmap bitmap = Toolbox.smethod_23(_clientPanel);
+				Bitmap bitmap = Toolbox.CaptureControl(_clientPanel);
 				if (bitmap == null)
 				{
 					return null;
 				}
 				if (_supportPanel.Visible)
 				{
-					using Bitmap bitmap2 = Toolbox.smethod_23(_supportPanel);
+					using Bitmap bitmap2 = Toolbox.CaptureControl(_supportPanel);
 					using Graphics graphics = Graphics.FromImage(bitmap);
 					graphics.DrawImage(bitmap2, _supportPanel.Location);
 				}
@@ -871,10 +871,10 @@ namespace DeployLX.Licensing.v5
 				}
 				return;
 			}
-			// The const_7 bit is stripped from the result and kept apart. When set, it stops the
-			// popped page from being shown again.
-			bool flag = (result & LimitEvents.ActivationChoice.const_7) != 0;
-			result &= ~LimitEvents.ActivationChoice.const_7;
+			// The DontShowAgain bit is stripped from the result and kept apart. When set, it stops
+			// the popped page from being shown again.
+			bool flag = (result & LimitEvents.ActivationChoice.DontShowAgain) != 0;
+			result &= ~LimitEvents.ActivationChoice.DontShowAgain;
 			lastResult = result;
 			if (pageStack.Count > 0)
 			{
@@ -1000,7 +1000,7 @@ namespace DeployLX.Licensing.v5
 			// transition is running and the page is idle. Otherwise it is set directly.
 			if (Visible && _headerPanel.Visible != (title != null) && !transitionOverlay.IsFading() && currentPage != null && !currentPage.IsRunning)
 			{
-				SetControlsVisible(TriBool.smethod_2(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
+				SetControlsVisible(TriBool.FromBool(title != null), new Control[3] { _headerPanel, _titleLabel, _subTitleLabel });
 			}
 			else
 			{
@@ -1035,7 +1035,7 @@ namespace DeployLX.Licensing.v5
 				proxyForm.Scale(DpiScale.Factor);
 				proxyForm.Scaled = true;
 			}
-			if (licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4())
+			if (licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported())
 			{
 				if (InvokeRequired && !form.IsHandleCreated)
 				{
@@ -1094,7 +1094,7 @@ namespace DeployLX.Licensing.v5
 				Invoke(new SetVisibilityInvoker(SetControlsVisible), visibility, controls);
 				return;
 			}
-			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.smethod_4();
+			bool useEffects = licenseSession.method_21().UseFormEffects && !Toolbox.FormEffectsUnsupported();
 			Bitmap before = null;
 			if (useEffects)
 			{
@@ -1105,7 +1105,7 @@ namespace DeployLX.Licensing.v5
 				}
 			}
 			// Default toggles each control. Any other value sets all of them to that value.
-			if (TriBool.smethod_0(visibility, TriBool.smethod_3(TriBoolValue.Default)))
+			if (TriBool.AreEqual(visibility, TriBool.Create(TriBoolValue.Default)))
 			{
 				foreach (Control control in controls)
 				{
@@ -1114,7 +1114,7 @@ namespace DeployLX.Licensing.v5
 			}
 			else
 			{
-				bool flag = visibility.method_2(true);
+				bool flag = visibility.ToBool(true);
 				foreach (Control control in controls)
 				{
 					control.Visible = flag;
@@ -1134,7 +1134,7 @@ namespace DeployLX.Licensing.v5
 			}
 			Thread.Sleep(10);
 			Application.DoEvents();
-			using (Toolbox.smethod_39(ThreadPriority.Highest))
+			using (Toolbox.WithThreadPriority(ThreadPriority.Highest))
 			{
 				Bitmap bitmap = CaptureClient();
 				if (bitmap == null)
@@ -1205,7 +1205,7 @@ namespace DeployLX.Licensing.v5
 			}
 			if (flag)
 			{
-				Localization.Localizer.smethod_1(_supportPanel, true);
+				Localization.Localizer.LocalizeControl(_supportPanel, true);
 				_supportPanel.Top = _bottomPanel.Top - _supportPanel.Height;
 				// The expanded bounds are stored for ExpandSupportPanel. Until then, Tag is null
 				// and expanding does nothing.
@@ -1315,7 +1315,7 @@ namespace DeployLX.Licensing.v5
 
 		private void OnSupportLinkClicked(object sender, EventArgs e)
 		{
-			LimitEvents.ClipboardHelper.smethod_15(((ShadowLabel)sender).GetLinkUrl(), true);
+			LimitEvents.ClipboardHelper.OpenAddress(((ShadowLabel)sender).GetLinkUrl(), true);
 		}
 
 		private void ApplyTheme()
@@ -1435,7 +1435,7 @@ namespace DeployLX.Licensing.v5
 				_logoImage.Visible = true;
 				if (theme.Settings["companyurl"] != null)
 				{
-					_logoImage.Tag = Toolbox.smethod_22(theme.Settings["companyurl"], licenseSession);
+					_logoImage.Tag = Toolbox.ResolveUrl(theme.Settings["companyurl"], licenseSession);
 				}
 				else
 				{
@@ -1495,7 +1495,7 @@ namespace DeployLX.Licensing.v5
 				e.Handled = true;
 				try
 				{
-					LimitEvents.ClipboardHelper.smethod_16(DataFormats.Text, Toolbox.smethod_37("", licenseSession.method_22(), licenseSession));
+					LimitEvents.ClipboardHelper.CopyToClipboard(DataFormats.Text, Toolbox.GetSupportText("", licenseSession.method_22(), licenseSession));
 				}
 				catch (Exception ex2)
 				{
@@ -1513,7 +1513,7 @@ namespace DeployLX.Licensing.v5
 		{
 			if (currentPage != null)
 			{
-				EventBroker.smethod_6(new LimitEvents.LimitEventArgs(currentPage));
+				EventBroker.OnHelpRequested(new LimitEvents.LimitEventArgs(currentPage));
 			}
 		}
 

@@ -35,7 +35,7 @@ namespace DeployLX.Licensing.v5
 			this.serial.SetMask(((Form1)License).GetSerialNumberMask());
 			this.serial.SetCharacters(this.license.method_30().method_12());
 			this.serial.SetUpperCase(true);
-			this.serial.Font = HostForm.method_7();
+			this.serial.Font = HostForm.CodeFont;
 			this.serial.Name = "_upgradeSerial";
 			this.serial.SetBounds(16, 112, 466, 23);
 			BodyPanel.Controls.Add(notice);
