@@ -322,7 +322,7 @@ namespace DeployLX.Licensing.v5
 		private void StopButton_Click(object sender, EventArgs e)
 		{
 			bool allDone = true;
-			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks)
+			foreach (ExtendOnlinePanel.ExtensionTask task in this.tasks ?? new ExtendOnlinePanel.ExtensionTask[0])
 			{
 				// When all operations are already finished, Stop acts as Cancel; otherwise it
 				// calls method_2 on each and the panel stays.
