@@ -1,4 +1,3 @@
-using System.Drawing;
 using DeployLX.Licensing.v5;
 using LicenseAttributes;
 
