@@ -1209,8 +1209,8 @@ Public Module StrucFlanges
                         If Not LiftAnal And Not LoadInfo.PrimaryLoad And IsLoadCombo_Stress Or LiftAnal Then
 
                             Dim Jnt As Integer = FEA.Joints.FindJointNum(0.0#, Flg.Elev, 0.0#)
-                            Dim MembNum As Integer = FEA.Members.FindMembNum(FEA, 2, 0.0#, Flg.Elev, 0.0#) 'remember that MembNum is not a list index
-                            Dim Mb As clsMembEndForce = FEA.MemberEndForces.GetForces(MembNum, 2, LoadNum, 0)
+                            Dim MembNum As Integer = FEA.Members.FindMembNum(FEA, Member_Axis.Y, 0.0#, Flg.Elev, 0.0#) 'remember that MembNum is not a list index
+                            Dim Mb As clsMembEndForce = FEA.MemberEndForces.GetForces(MembNum, ResultsStorage.EndForce, LoadNum, 0)
 
                             Dim RisElem_Above As clsRisElem = FEA.RisElems.FindElem_ElBot(Flg.Elev)
                             Dim RisElem_Below As clsRisElem = FEA.RisElems.FindElem(Flg.Elev)
@@ -1328,7 +1328,6 @@ Public Module StrucFlanges
                 I = 1
 
                 findkeyword(CShort(File), "strucflange" & I, retval)
-                File = CInt(File)
 
                 If retval <> 99 Then
                     ' The line after the keyword is skipped; the flange count follows it.
@@ -1373,7 +1372,6 @@ Public Module StrucFlanges
                     For I = 1 To numberflanges
                         If I <> 1 Then
                             findkeyword(CShort(File), "strucflange" & I, retval)
-                            File = CInt(File)
 
                             If retval <> 99 Then
                                 Dummy = LineInput(File)
@@ -1453,7 +1451,7 @@ Public Module StrucFlanges
                     Next
                 End If
 
-                FileClose(CInt(File))
+                FileClose(File)
 
             Catch ex As Exception
                 Throw ex
@@ -1509,7 +1507,7 @@ Public Module StrucFlanges
         ''' </summary>
         Private ReadOnly Property getAppDataPath As String
             Get
-                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData).ToString & "\ValretroStack"
+                Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\ValretroStack"
 
             End Get
         End Property

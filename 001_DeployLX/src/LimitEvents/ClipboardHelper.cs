@@ -1,7 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.Windows.Forms;
-using ns16;
+using DeployLX.Licensing.v5;
 
 namespace LimitEvents
 {
@@ -30,11 +30,9 @@ namespace LimitEvents
 			}
 		}
 
-		public static void smethod_15(string address, bool showErrors) { OpenUrl(address, showErrors); }
-
 		public static void OpenAddress(string address, bool showErrors) { OpenUrl(address, showErrors); }
 
-		public static void smethod_16(string format, string text)
+		public static void CopyToClipboard(string format, string text)
 		{
 			Clipboard.SetData(format, text);
 		}

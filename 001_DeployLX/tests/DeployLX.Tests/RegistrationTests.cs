@@ -8,14 +8,6 @@ using System.Threading;
 using System.Windows.Forms;
 using DeployLX.Licensing.v5;
 using LimitEvents;
-using ns0;
-using ns23;
-using ns24;
-using ns26;
-using ns28;
-using ns29;
-using ns30;
-using ns9;
 using Xunit;
 
 namespace DeployLX.Tests
@@ -185,7 +177,7 @@ namespace DeployLX.Tests
 					form =>
 					{
 						pages = form.CurrentPage.GetType().Name;
-						Raise(Find<ThemeLabel>(form.CurrentPage, label => label.method_9() != null), "OnClick", EventArgs.Empty);
+						Raise(Find<ThemeLabel>(form.CurrentPage, label => label.GetLinkUrl() != null), "OnClick", EventArgs.Empty);
 						return Click(form, "#UI_OK");
 					},
 					form =>
@@ -242,7 +234,7 @@ namespace DeployLX.Tests
 				form => (notice = AnswerNotice()) != null,
 				form => form.CurrentPage is RegistrationPanel && Click(form, "UI_RegisterLater")))
 			{
-				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
+				Assert.Equal(ActivationChoice.GoBack, registration.ShowForm(session, "DEFAULT"));
 				user.Check();
 				Assert.Contains("&name=Ada%20Lovelace", server.Received);
 			}
@@ -276,7 +268,7 @@ namespace DeployLX.Tests
 					return Click(form, "UI_RegisterLater");
 				}))
 			{
-				Assert.Equal(ActivationChoice.const_3, registration.ShowForm(session, "DEFAULT"));
+				Assert.Equal(ActivationChoice.GoBack, registration.ShowForm(session, "DEFAULT"));
 				user.Check();
 			}
 			Assert.Equal("UpgradePanel RegistrationPanel", pages);
