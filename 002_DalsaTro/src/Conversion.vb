@@ -91,7 +91,7 @@ Public Class Conversion
             End If
             PrintForm1.Print()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -101,6 +101,10 @@ Public Class Conversion
     End Sub
 
     Private Sub Convert()
+        ' Wind_From is an entry of Wind_Col, so its stored values are put back after the conversion.
+        Dim Std_Velocity As Double = Wind_From.Velocity
+        Dim Std_Gust As Double = Wind_From.Gust_Sec
+        Dim Std_Rec As Double = Wind_From.Recurrence
         Try
             If Convert_Values = False Then
                 Exit Sub
@@ -124,6 +128,10 @@ Public Class Conversion
             ' The exception goes back to the caller. The TextChanged handlers swallow it, which
             ' leaves the previous result on screen.
             Throw ex
+        Finally
+            Wind_From.Velocity = Std_Velocity
+            Wind_From.Gust_Sec = Std_Gust
+            Wind_From.Recurrence = Std_Rec
         End Try
 
     End Sub

@@ -68,6 +68,12 @@ Public Class ConversionTests
                        f.txtNewRec.Clear()
                        Type(f.txtNewRec, "50")
                        Assert.Equal("66.17", f.txtNewSpeed.Text)
+                       ' A basis typed by hand leaves the standard it started from as it was.
+                       f.txtOrigGust.Clear()
+                       Type(f.txtOrigGust, "60")
+                       f.rdStandards.PerformClick()
+                       Assert.Equal(" 3", f.txtOrigGust.Text)
+                       Assert.Equal("135.27", f.txtNewSpeed.Text)
                    End Sub)
     End Sub
 
