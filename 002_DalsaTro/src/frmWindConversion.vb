@@ -82,7 +82,7 @@ Public Class frmWindConversion
             ' this opens a preview.
             PrintForm1.Print()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
 
@@ -93,6 +93,9 @@ Public Class frmWindConversion
     End Sub
 
     Private Sub Convert()
+        Dim Old_Velocity As Double = Wind_From.Velocity
+        Dim Old_Gust As Double = Wind_From.Gust_Sec
+        Dim Old_Rec As Double = Wind_From.Recurrence
         Try
 
             Dim Gust As Double
@@ -113,6 +116,11 @@ Public Class frmWindConversion
             txtNewSpeed.Text = Format(Wind_From.Convert_Wind_Speed(Gust, Rec, "ENGLISH", Nothing), "#.##")
         Catch ex As Exception
             Throw ex
+        Finally
+            ' The standard in the collection keeps its own values after the conversion.
+            Wind_From.Velocity = Old_Velocity
+            Wind_From.Gust_Sec = Old_Gust
+            Wind_From.Recurrence = Old_Rec
         End Try
 
     End Sub
