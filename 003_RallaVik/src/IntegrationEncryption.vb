@@ -14,7 +14,7 @@ Public Class IntegrationEncryption
             cspPrivKey.Key = System.Text.ASCIIEncoding.ASCII.GetBytes(_CryptoKey)
             cspPrivKey.IV = _Vector
 
-            Return System.Text.ASCIIEncoding.ASCII.GetString(cspPrivKey.CreateDecryptor().TransformFinalBlock(bytBuffer, 0, bytBuffer.Length))
+            Return System.Text.Encoding.UTF8.GetString(cspPrivKey.CreateDecryptor().TransformFinalBlock(bytBuffer, 0, bytBuffer.Length))
         Catch ex As Exception
             Throw ex
         Finally
@@ -30,7 +30,7 @@ Public Class IntegrationEncryption
         Dim bytBuffer() As Byte = Nothing
 
         Try
-            bytBuffer = System.Text.ASCIIEncoding.ASCII.GetBytes(pInputString)
+            bytBuffer = System.Text.Encoding.UTF8.GetBytes(pInputString)
             csp.Key = System.Text.ASCIIEncoding.ASCII.GetBytes(_CryptoKey)
             csp.IV = _Vector
 

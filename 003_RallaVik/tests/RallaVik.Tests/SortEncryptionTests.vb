@@ -53,4 +53,10 @@ Public Class SortEncryptionTests
         Convert.FromBase64String(Sealed)
         Assert.Equal("Stack=100;Units=ENGLISH", IntegrationEncryption.Decrypt(Sealed))
     End Sub
+
+    <Fact>
+    Public Sub Integration_Strings_Keep_Non_ASCII_Text()
+        Dim Accented = "Site=Malm" & ChrW(&HF6) & ";Dia=" & ChrW(&HD8) & "40"
+        Assert.Equal(Accented, IntegrationEncryption.Decrypt(IntegrationEncryption.Encrypt(Accented)))
+    End Sub
 End Class
