@@ -183,7 +183,7 @@ Partial Public Module Module_Guys
             Dim SkExp As Xtd = Me.Stack_Hot_Exp * Stack_Hot_Fac + Me.Stack_Cold_Exp * Stack_Cold_Fac
             Dim DumJoint As Valretro_FEA.clsJoint = Me.Joints_Dummy(Orien_Num)
             Dim XDum As Xtd = If(DumJoint Is Nothing, 0, DumJoint.X + Stack_X_Defl)
-            Dim YDum As Xtd = If(DumJoint Is Nothing, 0, DumJoint.Y + Stack_Y_Defl)
+            Dim YDum As Xtd = If(DumJoint Is Nothing, 0, DumJoint.Y + Stack_Y_Defl + SkExp)
             Dim ZDum As Xtd = If(DumJoint Is Nothing, 0, DumJoint.Z + Stack_Z_Defl)
 
             Dim DeltaX As Xtd = XDum - DMX
@@ -261,7 +261,7 @@ Partial Public Module Module_Guys
             Dim LenPur As Xtd = PinToPin - Thimb
             If Not Output Is Nothing Then
                 Output.Add("Lpin", "Length of cable from Pin at Guy Lug to Pin at deadman", PinToPin, "ENGLISH", ValretroUnits.Unit_Len_Big, Nothing)
-                Output.Add("Lhalf", "Half Length of " & Me.Hardware.AdjType, Thimb, Units, ValretroUnits.Unit_Len_Big, Nothing)
+                Output.Add("Lhalf", "Half Length of " & Me.Hardware.AdjType, Thimb, "ENGLISH", ValretroUnits.Unit_Len_Big, Nothing)
             End If
             '__________________________________________________________________________
             If Me.Hardware.EndTerm = GuyTerm_RopeClips Then
@@ -270,12 +270,12 @@ Partial Public Module Module_Guys
                 Dim Clips_Extra As Xtd = If(Me.Settings Is Nothing, 0, Me.Settings.Clips_Extra)
                 LenPur = LenPur + Extra_Turnback + Clips_Extra
                 If Not Output Is Nothing Then
-                    Output.Add("Turnback", "Turnback required for wire rope clips", Extra_Turnback, Units, ValretroUnits.Unit_Len_Big, Nothing)
-                    Output.Add("Extra", "Extra cable to be purchased when clips are specified", Clips_Extra, Units, ValretroUnits.Unit_Len_Big, Nothing)
+                    Output.Add("Turnback", "Turnback required for wire rope clips", Extra_Turnback, "ENGLISH", ValretroUnits.Unit_Len_Big, Nothing)
+                    Output.Add("Extra", "Extra cable to be purchased when clips are specified", Clips_Extra, "ENGLISH", ValretroUnits.Unit_Len_Big, Nothing)
                 End If
             End If
             '__________________________________________________________________________
-            If Not Output Is Nothing Then Output.Add("Lpurch", "Length of Cable to be purchased", LenPur, Units, ValretroUnits.Unit_Len_Big, Nothing)
+            If Not Output Is Nothing Then Output.Add("Lpurch", "Length of Cable to be purchased", LenPur, "ENGLISH", ValretroUnits.Unit_Len_Big, Nothing)
             Return (LenPur)
 
         End Function

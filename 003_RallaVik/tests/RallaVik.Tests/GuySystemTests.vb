@@ -84,6 +84,15 @@ Public Class GuySystemTests
     End Sub
 
     <Fact>
+    Public Sub Hot_Stack_Growth_Lengthens_The_Guy()
+        Dim Sys As clsGuySys = GuySystem({0.0, 120.0, 240.0}, {60.0, 60.0, 60.0}, True)
+        Model(Sys, New clsGuyTension_Collection)
+        Dim G As clsGuySet = Sys.GuySets(0)
+        ' The 0.6 in hot growth lifts the lug end, so the guy gets longer by about 0.6 sin(angle).
+        Assert.Equal(0.6 * Math.Sin(G.AngIdeal(0)), G.Guy_Length(0, 1, 0) - G.Guy_Length(0), 3)
+    End Sub
+
+    <Fact>
     Public Sub NonSymmetric_3_And_4_Guy_Pretensions_Balance_The_Stack()
         For Each Set_ In {({0.0, 100.0, 230.0}, {60.0, 50.0, 70.0}), ({0.0, 80.0, 170.0, 275.0}, {60.0, 55.0, 65.0, 50.0})}
             Dim G As clsGuySet = GuySystem(Set_.Item1, Set_.Item2, False).GuySets(0)
