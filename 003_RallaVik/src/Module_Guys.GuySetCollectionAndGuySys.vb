@@ -120,8 +120,8 @@ Partial Public Module Module_Guys
                         LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_DM_Offset_Elev", .DM_Offset_Elev, 0)
                         LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_DM_Offset_Rad", .DM_Offset_Rad, 0)
                         LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_Eff", .Eff, 0)
-                        LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_StkEff", .StkEff, 0)
-                        LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_DemEff", .DeMEff, 0)
+                        LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_StkEff" & ID, .StkEff, 0)
+                        LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_DemEff" & ID, .DeMEff, 0)
                         LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_GuysPerSet" & ID, .GuysPerSet, 3)
                         LineIO(objSR, objSW, ReadOrWrite, V & "_Guy_Lug_Type", .Lug_Type, "NONE")  'Must occur before lug object
 
