@@ -225,11 +225,11 @@ Partial Public Module Module_Guys
                             If k = 0 Then
 
                                 Elev_GuyLug.Add(.Elev + Elev_Adj)
-                                ' Rope clips show as "Shackle/Clips" and never set GuyLugPresent.
-                                ' If every set uses rope clips at the lug, the stack hardware
-                                ' table is left out.
+                                ' Rope clips show as "Shackle/Clips" and count as present hardware
+                                ' at the guy lug.
                                 If .Hardware.GuyTerm = GuyTerm_RopeClips Then
                                     Term_GuyLug.Add("Shackle/Clips")
+                                    GuyLugPresent = True
                                 Else
                                     Term_GuyLug.Add(.Hardware.GuyTerm)
                                     ' A blank or "0" termination counts as no hardware at the guy
@@ -241,7 +241,7 @@ Partial Public Module Module_Guys
                                 ModelSize_GuyLug.Add(.Hardware.GuyLug_ModelNo)
 
                                 Term_Deadman.Add(.Hardware.EndTerm) 'termination end should be displayed
-                                ' Unlike the guy lug end, rope clips at the deadman do count as
+                                ' As at the guy lug end, rope clips at the deadman count as
                                 ' present hardware.
                                 If .Hardware.EndTerm <> "" And .Hardware.EndTerm <> "0" Then
                                     DMPresent = True
@@ -349,7 +349,7 @@ Partial Public Module Module_Guys
                 End With
 
                 ' The table is built either way but only added to the output when some set has
-                ' non-clip hardware at the guy lug.
+                ' hardware at the guy lug.
                 If GuyLugPresent = True Then
                     output.AddTable(ElevLug, Nothing)
                     output.AddBlank()
