@@ -125,7 +125,7 @@ Partial Public Module Module_Guys
                                      HorizontalAlignment.Center, Elev, "ENGLISH", Units)
                                 .Cols.AddCol("H", "", Unit_Len, HorizontalAlignment.Right,
                                      HorizontalAlignment.Center, H, "ENGLISH", Units)
-                                .Cols.AddCol("Dc", "", Unit_Len, HorizontalAlignment.Right,
+                                .Cols.AddCol("Hl", "", Unit_Len, HorizontalAlignment.Right,
                                      HorizontalAlignment.Center, Hl, "ENGLISH", Units)
                                 .Cols.AddCol("R", "", Unit_Len, HorizontalAlignment.Right,
                                      HorizontalAlignment.Center, R, "ENGLISH", Units)
@@ -184,6 +184,7 @@ Partial Public Module Module_Guys
             Dim x As Boolean
 
             ' Only the first guy set is read, and its value stands for the whole system.
+            If GuySets.Count = 0 Then Return True
             x = GuySets.Item(0).Lug_Disable
 
             Return x
@@ -297,6 +298,13 @@ Partial Public Module Module_Guys
                                                     490 / (12 ^ 3)
 
                                 WtTotalGuyLug_Total = WtTotalGuyLug_Ring + WtTotalGuyLug_Lugs + WtTotalGuyLug_Cheeks + WtTotalGuyLug_Band
+
+                            Case Else
+                                WtTotalGuyLug_Ring = 0
+                                WtTotalGuyLug_Lugs = 0
+                                WtTotalGuyLug_Cheeks = 0
+                                WtTotalGuyLug_Band = 0
+                                WtTotalGuyLug_Total = 0
 
                         End Select
 

@@ -46,4 +46,18 @@ Public Class WtCOGTests
         Assert.Equal(80, COG)
         Assert.Equal(Wt, RisMasses(3).JtLoad)
     End Sub
+
+    <Fact>
+    Public Sub A_Set_Without_A_Lug_Adds_No_Lug_Weight()
+        Dim Dia As New clsDiameter_Collection
+        Dia.Add(100, 4)
+        Dim Guys As New clsGuySys With {.GuysPerSet = 3}
+        Guys.GuySets.Add(New clsGuySet With {.Elev = 80})
+        Guys.GuySets(0).GuyLug.SetSingle(0.5, 0.5, 4, 2.5, 3, 2, 1.9, 0, 0, 0.375, 1)
+        Guys.GuySets.Add(New clsGuySet With {.Elev = 60})                   'no lug
+        Dim Wt As Double, COG As Double, RisMasses As New clsRisMembJointLoad_Collection
+        Guys.WtGuyLug_COG(New clsOutput_Collection, Wt, COG, "ENGLISH", New clsTOC_Collection, Dia, Nothing, RisMasses)
+        Assert.Equal(80, COG, 9)
+        Assert.Equal(1, RisMasses.Count)
+    End Sub
 End Class
