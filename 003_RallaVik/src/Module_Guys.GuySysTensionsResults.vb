@@ -262,8 +262,8 @@ Partial Public Module Module_Guys
             ' Because the test is strict, the first such row wins on ties.
             For i As Integer = 0 To GuySets.Count - 1
                 Dim ColMaxT As Double = 0
-                ' Nothing assigned to an Integer is 0.
-                Dim ColI As Integer = Nothing
+                ' Starts at the first detail row of this set.
+                Dim ColI As Integer = GuySetNum_Col.IndexOf(i + 1)
                 For j = 0 To GuySetNum_Col.Count - 1
                     If GuySetNum_Col(j) = i + 1 Then
                         For k As Integer = 0 To GuysPerSet - 1
@@ -476,6 +476,7 @@ Partial Public Module Module_Guys
                 FileClose(fnum)
 
             Catch ex As Exception
+                If fnum > 0 Then FileClose(fnum)
                 MessageBox.Show("there was a problem loading the file, the error occured while loading data for  " & ex.Message & ".  the file will continue loading, but please go back and double check this input for errors.")
             End Try
 
