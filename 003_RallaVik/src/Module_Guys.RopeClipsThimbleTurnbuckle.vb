@@ -384,7 +384,7 @@ Partial Public Module Module_Guys
                 Dim Fltr As String
                 ' Single quotes in the model name are doubled so the name stays one string literal
                 ' inside the filter.
-                Fltr = "Convert(Dia, 'System.Decimal') =" & Dia.ToString & " And Model='" & Replace(_ModelNo, "'", "''") & "'"
+                Fltr = "Convert(Dia, 'System.Decimal') =" & Dia.ToString(System.Globalization.CultureInfo.InvariantCulture) & " And Model='" & Replace(_ModelNo, "'", "''") & "'"
                 Dim dr As DataRow() = dtThimble.Select(Fltr)
 
                 If dr.Length > 0 Then
@@ -685,7 +685,7 @@ Partial Public Module Module_Guys
                 ReadDataFromTurnbuckleXML()
                 Dim Fltr As String
 
-                Fltr = "Convert(Dia, 'System.Decimal') =" & Dia.ToString
+                Fltr = "Convert(Dia, 'System.Decimal') =" & Dia.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 Dim dr As DataRow() = DtTurnbuckle.Select(Fltr)
 
                 If dr.Length > 0 Then
@@ -793,9 +793,15 @@ Partial Public Module Module_Guys
             ' This is reached only when no row covers the capacity. The row with the largest
             ' Work_Load is returned instead, and Isturnbuckle is set True only on this path.
             If (AdjSize = " " Or AdjSize Is Nothing) Then
-                Dim Max As Integer = CInt(DtselectTurnbuckle.Compute("MAX([Work_Load])", ""))
-                Dim rows() As DataRow
-                rows = DtselectTurnbuckle.Select("Work_Load = '" & Max.ToString & "'")
+                Dim Max As Double = 0
+                Dim rows() As DataRow = Nothing
+                For Each dr As DataRow In DtselectTurnbuckle.Rows
+                    Double.TryParse(dr("Work_Load").ToString, WorkLoad)
+                    If rows Is Nothing OrElse WorkLoad > Max Then
+                        Max = WorkLoad
+                        rows = {dr}
+                    End If
+                Next
                 If rows IsNot Nothing AndAlso rows.Length > 0 Then
                     AdjSize = rows(0)("Dia").ToString & "X" & rows(0)("Take_Up").ToString
                     Isturnbuckle = True
