@@ -520,9 +520,11 @@ Partial Public Module Module_Guys
                 dsShackleXMLdata = New DataSet
                 dsShackleXMLdata.ReadXml(ShackleFilePath)
                 ' As with the take-up data, a missing Shackle table makes Copy throw. The error
-                ' ends up in the message box and dtShackle keeps its previous value.
+                ' ends up in the message box and dtShackle keeps its previous value, or becomes
+                ' an empty table if it had none.
                 dtShackle = dsShackleXMLdata.Tables("Shackle").Copy
             Catch ex As Exception
+                If dtShackle Is Nothing Then dtShackle = New DataTable("Shackle")
                 MessageBox.Show(ex.Message)
             End Try
 
