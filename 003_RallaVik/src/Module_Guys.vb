@@ -817,8 +817,9 @@ Partial Public Module Module_Guys
 
         Sub ReadDataFromGuyTypeXML()
             ' Any failure is shown in a message box and not rethrown. If the read throws, the data
-            ' set is left empty and dtGuyType keeps its previous table.
+            ' set is left empty and dtGuyType is left as Nothing.
             Try
+                dtGuyType = Nothing
                 dsGuyTypeXMLdata = New DataSet
                 ' For example, type "strand" reads GuyWireSTRAND.xml from the program folder and
                 ' takes its table named STRAND.
@@ -832,6 +833,7 @@ Partial Public Module Module_Guys
         Sub GetWtAreaBS()
             Try
                 ReadDataFromGuyTypeXML()
+                If dtGuyType Is Nothing Then Exit Sub
                 ' The diameter is matched through its ToString text, which follows the current
                 ' culture, so it must match the table's Dia entry exactly. If no row matches,
                 ' Area, Wt and BS keep their old values.
