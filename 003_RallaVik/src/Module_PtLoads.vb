@@ -275,14 +275,12 @@ Public Module Module_PtLoads
 
         End Function
         Public Function Load_Output(LoadNum As Integer, Units As String) As RichTextBox
-            Dim LoadCase As Integer
-
             Dim obj As New clsPtLoad
             Dim objOutput As New clsOutput
             Dim RTB As New RichTextBox
 
             'Get Load
-            obj = List(LoadCase)
+            obj = List(LoadNum)
 
             With objOutput
                 .SetAll("Fx", "Force producing strong axis bending on lug", obj.Fx, Units, Unit_Force_Big)
