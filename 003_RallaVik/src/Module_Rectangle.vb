@@ -95,8 +95,9 @@ Public Module Module_Rectangle
                     Area = 2 * Area90
                     Output_Block.AddOut("Hw", "Width of Hole in Middle of Rectangular Bar", Wid, US, Unit_Len)
                 End If
-                Output_Block.AddOut("d", "Height of Rectangular Bar", Dy, US, Unit_Len)
-                Output_Block.AddOut("t", "Width of Rectangular Bar", Dx, US, Unit_Len)
+                Output_Block.AddOut("d", "Height of Rectangular Bar", Dy, "ENGLISH", Unit_Len)
+                Output_Block.AddOut("t", "Width of Rectangular Bar", Dx, "ENGLISH", Unit_Len)
+                If US = "METRIC" Then Area = Area * Unit_Len_2.Metric_Per_English
 
                 bb = New clsOutput
                 bb.SetAll("A", "Area of Rectangular Bar", Area, US, Unit_Len_2)
@@ -176,7 +177,7 @@ Public Module Module_Rectangle
                 ymax = 0.5 * (Dy * Cos(Angle_Rad) + Dx * Sin(Angle_Rad))
                 ' Sect_Ix appends its own "Is" row to Output_Block, so each call here adds two
                 ' rows.
-                Sx = Sect_Ix(US) / ymax
+                Sx = Sect_Ix("ENGLISH") / ymax
                 If US = "METRIC" Then Sx = Sx * Unit_Len_3.Metric_Per_English
                 bb = New clsOutput
                 bb.SetAll("Sx", "Section Modulus about local X Axis", Sx, US, Unit_Len_3)
@@ -192,8 +193,8 @@ Public Module Module_Rectangle
             Try
                 Dim ymax, Sy As Double
                 Dim bb As clsOutput
-                ymax = 0.5 * (Dy * Cos(Angle_Rad + PI / 2) + Dx * Sin(Angle_Rad + PI / 2))
-                Sy = Sect_Iy(US) / ymax
+                ymax = 0.5 * (Dy * Abs(Cos(Angle_Rad + PI / 2)) + Dx * Abs(Sin(Angle_Rad + PI / 2)))
+                Sy = Sect_Iy("ENGLISH") / ymax
                 If US = "METRIC" Then Sy = Sy * Unit_Len_3.Metric_Per_English
                 bb = New clsOutput
                 bb.SetAll("Sy", "Section Modulus about local Y axis", Sy, US, Unit_Len_3)
@@ -234,12 +235,13 @@ Public Module Module_Rectangle
                 Dim Rx, Ry, r As Double
                 Dim bb As clsOutput
                 ' Each of these calls appends rows to Output_Block, and Sect_Area is called twice.
-                Rx = (Sect_Ix(US) / Sect_Area(US)) ^ 0.5
-                Ry = (Sect_Iy(US) / Sect_Area(US)) ^ 0.5
+                Rx = (Sect_Ix("ENGLISH") / Sect_Area("ENGLISH")) ^ 0.5
+                Ry = (Sect_Iy("ENGLISH") / Sect_Area("ENGLISH")) ^ 0.5
                 r = Min(Rx, Ry)
                 If US = "METRIC" Then r = r * Unit_Len.Metric_Per_English
                 bb = New clsOutput
                 bb.SetAll("r", "Minimum Radius of Gyration", r, US, Unit_Len)
+                Output_Block.AddOut(bb)
                 Return r
             Catch ex As Exception
                 Throw (ex)
@@ -326,7 +328,6 @@ Public Module Module_Rectangle
                     If Ratio <= 0.08 * E / Fy Then
                         Fbs = 1.25 * Fy / Nd
                         .Add("Fbs", "Allow Strong Axis Bend: 1.25*Fy/Nd  {Eqn 3.20}", Fbs, "ENGLISH", Unit_Stress_Big)
-                        Return Allow_Strong_Bend_Stress
                     ElseIf Ratio > 0.08 * E / Fy And Ratio <= 1.9 * E / Fy Then
                         'Bend = Cb*[1.52-0.274*(Lb*d/t^2)*(Fy/E)]*(Fy/Nd)
                         Fbs = Calc_Cb.Value * (1.52 - 0.274 * Ratio * Fy / E) * Fy / Nd
@@ -609,9 +610,11 @@ Public Module Module_Rectangle
                 ' only the offset from the combined centroid is added here.
                 Ix_Tot.Add(Ix_loc(qq) + Area(qq) * dd ^ 2)
                 Iy_Tot.Add(Iy_loc(qq) + Area(qq) * cc ^ 2)
-                ' Only the transfer term area*dx*dy is summed. It is measured about the combined
+                ' Each rectangle's own product of inertia from its rotation is added to the
+                ' transfer term area*dx*dy. The transfer term is measured about the combined
                 ' centroid, so this loop must run after Comb_Xc and Comb_Yc are known.
-                Comb_Ixy += Area(qq) * cc * dd 'This is an element of tensor matrix
+                Dim rr As clsRectangle = List(qq)
+                Comb_Ixy += Area(qq) * cc * dd + (rr.Dx * rr.Dy / 12) * (rr.Dx ^ 2 - rr.Dy ^ 2) * Sin(rr.Angle_Rad) * Cos(rr.Angle_Rad) 'This is an element of tensor matrix
                 Comb_Ix += Ix_Tot(qq)
                 Comb_Iy += Iy_Tot(qq)
             Next
@@ -625,13 +628,15 @@ Public Module Module_Rectangle
             i2 = 0.5 * (Comb_Ix + Comb_Iy) - ((0.5 * (Comb_Ix - Comb_Iy)) ^ 2 + Comb_Ixy ^ 2) ^ 0.5
             Half_Diff = 0.5 * (Comb_Ix - Comb_Iy)
             ' Guards the division below. When Half_Diff is near zero, Atan would get an infinite
-            ' or NaN argument, so a fixed 90 degrees is used instead.
+            ' or NaN argument, so a fixed 45 degrees is used instead, or 90 degrees when
+            ' Comb_Ixy is also near zero.
             If Math.Abs(Half_Diff) < 0.0000001 Then 'Account for case where Comb_Ix=Comb_Iy & Comb_Ixy = 0
                 Comb_Princ_Angle = 90
+                If Math.Abs(Comb_Ixy) >= 0.0000001 Then Comb_Princ_Angle = -45 * Math.Sign(Comb_Ixy)
             Else
-                ' Atan keeps this between -90 and 90 degrees. With the numbers above, Atan(-4/3)
-                ' gives about -53.13.
-                Comb_Princ_Angle = (Math.Atan(-Comb_Ixy / Half_Diff)) * 180 / PI
+                ' Atan gives twice the angle, so halving keeps this between -45 and 45 degrees.
+                ' With the numbers above, Atan(-4/3) gives about -53.13, so the angle is -26.57.
+                Comb_Princ_Angle = 0.5 * (Math.Atan(-Comb_Ixy / Half_Diff)) * 180 / PI
             End If
             Comb_Imin = MinVal(i1, i2)
             Comb_Imax = MaxVal(i1, i2)
@@ -867,11 +872,11 @@ Public Module Module_Rectangle
                 Right_Ang2 = Orien - Ang_Hole_deg
                 Dim Left_Ang2 As Double = Orien + Ang_Hole_deg
                 Dim Left_Ang As Double = Orien + Ang_Hole_deg + 2 * Ang_Repad_Deg
-                ' N_arc must be at least 2, or the division below is by zero or by a negative
-                ' number, so Repad_Wid must be at least 0.375. For Repad_Wid=6, N_arc=24 and
-                ' dTheta is about 0.50 degrees.
+                ' N_arc must be at least 1, or the division below is by zero, so Repad_Wid must
+                ' be more than 0.125. For Repad_Wid=6, N_arc=24 and dTheta is about 0.48
+                ' degrees.
                 Dim N_arc As Integer = Math.Round(Repad_Wid / 0.25, 0)
-                Dim dTheta As Double = (Right_Ang2 - Right_Ang) / (N_arc - 1)
+                Dim dTheta As Double = (Right_Ang2 - Right_Ang) / N_arc
                 Dim m As Double = 2 * PI * R_repad * dTheta / 360 'Length of shell segment
                 ' Right-hand segments step away from the hole edge toward smaller angles, and the
                 ' next loop mirrors them on the left. This method does not call Analyze.
@@ -909,10 +914,10 @@ Public Module Module_Rectangle
                 Right_Ang2 = Orien - Ang_Hole_deg
                 Left_Ang2 = Orien + Ang_Hole_deg
                 Left_Ang = Orien + Ang_Hole_deg + 2 * Ang_Stiff_Deg
-                ' As in Add_Repad, N_arc below 2 makes dTheta divide by zero or by a negative
-                ' number. Stiff_Area must therefore be at least about 0.14.
+                ' As in Add_Repad, N_arc of 0 makes dTheta divide by zero. Stiff_Area must
+                ' therefore be more than about 0.016.
                 Dim N_arc As Integer = Math.Round(Stiff_Wid / 0.25, 0)
-                Dim dTheta As Double = (Right_Ang2 - Right_Ang) / (N_arc - 1)
+                Dim dTheta As Double = (Right_Ang2 - Right_Ang) / N_arc
                 Dim m As Double = 2 * PI * R_stiff * dTheta / 360 'Length of shell segment
                 For qq As Integer = 0 To N_arc - 1
                     Dim Ang1 As Double = Right_Ang2 - qq * dTheta - dTheta / 2
@@ -1001,8 +1006,8 @@ Public Module Module_Rectangle
                     Dim d2 As Double = Outer_Fiber(Comb_Princ_Angle, 0, 0)
                     Dim Ang_Rad As Double = Comb_Princ_Angle * PI / 180
                     Dim SF As Double = 1.2
-                    Dim Pcheck1 As Point2D = New Point2D(Comb_Xc * Sin(Ang_Rad) + SF * d2 * Cos(Ang_Rad), Comb_Yc * Cos(Ang_Rad) + SF * d2 * Sin(Ang_Rad))
-                    Dim Pcheck2 As Point2D = New Point2D(Comb_Xc * Sin(Ang_Rad) - SF * d2 * Cos(Ang_Rad), Comb_Yc * Cos(Ang_Rad) - SF * d2 * Sin(Ang_Rad))
+                    Dim Pcheck1 As Point2D = New Point2D(Comb_Xc + SF * d2 * Cos(Ang_Rad), Comb_Yc + SF * d2 * Sin(Ang_Rad))
+                    Dim Pcheck2 As Point2D = New Point2D(Comb_Xc - SF * d2 * Cos(Ang_Rad), Comb_Yc - SF * d2 * Sin(Ang_Rad))
                     Dim Line1 As Line = New Line(Plane.XZ, Pcheck1, Pcheck2)
                     VP.Entities.Add(Line1)
                 End If

@@ -64,7 +64,7 @@ Public Class RectangleTests
         Pad.Analyze()
         Assert.Equal(48, Pad.Count)
         Assert.Equal(0, Pad.Comb_Yc, 9)
-        Assert.Equal(48 * 0.5 * 30.25 * 2 * Math.Asin(0.1) / 23, Pad.Comb_Area, 9)
+        Assert.Equal(48 * 0.5 * 30.25 * 2 * Math.Asin(0.1) / 24, Pad.Comb_Area, 9)
     End Sub
 
     ' Lb*d/t² against 0.08 E/Fy = 64.4 and 1.9 E/Fy = 1530.6 (E 29000, Fy 36, Nd 1.5, d 6, t 1).
@@ -77,5 +77,44 @@ Public Class RectangleTests
         Dim Bar As New clsRectangle
         Bar.SetAll("Bar", 1, 6, 0, 0, Lb, 36, 58, 29000, 1.5, "ENGLISH")
         Assert.Equal(Fbs, Bar.Allow_Strong_Bend_Stress_Value(), 5)
+    End Sub
+
+    ' Two 2 in breech stiffeners of 4 in² each side of a 12 in hole: 8 arcs each, spanning their width.
+    <Fact>
+    Public Sub Breech_Stiffener_Spans_Its_Width()
+        Dim Stiff As New clsRectangle_Collection
+        Stiff.Add_Breech_Stiff(12, 4, 0, 60)
+        Stiff.Analyze()
+        Assert.Equal(16, Stiff.Count)
+        Assert.Equal(2 * 2 * 31 * 2 * Math.Asin(1 / 30), Stiff.Comb_Area, 9)
+    End Sub
+
+    ' A 2 x 4 bar in metric is its English value converted once; a short bar reports its rows.
+    <Fact>
+    Public Sub Bar_Properties_In_Metric_And_Its_Report_Rows()
+        Dim Bar As New clsRectangle
+        Bar.SetAll("Bar", 2, 4, 0, 0, 10, 36, 58, 29000, 1.5, "ENGLISH")
+        Assert.Equal(8 * Unit_Len_2.Metric_Per_English, Bar.Sect_Area("METRIC"), 6)
+        Assert.Equal(16 / 3 * Unit_Len_3.Metric_Per_English, Bar.Sect_Sx("METRIC"), 6)
+        Assert.Equal(8 / 3 * Unit_Len_3.Metric_Per_English, Bar.Sect_Sy("METRIC"), 6)
+        Assert.Equal(Math.Sqrt(1 / 3) * Unit_Len.Metric_Per_English, Bar.Sect_R("METRIC"), 6)
+        Bar.Allow_Strong_Bend_Stress()
+        Dim Params = Bar.Output_Block.Cast(Of clsOutput).Select(Function(O) O.Parameter).ToList
+        Assert.Contains("r", Params) : Assert.Contains("Fbs", Params)
+        Dim Turned As New clsRectangle
+        Turned.SetAll("Bar", 2, 4, 0, 0, 10, 36, 58, 29000, 1.5, "ENGLISH", 90)
+        Assert.Equal(16 / 3, Turned.Sect_Sy("ENGLISH"), 6)
+    End Sub
+
+    ' A turned 2 x 4 bar keeps its own principal moments 32/3 and 8/3 along its own axes.
+    <Theory>
+    <InlineData(30)>
+    <InlineData(45)>
+    Public Sub Principal_Axes_Of_A_Turned_Bar(Angle As Double)
+        Dim Bar As New clsRectangle_Collection
+        Bar.AddRect("Bar", 2, 4, 0, 0, Angle)
+        Assert.Equal(32 / 3, Bar.Comb_Imax, 4)
+        Assert.Equal(8 / 3, Bar.Comb_Imin, 4)
+        Assert.Equal(Angle, Bar.Comb_Princ_Angle, 4)
     End Sub
 End Class
