@@ -281,9 +281,9 @@ Public Module Module_Support
         ''' </summary>
         Sub FileIO_v5295(ByVal filename As String, ByVal versionnum As Integer)
 
+            Dim fileref As Integer = FreeFile()
             Try
                 Dim linex As String = ""
-                Dim fileref As Integer = FreeFile()
 
                 FileOpen(fileref, filename, OpenMode.Input)
 
@@ -335,7 +335,7 @@ Public Module Module_Support
                                     .Fz = fspwgt(i)  'support "thumb" weight (lbs)
                                     .Mx = fspmom(i)  'support "thumb" moment about X
                                     .Mz = fspmom(i)  'support "thumb" moment about Z
-                                    .Mz = 1
+                                    .My = 1
                                 End With
                                 Add(newSp)
                             End If
@@ -388,6 +388,7 @@ Public Module Module_Support
                 'Close file 
                 FileClose(fileref)
             Catch ex As Exception
+                FileClose(fileref)
                 Throw ex
             End Try
         End Sub
