@@ -150,6 +150,7 @@ Public Module Riser_Diameters
                 Cone_Num_Elem = tmpnumelem
                 FileClose(filenumber)
             Catch ex As Exception
+                If filenumber > 0 Then FileClose(filenumber)
                 Throw ex
             End Try
         End Sub
@@ -197,8 +198,8 @@ Public Module Riser_Diameters
             Try
                 Dim Diameter_Number As Integer = 0
                 Call ValretroFileIO.LineIO(objSR, objSW, ReadOrWrite, "RiserSect", Diameter_Number, 0)
-                Dim Diameter_Elevation(50) As Single
-                Dim Diameter_Diameter(50) As Single
+                Dim Diameter_Elevation(Math.Max(50, Diameter_Number)) As Single
+                Dim Diameter_Diameter(Math.Max(50, Diameter_Number)) As Single
                 Dim DiameterStr As String = ""
                 ' A file with no points still gets a single point at elevation 0 with diameter 0.
                 ' The collection is never left empty by this read.
