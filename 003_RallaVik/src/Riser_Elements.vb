@@ -1082,7 +1082,7 @@ Public Module Riser_Elements
 
             Try
                 'Add the Top elevation first,
-                listOD.Add(Find_OD(ytop, True))
+                listOD.Add(Find_OD(ytop, DiaType = DiaType_WindOD))
                 ' This is ytop before any snapping done in the loop below, while TotalHt uses the
                 ' snapped value.
                 listHt.Add(ytop)
@@ -1682,10 +1682,9 @@ Public Module Riser_Elements
 
             Clone = New clsLoadCase_Collection
             Dim LoadCaseInst As clsLoadCase
-            ' This adds the same clsLoadCase objects rather than clones, so a change through
-            ' either collection shows in both. Elev_Adj is not copied.
+            ' Each load case is copied with clsLoadCase.Clone. Elev_Adj is not copied.
             For Each Inst In List
-                LoadCaseInst = Inst
+                LoadCaseInst = CType(Inst, clsLoadCase).Clone
                 Clone.Add(LoadCaseInst)
             Next
         End Function

@@ -66,4 +66,18 @@ Public Class RiserElementTests
         Text = ReportText(Elems.Output(False, "ENGLISH", New clsTOC_Collection))
         Assert.Contains("Numerical Methods", Text)
     End Sub
+
+    ' With a wind OD of 9 on the top element, the plain OD average over 100-0 stays (8 * 40 + 10 * 60) / 100.
+    <Fact>
+    Public Sub Plain_OD_Average_And_Load_Case_Copies()
+        Dim Elems As New clsRisElem_Collection
+        Elems.Add(Elem(100, 8)) : Elems.Add(Elem(60, 10))
+        Elems(0).WindOD = 9
+        Assert.Equal(9.2, Elems.AvgODRange(100, 0, DiaType_OD), 9)
+        Dim Cases As New clsLoadCase_Collection
+        Cases.Add(New clsLoadCase With {.Desc = 1})
+        Dim Copy = Cases.Clone()
+        Copy(0).Desc = 2
+        Assert.Equal(1, Cases(0).Desc)
+    End Sub
 End Class
