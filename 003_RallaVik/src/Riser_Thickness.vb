@@ -226,7 +226,7 @@ Public Module Riser_Thickness
                         Convert_To_Arraylist(List_Elev, List_Param)
                     End If
 
-                    LineIO(objSR, objSW, ReadOrWrite, Variable & "_Thk_Count", List.Count, 0)
+                    LineIO(objSR, objSW, ReadOrWrite, Variable & "_Thk_Count", List_Elev.Count, 0)
 
                     For i As Integer = 0 To List_Elev.Count - 1
                         LineIO(objSR, objSW, ReadOrWrite, Variable & "_ElevThk_" & StrInt(i), List_Elev(i), 0)
@@ -318,9 +318,9 @@ Public Module Riser_Thickness
         End Sub
         Public Sub FileIO_v5295(filename As String)
 
+            Dim fileNr As Integer = FreeFile()
             Try
 
-                Dim fileNr As Integer = FreeFile()
                 Dim index As Short
 
                 FileOpen(fileNr, filename, OpenMode.Input)
@@ -361,10 +361,11 @@ Public Module Riser_Thickness
                 Else
                     'riser count = 0
                 End If
-                FileClose(fileNr)
 
             Catch ex As Exception
                 Throw ex
+            Finally
+                FileClose(fileNr)
             End Try
 
         End Sub
