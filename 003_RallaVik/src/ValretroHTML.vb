@@ -61,8 +61,16 @@ Public Module ValretroHtml
 
         Select Case FontName
             Case HtmlFontMedium
+                font = HtmlFont_Medium
+                If textcolor = Nothing Then textcolor = font.Color
+                If FontSize < font.Size Then FontSize = font.Size
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;Font-style:" & font.Style.ToString & ";" & """>" & Text & "</pre>"
 
             Case HtmlFontSmall
+                font = HtmlFont_Small
+                If textcolor = Nothing Then textcolor = font.Color
+                If FontSize < font.Size Then FontSize = font.Size
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;Font-style:" & font.Style.ToString & ";" & """>" & Text & "</pre>"
 
             Case HtmlFontNorm
                 font = HtmlFont_Normal
@@ -79,13 +87,13 @@ Public Module ValretroHtml
                 font = HtmlFont_Header
                 If textcolor = Nothing Then textcolor = font.Color
                 If FontSize < font.Size Then FontSize = font.Size
-                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B>" & Text & "</B>"
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B>" & Text & "</B></pre>"
 
             Case HtmlFontTitle
                 font = HtmlFont_Title
                 If textcolor = Nothing Then textcolor = font.Color
                 If FontSize < font.Size Then FontSize = font.Size
-                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B><I>" & Text & "</I></B>"
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B><I>" & Text & "</I></B></pre>"
 
             Case HtmlFontLineHdr
                 font = HtmlFont_Line_Header
@@ -97,7 +105,7 @@ Public Module ValretroHtml
                 font = HtmlFont_Normal_Bold
                 If textcolor = Nothing Then textcolor = font.Color
                 If FontSize < font.Size Then FontSize = font.Size
-                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B>" & Text & "</B>"
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><B>" & Text & "</B></pre>"
 
 
             Case HtmlFontNormItalic
@@ -111,7 +119,7 @@ Public Module ValretroHtml
                 font = HtmlFont_Normal_Underline
                 If textcolor = Nothing Then textcolor = font.Color
                 If FontSize < font.Size Then FontSize = font.Size
-                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><table><tr><td><U>" & Text & "</U>"
+                stOut = "<pre Style=""color:" & textcolor.Name & ";text-align:" & TxtAlign.ToString & ";font-size:" & FontSize.ToString & "px;" & """><table><tr><td><U>" & Text & "</U></td></tr></table></pre>"
 
             Case Else
                 font = HtmlFont_Normal

@@ -57,6 +57,18 @@ Public Class HtmlTests
     End Sub
 
     <Theory>
+    <InlineData(HtmlFontMedium)>
+    <InlineData(HtmlFontSmall)>
+    <InlineData(HtmlFontHdr)>
+    <InlineData(HtmlFontTitle)>
+    <InlineData(HtmlFontNormBold)>
+    <InlineData(HtmlFontNormUnderline)>
+    Public Sub Each_Font_Writes_Its_Text_In_A_Closed_Block(FontName As String)
+        SB_Norm_Line(SB, HorizontalAlignment.Left, "abc", Ht, HtValue, FontName)
+        Assert.Matches("^<pre [^>]*>(<[BIU]>|<table><tr><td><U>)*(&nbsp;){4}abc(</[BIU]>|</U></td></tr></table>)*</pre></br>$", HtValue.ToString)
+    End Sub
+
+    <Theory>
     <InlineData("Unit_Unity", 1.0, "Green")>
     <InlineData("Unit_Unity", 1.001, "Red")>
     <InlineData("Unit_Difference", 0, "Green")>
