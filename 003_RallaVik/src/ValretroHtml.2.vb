@@ -270,8 +270,10 @@ Public Module ValretroHtml
                         ht.Add(HeaderLine, "")
                         htSectionLineCount.Add(HeaderLine, 0)
                     Else
-                        ' A duplicate title is not added to ht or htSectionLineCount. The modal
+                        ' A duplicate title is not added to ht or htSectionLineCount, and its index
+                        ' entry is left blank. The modal
                         ' message box waits for the user, and the call then continues.
+                        htIndex(key) = ""
                         Windows.Forms.MessageBox.Show("'" + HeaderLine + "' title already exists for some other section. Please provide unique title.", "Duplicate Title", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                     End If
@@ -394,7 +396,7 @@ Public Module ValretroHtml
             ' still render as spaces.
             If Desc.Contains("<") Then Desc = Desc.Replace("<", "&lt;")
             If Desc.Contains(">") Then Desc = Desc.Replace(">", "&gt;")
-            Dim htmlText As String = "<pre Style=""color:" + text_color.Name + ";text-align:" + Alignment.ToString() + ";font-size:" + FontSize.ToString() + ";Font-style:" + HtmlFontStyle.ToString() + ";" + """>" + Desc + "</pre></br>"
+            Dim htmlText As String = "<pre Style=""color:" + text_color.Name + ";text-align:" + Alignment.ToString() + ";font-size:" + FontSize.ToString() + "px;Font-style:" + HtmlFontStyle.ToString() + ";" + """>" + Desc + "</pre></br>"
 
             htValue.Append(htmlText)
             HtmlPageBreakSetting.SectionLineCounter += 1
@@ -454,7 +456,7 @@ Public Module ValretroHtml
 
             Desc = Desc & Val & "  " & Desc2 & Val2
 
-            Dim htmlText As String = "<pre Style=""color:" + color.Name + ";text-align:" + Alignment.ToString() + ";font-size:" + FontSize.ToString() + ";Font-style:" + HtmlFontStyle.ToString() + ";" + """>" + Desc + "</pre>"
+            Dim htmlText As String = "<pre Style=""color:" + color.Name + ";text-align:" + Alignment.ToString() + ";font-size:" + FontSize.ToString() + "px;Font-style:" + HtmlFontStyle.ToString() + ";" + """>" + Desc + "</pre>"
             Dim htmlTextWithBreak = htmlText + "</br>"
 
             htValue.Append(htmlTextWithBreak)
@@ -512,10 +514,10 @@ Public Module ValretroHtml
 
 
             SB_Norm_Line(sb, HorizontalAlignment.Left,
-                    Desc & " (Wt = " & WtStr & ", El COG = " & ElevStr,
+                    Desc & " (Wt = " & WtStr & ", El COG = " & ElevStr & ")",
                      ht, htValue, HtmlFontNorm, ColorHdr, HTMLFontStyle.Regular, FontSize)
 
-            AddOutputToSelected(sb, Desc & " (Wt = " & WtStr & ", El COG = " & ElevStr, htIndex, ht, htSectionLineCount, htValue, True, "", 12)
+            AddOutputToSelected(sb, Desc & " (Wt = " & WtStr & ", El COG = " & ElevStr & ")", htIndex, ht, htSectionLineCount, htValue, True, "", 12)
 
         Catch ex As Exception
             Throw ex
