@@ -395,10 +395,11 @@ Public Module ValretroRTB
             End If
 
 
-            ' For zero, the width is taken as aft+1 and Format is not called.
+            ' For zero, the width is taken as the leading digit plus any point and decimals, and
+            ' Format is not called.
             If Number = 0 Then
 
-                StrLen = aft + 1
+                StrLen = If(aft > 0, aft + 2, aft + 1)
 
             Else
 
