@@ -291,7 +291,7 @@ Public Module ValretroRTB
         End Try
     End Sub
     Public Function RTB_Append_String(ByVal RTB As RichTextBox, ByVal Text As String, ByVal Font As clsFont, Optional ByVal Alignment As HorizontalAlignment = HorizontalAlignment.Left) As RichTextBox
-        RTB_Append_String = New RichTextBox
+        RTB_Append_String = RTB
         ' On Error Resume Next
         Dim Pos As Integer
         If RTB.Text = "" Then
@@ -378,10 +378,10 @@ Public Module ValretroRTB
             ' number paramiters
             If Number = 0 Then
                 ' length zero + sign
-                lnstrfmt = aft + 1
+                If aft > 0 Then lnstrfmt = aft + 2 Else lnstrfmt = aft + 1
             Else
                 ' The length of the formatted number decides how many pattern characters and
-                ' leading spaces are kept. Zero skips this and uses aft+1.
+                ' leading spaces are kept. Zero skips this and keeps its leading digit, the point and aft zeros.
                 nn = Format(Number, fmtPattern)
                 lnstrfmt = Len(nn) ' need the length to find 0 spaces
             End If
@@ -398,6 +398,7 @@ Public Module ValretroRTB
                 Else
                     fmt = "0.0#E+##"
                 End If
+                If Number < 0 Then fmt = "-" & fmt
             ElseIf aft > 0 Then
                 If Number >= 0 Then
                     If bef + aft + 1 - lnstrfmt >= 0 Then
@@ -440,7 +441,7 @@ Public Module ValretroRTB
             ' header colour.
             Dim sWt As String = Unit_Wt.SendStrToForm(Wt, Units, True, False)
             Dim sCOG As String = Unit_Elev.SendStrToForm(COG, Units, True, False)
-            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & sWt & ", El COG = " & sCOG, FontNorm, ColorHdr, FontStyle.Regular)
+            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & sWt & ", El COG = " & sCOG & ")", FontNorm, ColorHdr, FontStyle.Regular)
         Catch ex As Exception
             Throw ex
         End Try

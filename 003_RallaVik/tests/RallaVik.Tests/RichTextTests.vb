@@ -56,6 +56,12 @@ Public Class RichTextTests
     End Sub
 
     <Fact>
+    Public Sub Formats_Zero_With_Its_Digit_And_Keeps_The_Sign_In_Scientific()
+        Assert.Equal("    0.00", FmtStr(0, 5, 2))
+        Assert.StartsWith("-", FmtStr(-12345, 8, 0))
+    End Sub
+
+    <Fact>
     Public Sub Weight_Line_Is_Written_And_Listed_In_Contents()
         Dim Out As New clsOutput_Collection
         Out.AddWtCog("Tank", 1234, 10, Nothing)
