@@ -617,6 +617,14 @@ Public Module ValretroTables
                 'Calculate spaces between columns.
                 Dim Width As Integer = RightCol - LeftCol
                 Dim NumCols As Integer = Cols.Count
+                ' Records which last-row entries are numeric zeros while the rows are still numbers.
+                Dim ZeroTotals As New List(Of Boolean)
+                For Each c As clsTableCol In Cols
+                    Dim v As Object = Nothing
+                    If c.Row.Count > 0 Then v = c.Row(c.Row.Count - 1)
+                    ZeroTotals.Add(Bottom_Line AndAlso v IsNot Nothing AndAlso _
+                                   Not TypeOf v Is String AndAlso CDbl(v) = 0)
+                Next
                 ' Tot_Col_Width calls Max_Col_Width on every column, so from here on the rows are
                 ' display text.
                 Dim ColHdrWidth As Integer = Cols.Tot_Col_Width
@@ -674,11 +682,13 @@ Public Module ValretroTables
 
                 ' Hands out the remainder one space per gap, starting from the rightmost gap. In
                 ' the example above, the gaps become 6, 7, 7.
-                For i As Integer = NumCols - 2 To 0 Step -1
-                    ColSpaces.Item(i) += 1
-                    ExtraSpaces -= 1
-                    If ExtraSpaces = 0 Then Exit For
-                Next
+                If ExtraSpaces > 0 Then
+                    For i As Integer = NumCols - 2 To 0 Step -1
+                        ColSpaces.Item(i) += 1
+                        ExtraSpaces -= 1
+                        If ExtraSpaces <= 0 Then Exit For
+                    Next
+                End If
 
                 'Find number of spaces to Left and Right of column
                 Dim col As clsTableCol
@@ -702,7 +712,7 @@ Public Module ValretroTables
 
                         For j As Integer = HdrCol.Hdr.Count - 1 To 0 Step -1
                             If HdrCol.Hdr.Item(j) <> "" Then
-                                MaxHdrRows = j + 1
+                                MaxHdrRows = Math.Max(MaxHdrRows, j + 1)
                                 Exit For
                             End If
                         Next
@@ -713,7 +723,7 @@ Public Module ValretroTables
                     HdrCol = Cols(i)
                     If HdrCol.Hdr.Count < MaxHdrRows Then
 
-                        For j As Integer = MaxHdrRows - 1 To HdrCol.Hdr.Count
+                        For j As Integer = HdrCol.Hdr.Count To MaxHdrRows - 1
                             HdrCol.Hdr.Add("")
                         Next
 
@@ -868,6 +878,14 @@ Public Module ValretroTables
                             End If
                         End If
 
+                        If Bottom_Line And j = MaxRows - 1 And ZeroTotals(i) Then
+                            If i = 0 Then
+                                Val_Str = "Total"
+                            Else
+                                Val_Str = Space(Len(Val_Str))
+                            End If
+                        End If
+
                         ' Stores the display text back into the column so that the width taken
                         ' next covers it.
                         col.Row.Item(j) = Val_Str
@@ -993,9 +1011,9 @@ Public Module ValretroTables
                     Dim RTB_Line As New RichTextBox
 
 
-                    ' The first MaxHdrRows lines are written with Val_Font; every later line uses
-                    ' its own FontList entry.
-                    If i <= MaxHdrRows - 1 Then
+                    ' When headers are printed, the first MaxHdrRows lines are written with
+                    ' Val_Font; every later line uses its own FontList entry.
+                    If Print_Header And i <= MaxHdrRows - 1 Then
                         If RTB Is Nothing Then
 
                             ValretroRTB.RTBAppend(RTB_Table, ValretroRTB.RTB_Append_String(RTB_Line, _
@@ -1022,6 +1040,7 @@ Public Module ValretroTables
                     Else
                         ValretroRTB.RTB_Blank_Line(RTB)
                     End If
+                    RTB_Line.Dispose()
                 Next
 
                 If Notes.Count > 0 Then
@@ -1058,24 +1077,25 @@ Public Module ValretroTables
                     If Left(Notes.Item(i), 1) = " " Then
                         Has_NumSign = True
                     End If
+                    Dim Note_Text As String = Notes.Item(i)
                     If Print_Note_Numbers And Not Has_NumSign Then
                         'Add Line List.
-                        If Notes.Item(i).Contains("<") Then _
-                            Notes.Item(i) = Notes.Item(i).Replace("<", "&lt;")
-                        If Notes.Item(i).Contains(">") Then _
-                            Notes.Item(i) = Notes.Item(i).Replace(">", "&gt;")
+                        If Note_Text.Contains("<") Then _
+                            Note_Text = Note_Text.Replace("<", "&lt;")
+                        If Note_Text.Contains(">") Then _
+                            Note_Text = Note_Text.Replace(">", "&gt;")
                         ValretroHtml.SB_Norm_Line(SB, HorizontalAlignment.Left, _
                                                     "   " + Str(Note_Num) + ". " + _
-                                                     Notes.Item(i),
+                                                     Note_Text,
                                                         ht, htValue)
                         Note_Num += 1
                     Else
-                        If Notes.Item(i).Contains("<") Then _
-                            Notes.Item(i) = Notes.Item(i).Replace("<", "&lt;")
-                        If Notes.Item(i).Contains(">") Then _
-                            Notes.Item(i) = Notes.Item(i).Replace(">", "&gt;")
+                        If Note_Text.Contains("<") Then _
+                            Note_Text = Note_Text.Replace("<", "&lt;")
+                        If Note_Text.Contains(">") Then _
+                            Note_Text = Note_Text.Replace(">", "&gt;")
                         ValretroHtml.SB_Norm_Line(SB, HorizontalAlignment.Left, _
-                                                    "   " + Notes.Item(i),
+                                                    "   " + Note_Text,
                                                         ht, htValue)
                     End If
                 Next

@@ -43,7 +43,7 @@ Public Class GuyHardwareTests
         Assert.Equal(5, Tables.Count)
         Assert.Equal(Purchased, Tables(4).Table.Cols(8).Row(0), 9)
         G.GuyLug.SetSingle(0.5, 0.5, 4, 2.5, 3, 2, 1.9, 0, 0, 0.375, 1)
-        Assert.Contains("80.0  4.0000  2.5000  3.0000  1.0000  1.9000  0.5000  0.5000  2.0000  0.0000  0.0000  0.3750", Sys.Lug_RTB_Out("ENGLISH", New clsTOC_Collection).Text)
+        Assert.Contains("80.0 4.0000 2.5000 3.0000 1.0000 1.9000 0.5000 0.5000 2.0000 0.0000 0.0000 0.3750", Sys.Lug_RTB_Out("ENGLISH", New clsTOC_Collection).Text)
     End Sub
 
     <Fact>

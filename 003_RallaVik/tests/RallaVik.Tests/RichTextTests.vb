@@ -56,6 +56,26 @@ Public Class RichTextTests
     End Sub
 
     <Fact>
+    Public Sub Table_Pads_Short_Headers_And_Labels_A_Zero_Total()
+        Dim T As New clsTableData
+        T.SetAll("", "", "", 0, 60, Font_Normal, Font_Normal, True, True, False)
+        T.Cols.AddCol("Top", "Mid", "Low", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {1.0, 0.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol("Load", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {2.0, 3.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol(New ArrayList From {"Ext", "", "", ""}, Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {4.0, 0.0}, "ENGLISH", "ENGLISH")
+        Dim Box = T.Table_Create(Nothing)
+        Assert.Contains("Low", Box.Text)
+        Assert.Matches("Total +3\.0000 *$", Box.Text.TrimEnd)
+    End Sub
+
+    <Fact>
+    Public Sub Table_Without_Headers_Still_Colours_Its_First_Rows()
+        Dim T As New clsTableData
+        T.SetAll("", "", "", 0, 60, Font_Normal, Font_Normal, False, False, False, False)
+        T.Cols.AddCol("UR", Unit_Unity, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {1.2}, "ENGLISH", "ENGLISH")
+        Assert.Equal(Color.Red.ToArgb, ColorOf(T.Table_Create(Nothing), "1.200"))
+    End Sub
+
+    <Fact>
     Public Sub Formats_Zero_With_Its_Digit_And_Keeps_The_Sign_In_Scientific()
         Assert.Equal("    0.00", FmtStr(0, 5, 2))
         Assert.StartsWith("-", FmtStr(-12345, 8, 0))

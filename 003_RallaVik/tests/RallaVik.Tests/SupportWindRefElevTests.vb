@@ -20,7 +20,7 @@ Public Class SupportWindRefElevTests
         Areas.Add(10, 1, 0, 0, 0, 0, 0, 0.7, 0.7, 1.2, 0, 1.2)
         Assert.Equal(2.75, Areas(0).Total())
         Assert.Equal(2 * 3.75, Areas.Total(2))
-        Assert.Matches("Total +3.00( +[0-9.]+){6} +92\.50", Areas.RTBOutput("ASCE 7-10", "ENGLISH", New clsTOC_Collection).Text)
+        Assert.Matches("Total +3.00( +[0-9.]+){3} +92\.50", Areas.RTBOutput("ASCE 7-10", "ENGLISH", New clsTOC_Collection).Text)
         Areas.Setup(3)
         Assert.Equal(3, Areas.Count)
         Assert.Equal(0, Areas.Total())

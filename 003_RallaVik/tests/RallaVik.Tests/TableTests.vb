@@ -51,4 +51,12 @@ Public Class TableTests
         Assert.Contains("    plain", Text)
         Assert.Contains("2. second", Text)
     End Sub
+
+    <Fact>
+    Public Sub Html_Notes_Leave_The_Stored_Notes_Plain()
+        Dim T As New clsTableData
+        T.AddNote("Fy < 36 ksi")
+        T.SBNotes(New StringBuilder, New Hashtable, New StringBuilder)
+        Assert.Contains("Fy < 36 ksi", T.RTBNotes.Text)
+    End Sub
 End Class
