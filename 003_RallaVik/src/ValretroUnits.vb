@@ -151,7 +151,7 @@ Public Module ValretroUnits
                         Else Str = Format((Val + Elev_Adj) * Metric_Per_English, StripCommas(MetricFormat))
                     End If
 
-                    If DisplayUnits Then Str += " " + UnitStr(Current_Units)
+                    If DisplayUnits Then Str += " " + UnitStr(If(Current_Units = "NONE", "ENGLISH", Current_Units))
                 End If
                 Return Str
             Catch ex As Exception
@@ -193,22 +193,23 @@ Public Module ValretroUnits
                 End If
 
                 ' ENGLISH and NONE are checked before the temperature test. An English temperature
-                ' therefore takes this branch and has Elev_Adj subtracted when UseRefElevs is set.
+                ' therefore takes this branch; as in SendStrToForm, NONE and temperatures do not
+                ' apply Elev_Adj.
                 If Current_Units = "ENGLISH" Or Current_Units = "NONE" Then
                     '  no conversion, input is in final system and output is stored
-                    Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.InvariantCulture) - Elev_Adj
+                    Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.CurrentCulture) - If(Current_Units = "NONE" OrElse EnglishUnit = Unit_Temperature.EnglishUnit, 0.0, Elev_Adj)
                 ElseIf EnglishUnit = Unit_Temperature.EnglishUnit Then
                     If Current_Units = "ENGLISH" Then
-                        Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.InvariantCulture)
+                        Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.CurrentCulture)
                     Else
                         ' A metric temperature goes through the C-to-F conversion, not the
                         ' English_Per_Metric factor, and Elev_Adj is not applied.
-                        Return TemperatureConvert_CtoF(Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.InvariantCulture))
+                        Return TemperatureConvert_CtoF(Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.CurrentCulture))
                     End If
                 Else
                     ' Example: Unit_Len_Big with 3.048 entered in metres stores 3.048 / 0.304801,
                     ' about 9.99997 ft.
-                    Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.InvariantCulture) * EnglishPerMetric - Elev_Adj
+                    Return Convert.ToDouble(If(IsNumeric(Str), Str, 0), Globalization.CultureInfo.CurrentCulture) * EnglishPerMetric - Elev_Adj
                 End If
             Catch ex As Exception
                 Throw (ex)
@@ -371,7 +372,7 @@ Public Module ValretroUnits
     Public Unit_Wt As New clsUnit("lb", "kg", lb_per_kg, "#,##0", "#,##0.0")
     Public Unit_Wt0 As New clsUnit("lb", "kg", lb_per_kg, "#,##0", "#,##0")
     Public Unit_WtUni As New clsUnit("lb/ft", "kg/m", lb_per_kg * m_per_ft, "#,##0.00", "#,##0.00")
-    Public Unit_WtperArea As New clsUnit("lb/ft^2", "kg/m^2", 0.4515441924305877, "0.00", "0.00")
+    Public Unit_WtperArea As New clsUnit("lb/ft^2", "kg/m^2", lb_per_kg * m_per_ft ^ 2, "0.00", "0.00")
 
     Public Unit_Len_Small2 As New clsUnit("sq in", "sq mm", 1.0 / mm_per_in ^ 2, "#,##0.00", "#,##0.00")
     Public Unit_Len_Small3 As New clsUnit("in^3", "mm^3", 1.0 / mm_per_in ^ 3, "#,##0.00", "#,##0.0")
