@@ -98,8 +98,8 @@ Public Module Valretro_API
 
         Public Function Ao() As Double
 
-            ' R/t of exactly 212 takes the 0.83 branch. The value jumps at the boundary: R/t 212
-            ' gives 0.83 / 1.766 = 0.470, just above it gives about 0.396. R/t 100 gives 0.83 /
+            ' R/t of exactly 212 takes the 0.83 branch. The two branches meet at the boundary: R/t 212
+            ' gives 0.83 / 1.766 = 0.470, just above it gives about 0.470. R/t 100 gives 0.83 /
             ' 1.414 = 0.587.
             If Rt() <= 212 Then
 
@@ -107,7 +107,7 @@ Public Module Valretro_API
 
             Else
 
-                Return 0.7 / (1 + 0.01 * Rt()) ^ 0.5
+                Return 0.7 / (0.1 + 0.01 * Rt()) ^ 0.5
 
             End If
 

@@ -51,7 +51,7 @@ Public Class AllowableStressTests
     ' Mean radius (12 OD - t) / 2; Ao = 0.83 / sqrt(1 + R/t / 100) up to R/t 212, 0.7 / ... above.
     <Theory>
     <InlineData(100, 0.83 / 1.4142135623731)>
-    <InlineData(250, 0.7 / 1.8708286933870)>
+    <InlineData(250, 0.7 / 1.6124515496597)>
     Public Sub API_Limit_States(Rt As Double, Ao As Double)
         Dim Limits As New clsAPI_Limit_Collection
         Limits.Add(Shell(0.5, (2 * Rt * 0.5 + 0.5) / 12), True, False)
