@@ -84,8 +84,8 @@ Public Module Valretro_CheckOutput
                 ' e.g. 12.345678 becomes 12.3457. Smaller values keep full precision so that they
                 ' do not round toward zero.
                 If TypeOf (CheckOut.Value) Is Double Or TypeOf (CheckOut.Value) Is Single Then
-                    If Math.Abs(Val(CheckOut.Value)) > 0.01 Then
-                        Val_Out = Val(Format(CheckOut.Value, "#.####"))
+                    If Math.Abs(CDbl(CheckOut.Value)) > 0.01 Then
+                        Val_Out = Math.Round(CDbl(CheckOut.Value), 4, MidpointRounding.AwayFromZero)
                     Else
                         Val_Out = CheckOut.Value
                     End If
