@@ -703,8 +703,8 @@ Public Module Valretro_Loading
             Dim nLdCombos As Integer = 0
             Dim ManualLoadGen As Boolean = False
             Dim ASDFactoring As Boolean = True
+            Dim f As Integer = FreeFile()
             Try
-                Dim f As Integer = FreeFile()
                 FileOpen(f, filename, OpenMode.Input)
                 Seek(f, 1)
                 findkeyword(f, "combinations", retval)
@@ -791,6 +791,7 @@ Public Module Valretro_Loading
                 FileClose(f)
                 Exit Sub
             Catch ex As Exception
+                FileClose(f)
                 Throw ex
             End Try
         End Sub
@@ -1254,12 +1255,12 @@ NextLine:
         ''' @Return String of load combo
         Public Function Combo_String(ByVal Prefix As String) As String
             ' With an empty Prefix, factors D 1.0 and W 0.6 give "1.0*D+0.6*W". A "+" goes before
-            ' each term once the string differs from Prefix.
+            ' each term once the string is not empty.
             Combo_String = Prefix
             Try
                 For Each LF As clsLoadFac In List
                     Dim strf As String = Format(LF.Factor, "0.0##")
-                    If Combo_String <> Prefix Then Combo_String &= "+"
+                    If Combo_String <> "" Then Combo_String &= "+"
                     Combo_String &= strf & "*" & LF.Load_Type_Abbreviation
                 Next
             Catch ex As Exception

@@ -23,6 +23,7 @@ Public Class LoadingTests
         Combos.Add("DL + 0.6 W at 90", "C1", New clsConfig With {.Direction = 90}, True, True, 1, LF, Primaries, 3)
 
         Assert.Equal("1.0*D+0.6*W", LF.Combo_String(""))
+        Assert.Equal("1.2*T+1.0*D+0.6*W", LF.Combo_String("1.2*T"))
         Assert.Equal("W", Primaries.Load_Wind().Desc_Short)
         Assert.Null(Primaries.Load_Seismic())
         Dim P As Matrix = Primaries.Matrix()
