@@ -290,6 +290,7 @@ Public Module Valretro_RefElevs
                 FileClose(filenum)
 
             Catch ex As Exception
+                FileClose(filenum)
                 Throw ex
             End Try
 
@@ -315,7 +316,7 @@ Public Module Valretro_RefElevs
                     ' Only lines whose first non-blank character is "=" are treated as keyword
                     ' lines.
                     If firstChar = "=" Then
-                        strippedText = RTrim(LTrim(Right(strippedText, Len(strippedText) - 1)))
+                        strippedText = RTrim(LTrim(Mid(LTrim(strippedText), 2)))
                         textLength = Len(strippedText) ' Take the integer of the string length.
                         keywordText = Right(strippedText, textLength)
                         ' The match ignores case and surrounding blanks. On a match the sub exits
