@@ -146,7 +146,7 @@ Public Module Valretro_Ring
 			Dim fb As Double
 			' If S is zero, fb is infinite and the check below reports FAIL.
 			fb = AbsMmax / S
-			Temp.Add("fb", "Bending Stress: Mmax / S", fb, "ENGLISH", Unit_Stress)
+			Temp.Add("fb", "Bending Stress: Mmax / S", fb, Units, Unit_Stress)
 
 			'Compute Allowable bending stress
 			Dim Fb_Allow As Double = (1.1 * Fyld) / Nd

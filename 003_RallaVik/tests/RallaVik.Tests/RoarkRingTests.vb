@@ -14,6 +14,17 @@ Public Class RoarkRingTests
         Assert.Equal("FAIL", Report(0).Result)
     End Sub
 
+    ' In metric the stress and its allowable are both reported in the caller's units.
+    <Fact>
+    Public Sub Case15_Stress_And_Allowable_Share_The_Units()
+        Dim Ring As New clsRectangle_Collection, fb, Fb_Allow As Double
+        Ring.AddRect("Ring", 2, 1, 1, 0)
+        Dim Report = New clsRoark_Ed7_Table9_2_Case15().Calc(50, 0.5, 10000, Ring, 200000, 250, 1.5, fb, Fb_Allow, "METRIC", 0)
+        Dim Item = Function(P As String) Report.Cast(Of clsOutput).First(Function(O) O.Parameter = P)
+        Assert.Equal(fb, CDbl(Item("fb").GetValue("METRIC")), 9)
+        Assert.Equal(Fb_Allow, CDbl(Item("Fb").GetValue("METRIC")), 9)
+    End Sub
+
     ' Ed. 4 Table 8 Case 19 swept over 0..180 degrees: with the load at the bottom or the top the
     ' largest moment is 1.5 w R² at the load; Fb = 0.6667 Fy.
     <Theory>
