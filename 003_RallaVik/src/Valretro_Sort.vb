@@ -203,6 +203,7 @@ Public Module Valretro_Sort
 
         'https://stackoverflow.com/questions/18655046/sorting-points-in-clockwise-order
 
+        If (List_Points3d.Count < 2) Then Return New List(Of Point3D)(List_Points3d)
         Dim Mid_Pt As Point3D = Mid_Point(List_Points3d)
         ' Indexes 0 and 1, so the list needs at least two points or this throws.
         Dim Start_Vect As Vector3D = New Vector3D(Mid_Pt, List_Points3d(0), List_Points3d(1))

@@ -47,6 +47,12 @@ Public Class SortEncryptionTests
     End Sub
 
     <Fact>
+    Public Sub Clockwise_Sort_Of_One_Point_Or_None()
+        Assert.Equal({1.0, 2, 3}, Flat(Sort_Point3dList_Clockwise(Pts(1, 2, 3), New Vector3D(1, 0, 0), True)))
+        Assert.Empty(Sort_Point3dList_Clockwise(Pts(), New Vector3D(1, 0, 0), False))
+    End Sub
+
+    <Fact>
     Public Sub Integration_Strings_Round_Trip()
         Dim Sealed = IntegrationEncryption.Encrypt("Stack=100;Units=ENGLISH")
         Assert.NotEqual("Stack=100;Units=ENGLISH", Sealed)
