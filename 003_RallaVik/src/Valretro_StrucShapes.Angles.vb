@@ -1839,7 +1839,7 @@ Partial Public Module Valretro_StrucShapes
                 .Add("SouthKorea", Shape_Angle, "L40X5", 1.574803, 1.574803, 0.19685, 0.19685)
                 .Add("SouthKorea", Shape_Angle, "L45X4", 1.771654, 1.771654, 0.15748, 0.15748)
                 .Add("SouthKorea", Shape_Angle, "L45X5", 1.771654, 1.771654, 0.19685, 0.19685)
-                .Add("SouthKorea", Shape_Angle, "L64X4", 2.525984, 1.968504, 0.15748, 0.15748)
+                .Add("SouthKorea", Shape_Angle, "L64X4", 2.525984, 2.525984, 0.15748, 0.15748)
                 .Add("SouthKorea", Shape_Angle, "L50X5", 1.968504, 1.968504, 0.19685, 0.19685)
                 .Add("SouthKorea", Shape_Angle, "L50X6", 1.968504, 1.968504, 0.23622, 0.23622)
                 .Add("SouthKorea", Shape_Angle, "L60X4", 2.362205, 2.362205, 0.15748, 0.15748)
