@@ -285,7 +285,7 @@ Partial Public Module Valretro_StrucShapes
                         Dim2.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, Bf / 2), New devDept.Geometry.Point3D(D, Bf / 2), New devDept.Geometry.Point3D(D / 2, Bf * 0.75), Unit_Len.SendStrToForm(D, Units, True, False), 0, TextHeight)
                         Dim1.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D, Bf / 2), New devDept.Geometry.Point3D(D, -Bf / 2), New devDept.Geometry.Point3D(D * 1.25, 0), Unit_Len.SendStrToForm(Bf, Units, True, False), 0, TextHeight)
                         Dim3.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, -Bf / 2), New devDept.Geometry.Point3D(0 + Tf, -Bf / 2), New devDept.Geometry.Point3D(0.25 * Bf, -0.85 * Bf), Unit_Len.SendStrToForm(Tf, Units, True, False), 0, TextHeight)
-                        Dim0.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D * 0.66, Tf / 2), New devDept.Geometry.Point3D(D * 0.66, -Tf / 2), New devDept.Geometry.Point3D(D * 0.66, -Bf / 4), Unit_Len.SendStrToForm(Tw, Units, True, False), 0, TextHeight)
+                        Dim0.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D * 0.66, Tw / 2), New devDept.Geometry.Point3D(D * 0.66, -Tw / 2), New devDept.Geometry.Point3D(D * 0.66, -Bf / 4), Unit_Len.SendStrToForm(Tw, Units, True, False), 0, TextHeight)
 
                     Else
                         Rect_Collection.AddRect("Flange_Top", Bf, Tf, Bf / 2, D / 2 - Tf / 2, 0, True)
@@ -320,7 +320,7 @@ Partial Public Module Valretro_StrucShapes
                         Dim2.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, Bf / 2), New devDept.Geometry.Point3D(D, Bf / 2), New devDept.Geometry.Point3D(D / 2, Bf * 0.75), Unit_Len.SendStrToForm(D, Units, True, False), 0, TextHeight)
                         Dim1.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D, Bf / 2), New devDept.Geometry.Point3D(D, -Bf / 2), New devDept.Geometry.Point3D(D * 1.25, 0), Unit_Len.SendStrToForm(Bf, Units, True, False), 0, TextHeight)
                         Dim3.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D - Tf, -Bf / 2), New devDept.Geometry.Point3D(D, -Bf / 2), New devDept.Geometry.Point3D(1.25 * D, -0.85 * Bf), Unit_Len.SendStrToForm(Tf, Units, True, False), 0, TextHeight)
-                        Dim0.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D * 0.5, Tf / 2), New devDept.Geometry.Point3D(D * 0.5, -Tf / 2), New devDept.Geometry.Point3D(D * 0.5, -Bf / 4), Unit_Len.SendStrToForm(Tw, Units, True, False), 0, TextHeight)
+                        Dim0.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(D * 0.5, Tw / 2), New devDept.Geometry.Point3D(D * 0.5, -Tw / 2), New devDept.Geometry.Point3D(D * 0.5, -Bf / 4), Unit_Len.SendStrToForm(Tw, Units, True, False), 0, TextHeight)
 
 
                     Else
@@ -389,7 +389,7 @@ Partial Public Module Valretro_StrucShapes
 
                         Comb_Yc = Rect_Collection.Comb_Yc
                         Rect_Collection.Shift(0, -Comb_Yc)
-                        Dim4.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, 0), New devDept.Geometry.Point3D(0, Comb_Yc), New devDept.Geometry.Point3D(-D * 0.5, -Bf * 0.25), Unit_Len.SendStrToForm(Comb_Yc, Units, True, False), 0, TextHeight)
+                        Dim4.SetAll(devDept.Geometry.Plane.XY, New devDept.Geometry.Point3D(0, 0), New devDept.Geometry.Point3D(0, Comb_Yc), New devDept.Geometry.Point3D(-D * 0.5, -Bf * 0.25), Unit_Len.SendStrToForm(Abs(Comb_Yc), Units, True, False), 0, TextHeight)
 
 
                     End If
@@ -398,13 +398,12 @@ Partial Public Module Valretro_StrucShapes
                     Dim_Collection.Add(Dim0)
                     Dim_Collection.Add(Dim2)
                     Dim_Collection.Add(Dim3)
-                    ' Only Config_Channel_Hard adds Dim4 and shifts the dimensions by -Comb_Yc.
-                    ' Other configs that reach the Else branch have their rectangles shifted but
-                    ' keep their dimensions in the unshifted frame.
+                    ' Only Config_Channel_Hard adds Dim4. The dimensions are shifted by -Comb_Yc
+                    ' like the rectangles; Comb_Yc stays zero for the easy configs.
                     If Config = Config_Channel_Hard Then
                         Dim_Collection.Add(Dim4)
-                        Dim_Collection.Shift(0, -Comb_Yc, 0)
                     End If
+                    Dim_Collection.Shift(0, -Comb_Yc, 0)
                 ElseIf Shape = Shape_Flat Then
                     Dim Dim0, Dim1, Dim2 As New clsLinearDim
                     Dim_Collection.Clear()
