@@ -159,7 +159,7 @@ Public Module Valretro_WorstCase
 
         ''' <summary>
         ''' This always appends and never merges by description, so repeated calls give repeated
-        ''' rows. Unit is not set here, and Create_Table reads Unit for every row.
+        ''' rows. Unit is set to the unity unit here, because Create_Table reads Unit for every row.
         ''' </summary>
         Public Overloads Sub AddBoolean(
             ByVal Description As String,
@@ -178,6 +178,7 @@ Public Module Valretro_WorstCase
                 .Corroded = Corroded
                 .Direction = Direction
                 .WorstType = Worst_Boolean
+                .Unit = ValretroUnits.Unit_Unity
             End With
             List.Add(newCase)
         End Sub
@@ -443,8 +444,8 @@ Public Module Valretro_WorstCase
                 Dim WorstCase As clsWorstCase = Me.FindWorstCase(Description, Index)
 
                 If Not WorstCase Is Nothing Then
-                    ' The smallest actual capacity is kept, and on a tie the earlier entry stays.
-                    If Value_Actual < WorstCase.Value_Act Then Me.List(Index) = newCase
+                    ' The largest actual/required ratio is kept, and on a tie the earlier entry stays.
+                    If Value_Actual / Value_ReqdCap > WorstCase.Value_Act / WorstCase.Value_Reqd Then Me.List(Index) = newCase
                 Else
                     Me.List.Add(newCase)
                 End If

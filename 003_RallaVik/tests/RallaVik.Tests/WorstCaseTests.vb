@@ -13,7 +13,7 @@ Public Class WorstCaseTests
         W.AddMaxStress("Shell", 180, 200, Unit_Stress, 2)       'larger actual replaces
         W.AddMaxStress("Shell", 170, 200, Unit_Stress, 4)
         W.AddMinCap("Bolt", 5000, 4000, Unit_Force, 2)
-        W.AddMinCap("Bolt", 6000, 4000, Unit_Force, 5)          'only a smaller actual replaces
+        W.AddMinCap("Bolt", 4000, 4000, Unit_Force, 5)          'a lower load / capacity does not replace
         W.AddMaxForce("Lug", 300, 600, Unit_Force, 2)
         W.AddRatio("Defl", 0.4, 1, 2)
         Assert.Equal(5, W.Count)
@@ -28,7 +28,7 @@ Public Class WorstCaseTests
         Dim Table As ValretroTables.clsTableData = W.Summarize_Worst_by_Desc().Create_Table("Worst", "Governing", "", "ENGLISH", True)
         Assert.Equal("PASS", Table.Cols(6).Row(3))
         Assert.Equal(3, Table.Cols(2).Row(1))
-        W.AddBoolean("Weld OK", True)                           'no unit: kept out of tables
+        W.AddBoolean("Weld OK", True)                           'appended, not merged
         W.AddBoolean("Weld OK", True)
         Assert.Equal(7, W.Count)
 
@@ -39,6 +39,18 @@ Public Class WorstCaseTests
         W.AddMaxDim("Gap", 3, 2, Unit_Len, 2)                   'actual / allowed maximum 1.5 governs
         Assert.Equal(1.5, W.FindMaxRatio(), 9)
         Assert.Equal(1.5, W.FindMaxRatio_for_LC(2), 9)
+    End Sub
+
+    <Fact>
+    Public Sub Min_Capacity_Keeps_The_Highest_Load_And_Booleans_Tabulate()
+        Dim W As New clsWorstCase_Collection
+        W.AddMinCap("Turnbuckle Min Capacity", 5000, 4000, Unit_Force, 2)
+        W.AddMinCap("Turnbuckle Min Capacity", 6000, 4000, Unit_Force, 5)
+        W.AddBoolean("Weld OK", True)
+        Assert.Equal(5, W(0).LoadNum)
+        Assert.Equal(1.5, W.FindMaxRatio(), 9)
+        Dim Table As ValretroTables.clsTableData = W.Create_Table("Worst", "Governing", "", "ENGLISH")
+        Assert.Equal("Weld OK", Table.Cols(0).Row(1))
     End Sub
 
     <Fact>
