@@ -171,10 +171,10 @@ Public Module Module_Rectangle
             Try
                 Dim ymax, Sx As Double
                 Dim bb As clsOutput
-                ' Half the projected height of the rotated bar. For angles from 0 to 90 degrees
-                ' this is the distance to the extreme fiber. At 0 degrees with Dy=4, ymax=2 and
-                ' Sx=10.667/2=5.333, which equals Dx*Dy^2/6.
-                ymax = 0.5 * (Dy * Cos(Angle_Rad) + Dx * Sin(Angle_Rad))
+                ' Half the projected height of the rotated bar, the distance to the extreme fiber
+                ' at any angle. At 0 degrees with Dy=4, ymax=2 and Sx=10.667/2=5.333, which
+                ' equals Dx*Dy^2/6.
+                ymax = 0.5 * (Dy * Abs(Cos(Angle_Rad)) + Dx * Abs(Sin(Angle_Rad)))
                 ' Sect_Ix appends its own "Is" row to Output_Block, so each call here adds two
                 ' rows.
                 Sx = Sect_Ix("ENGLISH") / ymax

@@ -104,6 +104,8 @@ Public Class RectangleTests
         Dim Turned As New clsRectangle
         Turned.SetAll("Bar", 2, 4, 0, 0, 10, 36, 58, 29000, 1.5, "ENGLISH", 90)
         Assert.Equal(16 / 3, Turned.Sect_Sy("ENGLISH"), 6)
+        Turned.Angle_Deg = 135
+        Assert.Equal(3.142697, Turned.Sect_Sx("ENGLISH"), 5)
     End Sub
 
     ' A turned 2 x 4 bar keeps its own principal moments 32/3 and 8/3 along its own axes.
