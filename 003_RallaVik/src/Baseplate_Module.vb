@@ -220,7 +220,7 @@ Public Module Baseplate_Module
                     Current_Pos = Left(LTrim(Word), 1)
                     If Current_Pos = "=" Then
                         ' Drops the leading "=" and trims, so "= Baseplate " becomes "Baseplate".
-                        Word = RTrim(LTrim(Right(Word, Len(Word) - 1)))
+                        Word = RTrim(LTrim(Mid(LTrim(Word), 2)))
                         line_end = Len(Word)
                         ' Right with the full length returns the whole string.
                         Key_Word = Right(Word, line_end)

@@ -987,7 +987,7 @@ Public Module MembJointLoads
                         ' The leading "=" is dropped and the rest is trimmed. Right with the full
                         ' length returns the whole remainder, which is then compared
                         ' case-insensitively.
-                        char1 = RTrim(LTrim(Right(char1, Len(char1) - 1)))
+                        char1 = RTrim(LTrim(Mid(LTrim(char1), 2)))
                         length = Len(char1)
                         myString = Right(char1, length)
                         If UCase(Trim$(myString)) = UCase(Trim$(keyword)) Then

@@ -412,7 +412,7 @@ Public Module Module_Support
                     strippedLine = ValretroFileIO.StripQuotesEnds(rawLine)
                     firstChar = Left(LTrim(strippedLine), 1)
                     If firstChar = "=" Then
-                        strippedLine = RTrim(LTrim(Right(strippedLine, Len(strippedLine) - 1)))
+                        strippedLine = RTrim(LTrim(Mid(LTrim(strippedLine), 2)))
                         keywordLen = Len(strippedLine)
                         keywordText = Right(strippedLine, keywordLen)
                         Dim test As String = UCase(Trim(keywordText.ToCharArray))

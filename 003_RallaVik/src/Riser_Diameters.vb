@@ -174,7 +174,7 @@ Public Module Riser_Diameters
                     keyword_dtm = StripQuotesEnds(lineinput)
                     FirstNonBLank = Left(LTrim(keyword_dtm), 1)
                     If FirstNonBLank = "=" Then
-                        keyword_dtm = RTrim(LTrim(Right(keyword_dtm, Len(keyword_dtm) - 1)))
+                        keyword_dtm = RTrim(LTrim(Mid(LTrim(keyword_dtm), 2)))
                         keywordlen = Len(keyword_dtm)
                         tmpvar = Right(keyword_dtm, keywordlen)
                         Dim tmpvar_done As String = UCase(Trim(tmpvar.ToCharArray))

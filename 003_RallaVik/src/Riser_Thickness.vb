@@ -391,7 +391,7 @@ Public Module Riser_Thickness
 
                     If parsedline = "=" Then    ' key to look for
 
-                        tempstripped = RTrim(LTrim(Right(tempstripped, Len(tempstripped) - 1)))
+                        tempstripped = RTrim(LTrim(Mid(LTrim(tempstripped), 2)))
                         index2 = Len(tempstripped)
                         thekeyword = Right(tempstripped, index2)
 

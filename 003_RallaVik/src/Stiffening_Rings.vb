@@ -925,7 +925,7 @@ Public Module Stiffening_Rings
                     fc = Left(LTrim(nn), 1)
                     If fc = "=" Then
                         'Fixed a bug where it was not throwing out the first character of the name.
-                        nn = RTrim(LTrim(Right(nn, Len(nn) - 1)))
+                        nn = RTrim(LTrim(Mid(LTrim(nn), 2)))
                         keylen = CShort(Len(nn))
                         keystr = Right(nn, keylen)
                         keyteststr = UCase(Trim(keystr.ToCharArray)) 'changes value into string and strips out the blanks
@@ -2096,7 +2096,7 @@ Public Module Stiffening_Rings
                     fc = Left(LTrim(nn), 1)
                     If fc = "=" Then
                         'Fixed a bug where it was not throwing out the first character of the name.
-                        nn = RTrim(LTrim(Right(nn, Len(nn) - 1)))
+                        nn = RTrim(LTrim(Mid(LTrim(nn), 2)))
                         keylen = CShort(Len(nn))
                         keystr = Right(nn, keylen)
                         keyteststr = UCase(Trim(keystr.ToCharArray)) 'changes value into string and strips out the blanks

@@ -1483,7 +1483,7 @@ Public Module StrucFlanges
                     tempstr2 = Left(LTrim(tempstr), 1)
                     ' Only lines whose first non-blank character is "=" are keyword lines.
                     If tempstr2 = "=" Then
-                        tempstr = RTrim(LTrim(Right(tempstr, Len(tempstr) - 1)))
+                        tempstr = RTrim(LTrim(Mid(LTrim(tempstr), 2)))
                         pos = Len(tempstr)
                         tempstr1 = Right(tempstr, pos)
                         Dim a As String = UCase(Trim(New String(tempstr1.ToCharArray)))
