@@ -555,8 +555,8 @@ Public Module ValretroHtml
 
             ' The line is buffered before AddOutputToSelected runs, so it is filed with the
             ' section being closed, or under this title if it is the first.
-            SB_Norm_Line(sb, Windows.Forms.HorizontalAlignment.Left, Desc & " (Wt = " & stWt & ", El COG = " & stCOG, ht, htValue, HtmlFontNorm, ColorHdr, HTMLFontStyle.Regular, FontSize)
-            AddOutputToSelected(sb, Desc & " (Wt = " & stWt & ", El COG = " & stCOG, htIndex, ht, htSectionLineCount, htValue)
+            SB_Norm_Line(sb, Windows.Forms.HorizontalAlignment.Left, Desc & " (Wt = " & stWt & ", El COG = " & stCOG & ")", ht, htValue, HtmlFontNorm, ColorHdr, HTMLFontStyle.Regular, FontSize)
+            AddOutputToSelected(sb, Desc & " (Wt = " & stWt & ", El COG = " & stCOG & ")", htIndex, ht, htSectionLineCount, htValue)
         Catch ex As Exception
             Throw ex
         End Try

@@ -620,7 +620,7 @@ Public Module ValretroOutput
                 Case OutputType_DescUnit2Col
                     RTB_Norm_Col2_Units(RTB, Description, Value, UnitType, Description2, Value2, UnitType2, _Units)
                 Case OutputType_WtCOG
-                    RTB_Norm_Line(RTB, 0, "    " + Description + " (Wt = " + Unit_Wt.SendStrToForm(Value, _Units, True) + ", El COG = " + Unit_Elev.SendStrToForm(Value2, _Units, True))
+                    RTB_Norm_Line(RTB, 0, "    " + Description + " (Wt = " + Unit_Wt.SendStrToForm(Value, _Units, True) + ", El COG = " + Unit_Elev.SendStrToForm(Value2, _Units, True) + ")")
                 Case OutputType_1Desc3Cols
                     RTB_Line_Cols3(RTB, Description, Value, Value2, Value3, UnitType, _Units)
             End Select

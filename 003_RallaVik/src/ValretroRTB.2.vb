@@ -523,7 +523,7 @@ Public Module ValretroRTB
             Dim str1 = Unit_Wt.SendStrToForm(Wt, Units, True, False)
             Dim str2 = Unit_Elev.SendStrToForm(COG, Units, True, False)
 
-            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & str1 & ", El COG = " & str2, FontNorm, ColorHdr, FontStyle.Regular)
+            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & str1 & ", El COG = " & str2 & ")", FontNorm, ColorHdr, FontStyle.Regular)
 
         Catch ex As Exception
             Throw ex
