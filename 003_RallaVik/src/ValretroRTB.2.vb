@@ -428,6 +428,7 @@ Public Module ValretroRTB
                     NumFmt = "0.0#E+##"
 
                 End If
+                If Number < 0 Then NumFmt = "-" & NumFmt
 
             Else
 
