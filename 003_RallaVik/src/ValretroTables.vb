@@ -1121,6 +1121,14 @@ Public Module ValretroTables
                 'Calculate spaces between columns.
                 Dim Width As Integer = RightCol - LeftCol
                 Dim NumCols As Integer = Cols.Count
+                ' Records which last-row entries are numeric zeros while the rows are still numbers.
+                Dim ZeroTotals As New List(Of Boolean)
+                For Each c As clsTableCol In Cols
+                    Dim v As Object = Nothing
+                    If c.Row.Count > 0 Then v = c.Row(c.Row.Count - 1)
+                    ZeroTotals.Add(Bottom_Line AndAlso v IsNot Nothing AndAlso _
+                                   Not TypeOf v Is String AndAlso CDbl(v) = 0)
+                Next
                 Dim ColHdrWidth As Integer = Cols.Tot_Col_Width
                 Dim TotalColWidth As Integer = ColHdrWidth + _
                                                     (Cols.Count - 1)
@@ -1197,7 +1205,7 @@ Public Module ValretroTables
 
                         For j As Integer = HdrCol.Hdr.Count - 1 To 0 Step -1
                             If HdrCol.Hdr.Item(j) <> "" Then
-                                MaxHdrRows = j + 1
+                                MaxHdrRows = Math.Max(MaxHdrRows, j + 1)
                                 Exit For
                             End If
                         Next
@@ -1208,7 +1216,7 @@ Public Module ValretroTables
                     HdrCol = Cols(i)
                     If HdrCol.Hdr.Count < MaxHdrRows Then
 
-                        For j As Integer = MaxHdrRows - 1 To HdrCol.Hdr.Count
+                        For j As Integer = HdrCol.Hdr.Count To MaxHdrRows - 1
                             HdrCol.Hdr.Add("")
                         Next
 
@@ -1347,6 +1355,14 @@ Public Module ValretroTables
                             End If
                         End If
 
+                        If Bottom_Line And j = MaxRows - 1 And ZeroTotals(i) Then
+                            If i = 0 Then
+                                Val_Str = "Total"
+                            Else
+                                Val_Str = Space(Len(Val_Str))
+                            End If
+                        End If
+
                         If col.Units.Equals(ValretroUnits.Unit_Unity) = True _
                             Or col.Units.Equals(ValretroUnits.Unit_UnitySci) = True _
                             Or col.Units.Equals(ValretroUnits.Unit_Unity0) = True _
@@ -1435,7 +1451,7 @@ Public Module ValretroTables
                     For i As Integer = 0 To PassFailCol.Count - 1
 
                         Dim SB_Line As New StringBuilder
-                        If i <= MaxHdrRows - 1 Then
+                        If Print_Header And i <= MaxHdrRows - 1 Then
                             ValretroHtml.SB_Norm_Line1(SB_Table, PassFailCol(i), Val_Font, HorizontalAlignment.Left, ht, htValue)
                         Else
                             ValretroHtml.SB_Norm_Line1(SB_Table, PassFailCol(i), FontList(i), _

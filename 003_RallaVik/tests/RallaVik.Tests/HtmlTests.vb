@@ -80,6 +80,18 @@ Public Class HtmlTests
     End Sub
 
     <Fact>
+    Public Sub Table_Pads_Short_Headers_And_Labels_A_Zero_Total()
+        Dim T As New RallaVik.ValretroTables.clsTableData
+        T.SetAll("", "", "", 0, 60, RallaVik.ValretroGeneral.HtmlFont_Normal, RallaVik.ValretroGeneral.HtmlFont_Normal, True, True, False)
+        T.Cols.AddCol("Top", "Mid", "Low", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {1.0, 0.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol("Load", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {2.0, 3.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol(New ArrayList From {"Ext", "", "", ""}, Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {4.0, 0.0}, "ENGLISH", "ENGLISH")
+        T.HTML_Table_Create(Nothing, HtIndex, Ht, HtCount, HtValue, SB)
+        Assert.Contains("Low", HtValue.ToString)
+        Assert.Matches("<pre> *Total +3\.0000 *</pre>", HtValue.ToString)
+    End Sub
+
+    <Fact>
     Public Sub Table_Rows_Are_Coloured_And_Its_Result_Listed()
         Dim T As New RallaVik.ValretroTables.clsTableData
         T.SetAll("TT", "Ring Checks", "", 0, 60, RallaVik.ValretroGeneral.HtmlFont_Normal, RallaVik.ValretroGeneral.HtmlFont_Normal, True, False, True)
