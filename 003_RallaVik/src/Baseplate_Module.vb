@@ -104,11 +104,11 @@ Public Module Baseplate_Module
         ''' in. If the heading is not found, every field keeps its current value.
         ''' </summary>
         Public Sub FileIO_v5295(ByVal filename As String, ByVal versionnum As Integer)
+            Dim Filenum As Integer 'file number for windows file IO
             Try
                 Dim LineStr As String
                 Dim keyword As Short
                 Dim BaseplateNum As Integer
-                Dim Filenum As Integer 'file number for windows file IO
                 Dim index As Short
                 BaseplateNum = 0
                 Filenum = FreeFile()
@@ -193,6 +193,7 @@ Public Module Baseplate_Module
                 End If
                 FileClose(Filenum)
             Catch ex As System.Exception
+                If Filenum > 0 Then FileClose(Filenum)
                 Throw ex
             End Try
         End Sub

@@ -897,6 +897,7 @@ Public Module Stiffening_Rings
                 FileClose(v)
                 Exit Sub
             Catch ex As Exception
+                If v > 0 Then FileClose(v)
                 Throw ex
             End Try
         End Sub

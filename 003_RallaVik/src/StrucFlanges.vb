@@ -1315,11 +1315,11 @@ Public Module StrucFlanges
         ''' strucflangeN", and retval 99 means the keyword was not found before end of file.
         ''' </summary>
         Sub FileIO_v5295(ByVal filename As String, ByVal versionnum As Integer)       ' this is for reading older version mecastack input files
+            Dim File As Integer
             Try
                 Dim Dummy As String
                 Dim retval As Short
                 Dim I As Integer
-                Dim File As Integer
 
                 File = FreeFile()
                 FileOpen(File, filename, OpenMode.Input)
@@ -1454,6 +1454,7 @@ Public Module StrucFlanges
                 FileClose(File)
 
             Catch ex As Exception
+                If File > 0 Then FileClose(File)
                 Throw ex
             End Try
         End Sub
