@@ -617,14 +617,8 @@ Public Module ValretroTables
                 'Calculate spaces between columns.
                 Dim Width As Integer = RightCol - LeftCol
                 Dim NumCols As Integer = Cols.Count
-                ' Records which last-row entries are numeric zeros while the rows are still numbers.
-                Dim ZeroTotals As New List(Of Boolean)
-                For Each c As clsTableCol In Cols
-                    Dim v As Object = Nothing
-                    If c.Row.Count > 0 Then v = c.Row(c.Row.Count - 1)
-                    ZeroTotals.Add(Bottom_Line AndAlso v IsNot Nothing AndAlso _
-                                   Not TypeOf v Is String AndAlso CDbl(v) = 0)
-                Next
+                ' Taken while the rows are still numbers.
+                Dim ZeroTotals As List(Of Boolean) = Zero_Totals()
                 ' Tot_Col_Width calls Max_Col_Width on every column, so from here on the rows are
                 ' display text.
                 Dim ColHdrWidth As Integer = Cols.Tot_Col_Width
@@ -1121,14 +1115,8 @@ Public Module ValretroTables
                 'Calculate spaces between columns.
                 Dim Width As Integer = RightCol - LeftCol
                 Dim NumCols As Integer = Cols.Count
-                ' Records which last-row entries are numeric zeros while the rows are still numbers.
-                Dim ZeroTotals As New List(Of Boolean)
-                For Each c As clsTableCol In Cols
-                    Dim v As Object = Nothing
-                    If c.Row.Count > 0 Then v = c.Row(c.Row.Count - 1)
-                    ZeroTotals.Add(Bottom_Line AndAlso v IsNot Nothing AndAlso _
-                                   Not TypeOf v Is String AndAlso CDbl(v) = 0)
-                Next
+                ' Taken while the rows are still numbers.
+                Dim ZeroTotals As List(Of Boolean) = Zero_Totals()
                 Dim ColHdrWidth As Integer = Cols.Tot_Col_Width
                 Dim TotalColWidth As Integer = ColHdrWidth + _
                                                     (Cols.Count - 1)
@@ -1508,6 +1496,20 @@ Public Module ValretroTables
                 Throw ex
             End Try
         End Sub
+
+        ''' <summary>
+        ''' For each column, whether its last row is a numeric zero on the bottom totals line.
+        ''' </summary>
+        Private Function Zero_Totals() As List(Of Boolean)
+            Dim ZeroTotals As New List(Of Boolean)
+            For Each c As clsTableCol In Cols
+                Dim v As Object = Nothing
+                If c.Row.Count > 0 Then v = c.Row(c.Row.Count - 1)
+                ZeroTotals.Add(Bottom_Line AndAlso v IsNot Nothing AndAlso _
+                               Not TypeOf v Is String AndAlso CDbl(v) = 0)
+            Next
+            Return ZeroTotals
+        End Function
 
         ''' <summary>
         ''' Pads every shorter column up to the longest one so that Row(j) exists in each column for
