@@ -395,10 +395,11 @@ Public Module ValretroRTB
             End If
 
 
-            ' For zero, the width is taken as aft+1 and Format is not called.
+            ' For zero, the width is taken as the leading digit plus any point and decimals, and
+            ' Format is not called.
             If Number = 0 Then
 
-                StrLen = aft + 1
+                StrLen = If(aft > 0, aft + 2, aft + 1)
 
             Else
 
@@ -427,6 +428,7 @@ Public Module ValretroRTB
                     NumFmt = "0.0#E+##"
 
                 End If
+                If Number < 0 Then NumFmt = "-" & NumFmt
 
             Else
 
@@ -522,7 +524,7 @@ Public Module ValretroRTB
             Dim str1 = Unit_Wt.SendStrToForm(Wt, Units, True, False)
             Dim str2 = Unit_Elev.SendStrToForm(COG, Units, True, False)
 
-            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & str1 & ", El COG = " & str2, FontNorm, ColorHdr, FontStyle.Regular)
+            RTB_Norm_Line(rtb, 0, Desc & " (Wt = " & str1 & ", El COG = " & str2 & ")", FontNorm, ColorHdr, FontStyle.Regular)
 
         Catch ex As Exception
             Throw ex

@@ -57,6 +57,18 @@ Public Class HtmlTests
     End Sub
 
     <Theory>
+    <InlineData(HtmlFontMedium)>
+    <InlineData(HtmlFontSmall)>
+    <InlineData(HtmlFontHdr)>
+    <InlineData(HtmlFontTitle)>
+    <InlineData(HtmlFontNormBold)>
+    <InlineData(HtmlFontNormUnderline)>
+    Public Sub Each_Font_Writes_Its_Text_In_A_Closed_Block(FontName As String)
+        SB_Norm_Line(SB, HorizontalAlignment.Left, "abc", Ht, HtValue, FontName)
+        Assert.Matches("^<pre [^>]*>(<[BIU]>|<table><tr><td><U>)*(&nbsp;){4}abc(</[BIU]>|</U></td></tr></table>)*</pre></br>$", HtValue.ToString)
+    End Sub
+
+    <Theory>
     <InlineData("Unit_Unity", 1.0, "Green")>
     <InlineData("Unit_Unity", 1.001, "Red")>
     <InlineData("Unit_Difference", 0, "Green")>
@@ -65,6 +77,18 @@ Public Class HtmlTests
     Public Sub Check_Rows_Are_Coloured_By_Their_Limit(Name As String, Value As Double, Colour As String)
         SB_Param_Desc_Units(SB, "C", "Check", Value, UnitsTests.U(Name), "ENGLISH", Ht, HtValue)
         Assert.StartsWith("<pre Style=""color:" & Colour & ";", HtValue.ToString)
+    End Sub
+
+    <Fact>
+    Public Sub Table_Pads_Short_Headers_And_Labels_A_Zero_Total()
+        Dim T As New RallaVik.ValretroTables.clsTableData
+        T.SetAll("", "", "", 0, 60, RallaVik.ValretroGeneral.HtmlFont_Normal, RallaVik.ValretroGeneral.HtmlFont_Normal, True, True, False)
+        T.Cols.AddCol("Top", "Mid", "Low", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {1.0, 0.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol("Load", Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {2.0, 3.0}, "ENGLISH", "ENGLISH")
+        T.Cols.AddCol(New ArrayList From {"Ext", "", "", ""}, Unit_Len, HorizontalAlignment.Right, HorizontalAlignment.Center, New ArrayList From {4.0, 0.0}, "ENGLISH", "ENGLISH")
+        T.HTML_Table_Create(Nothing, HtIndex, Ht, HtCount, HtValue, SB)
+        Assert.Contains("Low", HtValue.ToString)
+        Assert.Matches("<pre> *Total +3\.0000 *</pre>", HtValue.ToString)
     End Sub
 
     <Fact>

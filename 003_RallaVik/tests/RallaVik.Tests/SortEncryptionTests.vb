@@ -47,10 +47,22 @@ Public Class SortEncryptionTests
     End Sub
 
     <Fact>
+    Public Sub Clockwise_Sort_Of_One_Point_Or_None()
+        Assert.Equal({1.0, 2, 3}, Flat(Sort_Point3dList_Clockwise(Pts(1, 2, 3), New Vector3D(1, 0, 0), True)))
+        Assert.Empty(Sort_Point3dList_Clockwise(Pts(), New Vector3D(1, 0, 0), False))
+    End Sub
+
+    <Fact>
     Public Sub Integration_Strings_Round_Trip()
         Dim Sealed = IntegrationEncryption.Encrypt("Stack=100;Units=ENGLISH")
         Assert.NotEqual("Stack=100;Units=ENGLISH", Sealed)
         Convert.FromBase64String(Sealed)
         Assert.Equal("Stack=100;Units=ENGLISH", IntegrationEncryption.Decrypt(Sealed))
+    End Sub
+
+    <Fact>
+    Public Sub Integration_Strings_Keep_Non_ASCII_Text()
+        Dim Accented = "Site=Malm" & ChrW(&HF6) & ";Dia=" & ChrW(&HD8) & "40"
+        Assert.Equal(Accented, IntegrationEncryption.Decrypt(IntegrationEncryption.Encrypt(Accented)))
     End Sub
 End Class
