@@ -267,6 +267,7 @@ Module Module_WeldStress
                 ' The smaller expression is kept. The description below is picked by the same
                 ' comparison, so the report matches the value.
                 .Section_Modulus_Weak = System.Math.Min(A, B)
+                .Polar_Modulus = (((2 * Width + Depth) ^ 3) / 12) - ((Width ^ 2) * ((Width + Depth) ^ 2) / (2 * Width + Depth))
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
@@ -279,7 +280,6 @@ Module Module_WeldStress
                     SectModWeak_Desc = "((Bl^2)*(2*Dl+Wl)/(3*(Bl+Dl))"
                 End If
 
-                .Polar_Modulus = (((2 * Width + Depth) ^ 3) / 12) - ((Width ^ 2) * ((Width + Depth) ^ 2) / (2 * Width + Depth))
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
                 .Vertical_Centroid = Depth / 2
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
