@@ -319,12 +319,12 @@ Module Module_WeldStress
                 .Section_Modulus_Weak = D * b + b ^ 2 / 6
                 .SectModWeak_Desc = "Dl*Bl + (Bl^2)/6"
 
+                .Polar_Modulus = (b + 2 * D) ^ 3 / 12 - D ^ 2 * (b + D) ^ 2 / (b + 2 * D)
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
                     .Polar_Modulus /= 100
                 End If
-                .Polar_Modulus = (b + 2 * D) ^ 3 / 12 - D ^ 2 * (b + D) ^ 2 / (b + 2 * D)
                 .Horizontal_Centroid = 0
                 .Vertical_Centroid = D ^ 2 / (b + 2 * D)
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
