@@ -566,7 +566,7 @@ Public Module ValretroFileIO
 
 #Region "Operaciones de IO"
 
-    Public Sub StringIO(ByVal FFile As Integer, ByVal ReadOrWrite As String, ByVal VarName As String, ByVal VarVal As String)
+    Public Sub StringIO(ByVal FFile As Integer, ByVal ReadOrWrite As String, ByVal VarName As String, ByRef VarVal As String)
         'This sub is used to read or write lines from a text file.  You pass
         'this subroutine the file number, an indication to read or write,
         'the name of the variable you want to read/write, the variable that
