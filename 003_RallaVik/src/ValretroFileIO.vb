@@ -682,7 +682,7 @@ Public Module ValretroFileIO
                     ' Stepping back makes the next pass check the character that has just moved
                     ' into position i.
                     i = i - 1
-                    LenStr = LenStr - 1
+                    LenStr = Len(temp)
                 End If
                 If i = LenStr Then Exit For 'This does not allow any quotes at the end
             Next
