@@ -66,7 +66,7 @@ Public Module Valretro_WindConversion
                 If Output_Col IsNot Nothing Then
                     Output_Col.AddLine("Convert Wind Speed Basis per ASCE 7-10 Figure 26.5-1:", Nothing, HorizontalAlignment.Left, 12)
                     Output_Col.AddLine("    Original: " & Vstr(Unit_Selection, Velocity, Recurrence, Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
-                    Output_Col.AddLine("    New     : " & Vstr(Unit_Selection, V_rec_speed, Goal_Recurrence, Goal_Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
+                    Output_Col.AddLine("    New     : " & Vstr(Unit_Selection, Vunit, Goal_Recurrence, Goal_Gust_Sec), Nothing, HorizontalAlignment.Left, 12)
                 End If
 
                 Return Vunit
