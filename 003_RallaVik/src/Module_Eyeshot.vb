@@ -1148,13 +1148,14 @@ Public Module Module_Eyeshot
                                     obj.DimLinePosition += .Entity_Delta
                                 End If
                             End If
-                            ' Only leader text and linear dimensions get their text replayed here.
-                            ' Diameter and radius entries get their delta back but not their text.
+                            ' Leader text gets its text replayed, and the dimension types their
+                            ' override.
                             If .Text_Override IsNot Nothing Then
                                 If .Text_Override.Trim <> "" Then
                                     If Ent_Type = EntityType_LeaderAndText Then
                                         obj.textString = .Text_Override
-                                    ElseIf Ent_Type = EntityType_Dimension Then
+                                    ElseIf Ent_Type = EntityType_Dimension OrElse Ent_Type = EntityType_Diameter _
+                                        OrElse Ent_Type = EntityType_Radius Then
                                         obj.textOverride = .Text_Override
                                     End If
                                 End If
