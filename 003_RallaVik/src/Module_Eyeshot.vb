@@ -803,14 +803,14 @@ Public Module Module_Eyeshot
                 For idx As Integer = 0 To List.Count - 1
                     Dim Inst As clsEntityChange = CType(List.Item(idx), clsEntityChange)
                     With Inst
-                        ' Entries are merged per index and type string. Deltas add up,
+                        ' Entries are merged per index and type string. Deltas add up, a given
                         ' Text_Override and Delete are replaced, and Angle keeps its first value.
                         ' Example: drags of (1,0,0) and (0,2,0) on entity 7 leave one entry with
-                        ' delta (1,2,0). Because the text is replaced, a later drag, which passes
-                        ' the empty default, leaves the entry with blank text.
+                        ' delta (1,2,0). A later drag, which passes the empty default, keeps the
+                        ' entry's text.
                         If .Entity_Number = Number And .Entity_Type = EType Then        'Entity matched
                             .Entity_Delta += Delta      'increment delta
-                            .Text_Override = Text_Override
+                            If Text_Override <> "" Then .Text_Override = Text_Override
                             .Delete = Delete
                             Found = True
                             Exit Sub                    'structure updated
@@ -1088,8 +1088,8 @@ Public Module Module_Eyeshot
                     ' Hiding rather than removing keeps every other entity at its index, and all
                     ' recorded changes depend on those indexes.
                     EO.visible = False
-                    ' The zero delta leaves any stored drag offset as it was. The empty text
-                    ' replaces any stored override, and Delete becomes True for this index and
+                    ' The zero delta leaves any stored drag offset as it was, the empty text
+                    ' leaves any stored override, and Delete becomes True for this index and
                     ' type.
                     Add_to_Existing(EntityIndex, Entity_Type0, New Vector3D(0, 0, 0), 0.0, "", True)   'Delete = True
                     VP.Entities.Regen()
@@ -1161,8 +1161,7 @@ Public Module Module_Eyeshot
                                 End If
                             End If
                             ' Delete reaches this same entry through Add_to_Existing, so the list
-                            ' does not grow while it is being walked. The entry's text is set to
-                            ' empty there.
+                            ' does not grow while it is being walked.
                             If .Delete Then Delete(.Entity_Number)
                         End If
 
