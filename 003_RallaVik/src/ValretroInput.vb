@@ -1057,12 +1057,12 @@ Public Module ValretroInput
                                             If UCase(.Parameter) = "ISSTIFF" Then isStiff = .ValueInput
                                             If UCase(.Parameter) = "ISREPAD" Then isRepad = .ValueInput
                                         Else
-                                            ' Only one filter applies to each row. While isStiff
-                                            ' is "FALSE", the isRepad test is not reached, so RT,
-                                            ' RW and RL are still written. CHECKBOX and DROPDOWN
-                                            ' rows are never filtered here.
+                                            ' While isStiff is "FALSE", its branch drops RT, RW
+                                            ' and RL too when isRepad is "FALSE". CHECKBOX and
+                                            ' DROPDOWN rows are never filtered here.
                                             If UCase(isStiff) = "FALSE" Then
-                                                If UCase(.Parameter) = "TS" Or UCase(.Parameter) = "WS" Or UCase(.Parameter) = "DS" Then
+                                                If UCase(.Parameter) = "TS" Or UCase(.Parameter) = "WS" Or UCase(.Parameter) = "DS" Or
+                                                    (UCase(isRepad) = "FALSE" And (UCase(.Parameter) = "RT" Or UCase(.Parameter) = "RW" Or UCase(.Parameter) = "RL")) Then
                                                     Continue For
                                                 Else
                                                     Out_Col.Add(.Parameter, .Description, .ValueInput, .Units_Native, .UnitType, .Units_Displayed_Override)
