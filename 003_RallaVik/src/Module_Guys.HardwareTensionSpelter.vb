@@ -675,7 +675,7 @@ Partial Public Module Module_Guys
                     criteria = "Convert(Dia_Rope, 'System.Decimal') >=" & DiaStr
                     sort = "Dia_Rope ASC"
                 ElseIf GuyType.ToLower.Equals("Strand".ToLower) Then
-                    criteria = "Convert(Dia_Strand, 'System.Decimal') >=" & DiaStr
+                    criteria = "Dia_Strand <> 'none' AND Convert(Dia_Strand, 'System.Decimal') >=" & DiaStr
                     sort = "Dia_Strand ASC"
                 Else
                     criteria = "Convert(Dia_Rope, 'System.Decimal') >=" & DiaStr
