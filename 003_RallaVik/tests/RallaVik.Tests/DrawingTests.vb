@@ -176,6 +176,24 @@ Public Class DrawingTests
         Assert.False(VP2.Entities(0).Visible)
     End Sub
 
+    ' A diameter's typed text (Change_Text's record), then a drag (MoveTo's): both replay.
+    <Fact>
+    Public Sub Typed_Dimension_Text_Survives_A_Later_Drag_And_Replays()
+        Dim Views = {New ViewportLayout, New ViewportLayout}
+        For Each View In Views
+            Dim Dia As New clsDiametricDim
+            Dia.SetAll(Plane.XY, New Point3D(0, 0, 0), 10, 5, 90, "10 in", 3)
+            Dia.AddToViewport(View)
+        Next
+        Dim Changes As New clsEntityChange_Collection(Views(0))
+        Changes.Add_to_Existing(0, EntityType_Diameter, New Vector3D(0, 0, 0), 0.0, "10 in TYP")
+        Changes.Add_to_Existing(0, EntityType_Diameter, New Vector3D(1, 0, 0), 0.0)
+        Changes.Update_All_Changes(Views(1))
+        Dim Replayed = CType(Views(1).Entities(0), DiametricDim)
+        Assert.Equal("10 in TYP", Replayed.TextString)
+        AssertAt(Replayed.DimLinePosition, 1, 5, 0)
+    End Sub
+
     <Fact>
     Public Sub Change_Text_Takes_The_Typed_Text_From_Its_Input_Box()
         Dim VP As New ViewportLayout

@@ -65,4 +65,17 @@ Public Class GuyHardwareTests
         Assert.Equal(105, TU.Capacity)
     End Sub
 
+    ' A catalogue row without a strand size ("none", which the reader allows for) stays out of a
+    ' strand look-up.
+    <Fact>
+    Public Sub Strand_Lookup_Passes_Over_A_Row_Without_A_Strand_Size()
+        Dim Catalogue = IO.Path.GetTempFileName()
+        File.WriteAllText(Catalogue, File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Spelter.xml")).Replace("Dia_Strand=""0.25""", "Dia_Strand=""none"""))
+        Dim Sp As New clsSpelter
+        GetType(clsSpelter).GetField("SpelterFilePath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sp, Catalogue)
+        Assert.Empty(Dialogs.Closed(Sub() Sp.GetSpelterData(0.2, "Strand")))
+        File.Delete(Catalogue)
+        Assert.Equal({0.5, 0.375}, {Sp.Dia_Rope, Sp.Dia_Strand})
+    End Sub
+
 End Class

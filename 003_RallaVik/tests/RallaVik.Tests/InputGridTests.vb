@@ -70,4 +70,16 @@ Public Class InputGridTests
         Assert.Equal(4, Two.Count)
         Assert.StartsWith("Hole_Min    : Minimum amount", Two(0).Description)
     End Sub
+
+    <Fact>
+    Public Sub Lug_Output_Leaves_Out_The_Rows_Of_An_Unused_Stiffener_And_Repad()
+        Dim UI As New clsUserInputCollection
+        UI.AddDropDown("isStiff", "Stiffener", "FALSE", New ArrayList From {"TRUE", "FALSE"}, "tip")
+        UI.AddDropDown("isRepad", "Repad", "FALSE", New ArrayList From {"TRUE", "FALSE"}, "tip")
+        For Each Param In {"TS", "RT", "L"}
+            UI.Add(Param, Param, 1.0, "ENGLISH", Unit_Len, "DOUBLE", "tip")
+        Next
+        Dim Out = UI.Output("ENGLISH", ProjectName:="MECALUG")
+        Assert.Equal({"isStiff", "isRepad", "L"}, Out.Cast(Of RallaVik.ValretroOutput.clsOutput).Select(Function(O) O.Parameter))
+    End Sub
 End Class

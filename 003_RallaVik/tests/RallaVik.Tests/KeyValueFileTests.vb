@@ -43,6 +43,11 @@ Public Class KeyValueFileTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Strips_End_Quotes_And_Marks_Each_Inner_One()
+        Assert.Equal("a" & Chr(148) & "b" & Chr(148) & "cd", StripQuotes("""a""b""cd"""))
+    End Sub
+
     <Theory>
     <InlineData(True)>
     <InlineData(False)>

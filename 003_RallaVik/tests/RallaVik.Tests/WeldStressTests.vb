@@ -17,6 +17,17 @@ Public Class WeldStressTests
         Assert.Equal({Length, Strong, Weak, Polar}.Select(Function(X) Math.Round(X, 9)), {V.Length, V.Section_Modulus_Strong, V.Section_Modulus_Weak, V.Polar_Modulus}.Select(Function(X) Math.Round(X, 9)))
     End Sub
 
+    ' Metric sizes give the moduli over 100, the polar one too.
+    <Theory>
+    <InlineData("C")>
+    <InlineData("n")>
+    Public Sub Metric_Moduli_Are_Scaled_Alike(Shape As String)
+        Dim English As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, 2, 4, "ENGLISH")
+        Dim Metric As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, 2, 4, "METRIC")
+        Assert.Equal(English.Section_Modulus_Strong / 100, Metric.Section_Modulus_Strong, 9)
+        Assert.Equal(English.Polar_Modulus / 100, Metric.Polar_Modulus, 9)
+    End Sub
+
     ' DoubleVertical(6, 4) with a 1/4 leg: Aw = 12 * 0.707 * 0.25 = Szw (strong 12), Sxw = 2 Aw
     ' (weak 24). fy = Fy/Aw + Mz/Szw + Mx/Sxw; with e = 2, Mz loses e Fx and Mx becomes Fz e.
     <Theory>
