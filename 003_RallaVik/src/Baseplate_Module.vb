@@ -285,7 +285,7 @@ Public Module Baseplate_Module
             Pl = 4.0
             Pdh = Dbolt + 1.0 / 8.0
             Pt = 3.0 / 4.0
-            Fw = 70000
+            Fw = 1.0 / 4.0
             Bolt_Matl = "F1554 Gr. 36"
             Spacing = 8.0
             TensionSTS = False
