@@ -242,6 +242,7 @@ Module Module_WeldStress
                 End If
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
                 .Vertical_Centroid = Depth - Depth ^ 2 / (2 * (Width + Depth))
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
 
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
@@ -282,6 +283,7 @@ Module Module_WeldStress
 
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
                 .Len_Desc = "2*Bl + Dl"
@@ -327,6 +329,7 @@ Module Module_WeldStress
                 End If
                 .Horizontal_Centroid = 0
                 .Vertical_Centroid = D ^ 2 / (b + 2 * D)
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
                 .Len_Desc = "2*Dl + Bl"
@@ -477,6 +480,7 @@ Module Module_WeldStress
                 .Polar_Modulus = (Width ^ 3 + 3 * Width * Depth ^ 2 + Depth ^ 3) / 6
                 .Horizontal_Centroid = Width / 2
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
@@ -508,6 +512,7 @@ Module Module_WeldStress
                 .Polar_Modulus = (2 * Width ^ 3 + 6 * Width * Depth ^ 2 + Depth ^ 3) / 6
                 .Horizontal_Centroid = Width / 2
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
