@@ -394,14 +394,14 @@ Module Module_WeldStress
             With LM
                 .Length = Width + 2 * Depth
                 Dim A As Double = (2 * Width * Depth + Depth ^ 2) / 3
-                Dim B As Double = Depth ^ 2 * (2 * Width + Depth) / (3 * Width + Depth)
+                Dim B As Double = Depth ^ 2 * (2 * Width + Depth) / (3 * (Width + Depth))
                 ' The smaller expression is kept, and the description below follows the same
                 ' comparison.
                 .Section_Modulus_Strong = System.Math.Min(A, B)
                 If A < B Then
                     SectModStrong_Desc = "(2*Bl*Dl + Dl^2) / 3"
                 Else
-                    SectModStrong_Desc = "((Dl^2)*(2*Bl + Dl)) / (3*Bl + Dl)"
+                    SectModStrong_Desc = "((Dl^2)*(2*Bl + Dl)) / (3*(Bl + Dl))"
                 End If
                 .Section_Modulus_Weak = 2 * Width ^ 2 / 3
                 .Polar_Modulus = (Width + 2 * Depth) ^ 3 / 12 - Depth ^ 2 * (Width + Depth) ^ 2 / (Width + 2 * Depth)
