@@ -516,7 +516,7 @@ Module Module_WeldStress
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
-                    .Polar_Modulus /= 1000
+                    .Polar_Modulus /= 100
                 End If
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
