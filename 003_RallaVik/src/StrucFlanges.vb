@@ -916,7 +916,7 @@ Public Module StrucFlanges
 
                             LineIO(objSR, objSW, ReadOrWrite, KW & "EB", .Eb, 29300000)
 
-                            LineIO(objSR, objSW, ReadOrWrite, KW & "FP", .Fp, 58000)
+                            LineIO(objSR, objSW, ReadOrWrite, KW & "FP", .Fp, 70)
 
                             LineIO(objSR, objSW, ReadOrWrite, KW & "HG", .Hg, 6)
 
