@@ -1423,12 +1423,12 @@ Public Module Valretro_GuyLug
                     Dim Mz As Double
                     'If niether Stiffeners nor Pipe Sleeves are used then only Cheek Plate is use.
                     If Ts > 0 And Hs > 0 Then
-                        ' The lever arm is Dc / 2 + Hs only when both stiffener thickness and
-                        ' depth are positive; otherwise the full Dc is added to Hs. Example: Dc =
+                        ' The lever arm is Pd / 2 + Hs only when both stiffener thickness and
+                        ' depth are positive; otherwise the full Pd is added to Hs. Example: Pd =
                         ' 4, Hs = 6, HV = 10 gives 80 with stiffeners and 100 without.
-                        Mz = HV * (Dc / 2 + Hs)
+                        Mz = HV * (Pd / 2 + Hs)
                     Else
-                        Mz = HV * (Dc + Hs)         'Moment Horizontal
+                        Mz = HV * (Pd + Hs)         'Moment Horizontal
                     End If
                     Dim My As Double = 0        'Moment Vertical
 
