@@ -1719,7 +1719,7 @@ Public Module Valretro_GuyLug
                     .Add("Rt", "Stiffening Ring Thickness", Rt, "ENGLISH", UNIT_LEN)
                     .Add("Rt1", "Reinforcement Band Thickness", Rt1, "ENGLISH", UNIT_LEN)
                     .Add("Rs", "Reinforcement Band Extension above & below Lug", Rs, "ENGLISH", UNIT_LEN)
-                    .Add("Pt", "Thickness of Cheek Plates", Tp, "ENGLISH", UNIT_LEN)
+                    .Add("Pt", "Thickness of Cheek Plates", Pt, "ENGLISH", UNIT_LEN)
                     .Add("Pd", "OD of Cheek Plates", Pd, "ENGLISH", UNIT_LEN)
                     .Add("Tw", "Fillet Weld Leg Size", Tw, "ENGLISH", UNIT_LEN)
                 End With
