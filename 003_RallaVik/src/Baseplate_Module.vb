@@ -339,6 +339,7 @@ Public Module Baseplate_Module
                 .Fw = Me.Fw
                 .Bolt_Matl = Me.Bolt_Matl
                 .Spacing = Me.Spacing
+                .TensionSTS = Me.TensionSTS
                 .BaseplateIndex = Me.BaseplateIndex
                 .Chg_Viewport = Me.Chg_Viewport
             End With
