@@ -2032,6 +2032,7 @@ Public Module Stiffening_Rings
                             End If
                         Next
                     Catch ex As Exception
+                        Throw ex
                     End Try
                     ' With no weight, COG stays 0 rather than dividing by zero.
                     If Wt > 0 Then
