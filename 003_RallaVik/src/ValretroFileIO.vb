@@ -83,8 +83,8 @@ Public Module ValretroFileIO
                             Input(FFile, VarVal)
                             Exit Do
                         End If
-                        ' When the name is missing, VarVal ends as 0 rather than DefaultVal, and
-                        ' the name is kept in FileIO_Error_Var. Nothing in this module ever clears
+                        ' When the name is missing, VarVal ends as DefaultVal, and the name is
+                        ' kept in FileIO_Error_Var. Nothing in this module ever clears
                         ' that variable, so it holds the last miss from any call.
                         If EOF(FFile) Then
                             'It has been found that the property exists *1 time, *2 times
@@ -94,7 +94,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Do
                         End If
@@ -107,7 +107,7 @@ Public Module ValretroFileIO
     End Sub
 
     ''' <summary>
-    ''' Same layout as the String overload. A missing name leaves 0 in VarVal.
+    ''' Same layout as the String overload. A missing name leaves DefaultVal in VarVal.
     ''' </summary>
     Public Sub LineIO(ByVal FFile As Integer, ByVal ReadOrWrite As String, ByVal VarName As String, ByRef VarVal As Double, ByRef DefaultVal As Double)
         'This sub is used to read or write lines from a text file.  You pass
@@ -147,7 +147,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Do
                         End If
@@ -190,7 +190,7 @@ Public Module ValretroFileIO
                             Exit Do
                         End If
                         ' This Single overload leaves DefaultVal in VarVal when the name is
-                        ' missing. The other overloads set 0 or False instead.
+                        ' missing, as the other overloads set it.
                         If EOF(FFile) Then
                             'It has been found that the property exists *1 time, *2 times
                             '*3 times, etc.  This number is returned into 'ReturnVal',
@@ -248,7 +248,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -297,7 +297,7 @@ Public Module ValretroFileIO
                             'in cases where there may be more than one of the same object
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -349,7 +349,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = False
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -400,7 +400,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
