@@ -729,9 +729,9 @@ Public Module ValretroFileIO
 
                         'llegim la informació que hi ha al fitxer
                         Dim tmp As String = objStreamReader.ReadLine
-                        ' The line is split at every comma and only the first two parts are used.
-                        ' A value written as "a,b" in quotes reads back as a.
-                        Dim tmp1() As String = Split(tmp, ",")
+                        ' The line is split at its first comma only, so a value written as "a,b"
+                        ' in quotes reads back as a,b.
+                        Dim tmp1() As String = Split(tmp, ",", 2)
                         TempName = tmp1(0).Replace(ChrW(34), "")
                         If tmp1.Length > 1 Then
                             sVarVal = tmp1(1).Replace(ChrW(34), "")
