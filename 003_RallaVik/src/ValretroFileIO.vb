@@ -756,9 +756,10 @@ Public Module ValretroFileIO
                                         VarVal = sVarVal
                                     Case ","
                                         ' For example, "2.5" becomes "2,5", so a culture-aware
-                                        ' conversion by the caller reads it as 2.5. This applies
-                                        ' to every non-Boolean value, text included.
-                                        sVarVal = sVarVal.Replace(".", ",") 'canviar els punts per comes, per permetre fitxers escrits en anglès
+                                        ' conversion by the caller reads it as 2.5. Only a value
+                                        ' that reads as a number is changed; other text, such as
+                                        ' a file name, keeps its dots.
+                                        If Double.TryParse(sVarVal, NumberStyles.Float, CultureInfo.InvariantCulture, Nothing) Then sVarVal = sVarVal.Replace(".", ",") 'canviar els punts per comes, per permetre fitxers escrits en anglès
                                         VarVal = sVarVal
                                 End Select
                             End If
