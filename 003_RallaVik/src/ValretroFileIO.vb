@@ -540,8 +540,9 @@ Public Module ValretroFileIO
                         If IsNumeric Then
                             ' Val reads a dot as the decimal separator and stops at the first
                             ' character it cannot parse. For example, "2.5" gives 2.5, "12abc"
-                            ' gives 12 and "" gives 0.
-                            tmp0 = Val(tmp0)
+                            ' gives 12 and "" gives 0. The comma that LineIO puts in under a
+                            ' comma culture is turned back into a dot first.
+                            tmp0 = Val(Replace(tmp0, ",", "."))
                         End If
                         'guardem les propietats en el arraylist
                         AL.Add(tmp0)
