@@ -1045,6 +1045,8 @@ Public Module Module_Eyeshot
                     temp_text = obj.TextString
                 Else
                     obj = TryCast(VP.Entities(EntityIndex), Text)
+                    ' A line or solid carries no text, so there is nothing to edit.
+                    If obj Is Nothing Then Exit Sub
                     temp_text = obj.textstring
                 End If
 
