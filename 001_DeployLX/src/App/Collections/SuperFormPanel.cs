@@ -291,11 +291,12 @@ namespace App.Collections
 
 		protected DialogResult ShowErrorDialog(string message, Exception exception, string title, MessageSeverity severity, MessageBoxButtons buttons)
 		{
-			HostForm.ApplyBlurredBackdrop();
 			// Off the UI thread, the call re-enters itself through Invoke and returns the dialog
-			// result to the caller.
+			// result to the caller, so the host form is touched on the UI thread only.
 			if (this.InvokeRequired)
 				return (DialogResult)this.Invoke(new ErrorDialogDelegate(ShowErrorDialog), new object[] { message, exception, title, severity, buttons });
+
+			HostForm.ApplyBlurredBackdrop();
 
 			MessageBoxEx box = MessageBoxEx.CreateForException(this, message, exception, title, severity, buttons);
 			box.TransparentStyle = true;
