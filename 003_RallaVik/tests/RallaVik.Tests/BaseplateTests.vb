@@ -51,6 +51,9 @@ Public Class BaseplateTests
         Dim O = Run(Chair(BP_Type_Single))
         Assert.Equal(1.5198, Fig(O, "Required Baseplate Thickness"), 4)
         Assert.Equal(10.005, Fig(O, "Weld Stress"), 3)
+        ' A new baseplate's own 1/4 in weld: 10.005 x 0.375 / 0.25.
+        Dim OwnWeld = Chair(BP_Type_Single) : OwnWeld.Fw = New clsBaseplate().Fw
+        Assert.Equal(15.008, Fig(Run(OwnWeld), "Weld Stress"), 3)
         ' Single plate with gussets: bolt pull 3 in down the gusset, 6 x 8,634 x 4 x 3 / (2.636^2 x 21,600 x 12).
         Assert.Equal(0.3451, Fig(Run(Chair(BP_Type_SingleGus)), "Required Thickness of Gussets"), 4)
         ' Segmented chair: the shell is loaded over 2 At = 12 in only.
@@ -65,6 +68,12 @@ Public Class BaseplateTests
         Dim Dia = Diameters(Thk)
         Assert.Equal(6, Fig(Chair(BP_Type_ChairSeg).Generate_Output("ENGLISH", Dia, Thk), "Width of Top Segmented Plate"), 6)
         Assert.Equal(0, Chair(BP_Type_None).Generate_Output("ENGLISH", Dia, Thk).Count)
+    End Sub
+
+    <Fact>
+    Public Sub A_Clone_Keeps_The_Sts_Bolt_Tension_Method()
+        Dim STS = Chair(BP_Type_ChairCont) : STS.TensionSTS = True
+        Assert.Equal(Fig(Run(STS), "Max Bolt Load"), Fig(Run(STS.Clone), "Max Bolt Load"))
     End Sub
 
     <Fact>

@@ -217,5 +217,8 @@ Public Class DrawingTests
         Answer.Dispose()
         Assert.Equal("EL 120", CType(VP.Entities(0), Text).TextString)
         Assert.Equal(1, Changes.Count)
+        VP.Entities.Add(New Line(0, 0, 10, 0), 5)
+        Changes.Change_Text(1)                                  ' a line has no text: nothing to edit
+        Assert.Equal(1, Changes.Count)
     End Sub
 End Class

@@ -16,7 +16,9 @@ Public Class GuyLugTests
 
     <Fact>
     Public Sub Single_Lug_Check()
+        G.GuyLug.Tp = 0.5                                   ' a double lug's cheek plates, unused here
         Dim Out As clsOutput_Collection = Sys.GuyLugAnal(FEA, True, "ENGLISH", New clsTOC_Collection)
+        Assert.Equal(G.GuyLug.Pt, Value(Out, "Pt"))
         Assert.Equal(20 * Math.Cos(G.AngIdeal(0)), Value(Out, "HL"), 9)
         Assert.Equal(20 * Math.Sin(G.AngIdeal(0)), Value(Out, "HV"), 9)
         ' SA-36 at the stack's 300 F: Fy 31.9 ksi; ASD allowables 0.6, 0.4, 0.66 and 1.0 Fy.
@@ -31,7 +33,7 @@ Public Class GuyLugTests
     <Fact>
     Public Sub Single_Against_Double_Lug_And_No_Lug()
         Dim SingleOut As clsOutput_Collection = Sys.GuyLugAnal(FEA, True, "ENGLISH", New clsTOC_Collection)
-        G.GuyLug.SetDouble(10, 3, 2.5, 1.9, 0, 0, 4, 0.5, 0.375, 1)
+        G.GuyLug.SetDouble(10, 3, 2.5, 1.9, 0, 4, 4, 0.5, 0.375, 1)
         Dim DoubleOut As clsOutput_Collection = Sys.GuyLugAnal(FEA, True, "ENGLISH", New clsTOC_Collection)
         Assert.StartsWith("Guy Single Lug", SingleOut(0).Description)
         Assert.StartsWith("Guy Double Lug", DoubleOut(0).Description)
@@ -41,6 +43,7 @@ Public Class GuyLugTests
         Assert.Equal(3.6, Value(SingleOut, "Aaa"), 9)
         Assert.Equal(28.253, Value(SingleOut, "fw"), 3)
         Assert.Equal(9, Value(DoubleOut, "Ax"))
+        Assert.Equal(Value(DoubleOut, "HV") * (4 / 2 + 4), Value(DoubleOut, "Mz"), 9)  ' HV (Pd / 2 + Hs)
         Assert.Equal({"FAIL", "PASS"}, {SingleOut(0).Result, DoubleOut(0).Result})
         ' A lug without thickness is no lug: nothing is checked.
         G.GuyLug.SetDouble(10, 3, 2.5, 1.9, 0, 0, 4, 0.5, 0.375, 0)

@@ -32,6 +32,8 @@ Public Class KeyValueFileTests
     <Theory>
     <InlineData("""Elev"",2.5", "de-DE", 0, "2,5")>
     <InlineData("""ELEV"",#TRUE#", "en-US", False, True)>
+    <InlineData("""Elev"",""plot.dat""", "de-DE", "", "plot.dat")>
+    <InlineData("""Elev"",""a,b""", "en-US", "", "a,b")>
     Public Sub Reads_Values_For_The_Callers_Culture_And_Type(Line As String, Culture As String, DefaultVal As Object, Expected As Object)
         File.WriteAllText(Path, Line)
         Dim Before = System.Threading.Thread.CurrentThread.CurrentCulture
@@ -49,17 +51,24 @@ Public Class KeyValueFileTests
     End Sub
 
     <Theory>
-    <InlineData(True)>
-    <InlineData(False)>
-    Public Sub Lists_Are_Stored_As_A_Count_And_Items(IsNumeric As Boolean)
+    <InlineData(True, "en-US")>
+    <InlineData(False, "en-US")>
+    <InlineData(True, "de-DE")>
+    Public Sub Lists_Are_Stored_As_A_Count_And_Items(IsNumeric As Boolean, Culture As String)
         Dim List As New ArrayList From {1.5, 2, 3}
-        Using Sw As New StreamWriter(Path)
-            ArrayListIO(Nothing, Sw, RW_Write, "L", List, IsNumeric)
-        End Using
+        Dim Before = System.Threading.Thread.CurrentThread.CurrentCulture
         Dim Back As New ArrayList From {"old"}
-        Using Sr As New StreamReader(Path)
-            ArrayListIO(Sr, Nothing, RW_Read, "L", Back, IsNumeric)
-        End Using
+        Try
+            System.Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(Culture)
+            Using Sw As New StreamWriter(Path)
+                ArrayListIO(Nothing, Sw, RW_Write, "L", List, IsNumeric)
+            End Using
+            Using Sr As New StreamReader(Path)
+                ArrayListIO(Sr, Nothing, RW_Read, "L", Back, IsNumeric)
+            End Using
+        Finally
+            System.Threading.Thread.CurrentThread.CurrentCulture = Before
+        End Try
         Assert.Equal("""L_Count"",3", File.ReadAllLines(Path)(0))
         Assert.Equal(If(IsNumeric, New Object() {1.5, 2.0, 3.0}, New Object() {"1.5", "2", "3"}), Back.ToArray)
     End Sub

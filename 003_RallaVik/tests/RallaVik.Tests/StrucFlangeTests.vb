@@ -62,4 +62,16 @@ Public Class StrucFlangeTests
         SF(0).Type = SFType_No_Gusset
         Assert.Throws(Of ArgumentException)(Function() Fig(SF.Generate_Output("ENGLISH", Dia, Thk), "Height of Gusset"))
     End Sub
+
+    ' A project file without the preload key reads back as the 70 % flange above.
+    <Fact>
+    Public Sub A_File_Without_The_Preload_Reads_As_A_70_Percent_Flange()
+        Dim SF As New clsStrucFlange_Collection, Back As New clsStrucFlange_Collection, Path = IO.Path.GetTempFileName
+        SF.Add(SFType_No_Gusset, 10, 12, "A-36", 1, 58000, 56, 48, 52, 36000, "A307", 29000000.0, 29000000.0, 6, 0.5, 1, 70000, 0.75, 0.375, 70, Plate_Flange, 0)
+        Using Sw As New StreamWriter(Path) : SF.FileIO("R", Nothing, Sw, "WRITE", False, 0, 0) : End Using
+        File.WriteAllLines(Path, File.ReadAllLines(Path).Where(Function(L) Not L.StartsWith("""R_STRUCFLG_0_FP""")))
+        Using Sr As New StreamReader(Path) : Back.FileIO("R", Sr, Nothing, "READ", False, 0, 0) : End Using
+        Dim O = Back.StrucFlg_Analysis(Riser(10000, 40000), Combos(True), "", New clsTOC_Collection, "ENGLISH", False)
+        Assert.Equal(10299.55, Fig(O, "Bolt Initial Load"), 2)
+    End Sub
 End Class

@@ -12,6 +12,7 @@ Public Class WeldStressTests
     <InlineData("Rectangle", New Double() {4, 6}, 20, 36, 24 + 16 / 3, 1000 / 6)>
     <InlineData("Circle", New Double() {4}, 4 * Math.PI, 4 * Math.PI, 4 * Math.PI, 16 * Math.PI)>
     <InlineData("L", New Double() {2, 4}, 6, 4, 1.2, 32 / 3 + 2)>
+    <InlineData("T_FlgSingle_WebDouble", New Double() {2, 4}, 10, 64 / 9, 8 / 3, 1000 / 12 - 57.6)>
     Public Sub Line_Moduli(Shape As String, Sizes As Double(), Length As Double, Strong As Double, Weak As Double, Polar As Double)
         Dim V As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, Sizes.Cast(Of Object).Concat({"ENGLISH"}).ToArray())
         Assert.Equal({Length, Strong, Weak, Polar}.Select(Function(X) Math.Round(X, 9)), {V.Length, V.Section_Modulus_Strong, V.Section_Modulus_Weak, V.Polar_Modulus}.Select(Function(X) Math.Round(X, 9)))
@@ -19,11 +20,12 @@ Public Class WeldStressTests
 
     ' Metric sizes give the moduli over 100, the polar one too.
     <Theory>
-    <InlineData("C")>
-    <InlineData("n")>
-    Public Sub Metric_Moduli_Are_Scaled_Alike(Shape As String)
-        Dim English As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, 2, 4, "ENGLISH")
-        Dim Metric As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, 2, 4, "METRIC")
+    <InlineData("C", New Double() {2, 4})>
+    <InlineData("n", New Double() {2, 4})>
+    <InlineData("I_FlgDoubleTop_FlgDoubleBot_WebDouble", New Double() {2, 4, 0.5, 0.25})>
+    Public Sub Metric_Moduli_Are_Scaled_Alike(Shape As String, Sizes As Double())
+        Dim English As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, Sizes.Cast(Of Object).Concat({"ENGLISH"}).ToArray())
+        Dim Metric As clsLineModulusValues = CallByName(New clsLineModulus, Shape, CallType.Method, Sizes.Cast(Of Object).Concat({"METRIC"}).ToArray())
         Assert.Equal(English.Section_Modulus_Strong / 100, Metric.Section_Modulus_Strong, 9)
         Assert.Equal(English.Polar_Modulus / 100, Metric.Polar_Modulus, 9)
     End Sub
@@ -42,6 +44,16 @@ Public Class WeldStressTests
         Assert.Equal(0.6 * 70 / (1.2 * 1.5), Weld.StressAllow, 9)
         Assert.Equal(0.25 / 0.375, Weld.Unity_Ratio, 9)                  ' weld leg over thinner part
         Assert.Equal("PASS", Report(0).Result)
+    End Sub
+
+    ' L (b 2, d 4) twisted about its polar axis X: Sxw = J 0.707 tw / r, J = 38/3 and r = 5^0.5.
+    <Fact>
+    Public Sub Torsion_Loads_An_L_Weld_Through_Its_Torsion_Radius()
+        Dim LM = New clsLineModulus().L(2, 4, "ENGLISH")
+        LM.DefinePropAxis("Z", "Y", "X")
+        Dim Weld As New clsWeldStress
+        Weld.Weld_Stress("Weld", "Lug weld", 0.25, 70000, Loads(0, 0, 0, 1, 0), LM, 0.5, 0.375, 1.5, 0, 0, "ENGLISH", "Z", "Y", "X")
+        Assert.Equal(Math.Sqrt(5) / (38 / 3 * 0.707 * 0.25), Weld.StressTot, 9)
     End Sub
 
     ' Bednar: S1 = 1.17 sqrt(R t) f1 / t² with f1 = Ml / Zl = 24 / 12 (R 30, t 0.5).

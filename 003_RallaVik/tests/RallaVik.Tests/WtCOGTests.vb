@@ -48,6 +48,17 @@ Public Class WtCOGTests
     End Sub
 
     <Fact>
+    Public Sub A_Ring_Whose_Section_Fails_Stops_The_Weight_Sum()
+        Dim Dia As New clsDiameter_Collection
+        Dia.Add(100, 2.5)
+        Dim Rings As New clsRiserStiffeningRing_Collection
+        Rings.Add(New clsRiserStiffeningRing With {.Elevation = 40, .Ring_Type = Ring_Type_StiffRing})
+        Rings(0).Stiffening_Ring.Shape = "CUSTOM"
+        Rings(0).Stiffening_Ring.Custom = Nothing
+        Assert.ThrowsAny(Of Exception)(Sub() Rings.Wt_COG(New clsOutput_Collection, 0, 0, Dia, Nothing, New clsRisMembJointLoad_Collection, "ENGLISH", New clsTOC_Collection))
+    End Sub
+
+    <Fact>
     Public Sub A_Set_Without_A_Lug_Adds_No_Lug_Weight()
         Dim Dia As New clsDiameter_Collection
         Dia.Add(100, 4)
