@@ -242,6 +242,7 @@ Module Module_WeldStress
                 End If
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
                 .Vertical_Centroid = Depth - Depth ^ 2 / (2 * (Width + Depth))
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
 
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
@@ -282,6 +283,7 @@ Module Module_WeldStress
 
                 .Horizontal_Centroid = Width ^ 2 / (2 * (Width + Depth))
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
                 .Len_Desc = "2*Bl + Dl"
@@ -327,6 +329,7 @@ Module Module_WeldStress
                 End If
                 .Horizontal_Centroid = 0
                 .Vertical_Centroid = D ^ 2 / (b + 2 * D)
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)
                 .Len_Desc = "2*Dl + Bl"
@@ -391,14 +394,14 @@ Module Module_WeldStress
             With LM
                 .Length = Width + 2 * Depth
                 Dim A As Double = (2 * Width * Depth + Depth ^ 2) / 3
-                Dim B As Double = Depth ^ 2 * (2 * Width + Depth) / (3 * Width + Depth)
+                Dim B As Double = Depth ^ 2 * (2 * Width + Depth) / (3 * (Width + Depth))
                 ' The smaller expression is kept, and the description below follows the same
                 ' comparison.
                 .Section_Modulus_Strong = System.Math.Min(A, B)
                 If A < B Then
                     SectModStrong_Desc = "(2*Bl*Dl + Dl^2) / 3"
                 Else
-                    SectModStrong_Desc = "((Dl^2)*(2*Bl + Dl)) / (3*Bl + Dl)"
+                    SectModStrong_Desc = "((Dl^2)*(2*Bl + Dl)) / (3*(Bl + Dl))"
                 End If
                 .Section_Modulus_Weak = 2 * Width ^ 2 / 3
                 .Polar_Modulus = (Width + 2 * Depth) ^ 3 / 12 - Depth ^ 2 * (Width + Depth) ^ 2 / (Width + 2 * Depth)
@@ -477,6 +480,7 @@ Module Module_WeldStress
                 .Polar_Modulus = (Width ^ 3 + 3 * Width * Depth ^ 2 + Depth ^ 3) / 6
                 .Horizontal_Centroid = Width / 2
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
@@ -508,10 +512,11 @@ Module Module_WeldStress
                 .Polar_Modulus = (2 * Width ^ 3 + 6 * Width * Depth ^ 2 + Depth ^ 3) / 6
                 .Horizontal_Centroid = Width / 2
                 .Vertical_Centroid = Depth / 2
+                .Torsion_Radius = (((Width / 2) ^ 2 + (Depth / 2) ^ 2)) ^ (1 / 2)
                 If Units = "METRIC" Then
                     .Section_Modulus_Strong /= 100
                     .Section_Modulus_Weak /= 100
-                    .Polar_Modulus /= 1000
+                    .Polar_Modulus /= 100
                 End If
                 .Output.Add("Dl", "Line Modulus: Depth", Depth, "ENGLISH", Unit_Len, Nothing)
                 .Output.Add("Bl", "Line Modulus: Width", Width, "ENGLISH", Unit_Len, Nothing)

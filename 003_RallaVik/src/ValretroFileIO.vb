@@ -83,8 +83,8 @@ Public Module ValretroFileIO
                             Input(FFile, VarVal)
                             Exit Do
                         End If
-                        ' When the name is missing, VarVal ends as 0 rather than DefaultVal, and
-                        ' the name is kept in FileIO_Error_Var. Nothing in this module ever clears
+                        ' When the name is missing, VarVal ends as DefaultVal, and the name is
+                        ' kept in FileIO_Error_Var. Nothing in this module ever clears
                         ' that variable, so it holds the last miss from any call.
                         If EOF(FFile) Then
                             'It has been found that the property exists *1 time, *2 times
@@ -94,7 +94,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Do
                         End If
@@ -107,7 +107,7 @@ Public Module ValretroFileIO
     End Sub
 
     ''' <summary>
-    ''' Same layout as the String overload. A missing name leaves 0 in VarVal.
+    ''' Same layout as the String overload. A missing name leaves DefaultVal in VarVal.
     ''' </summary>
     Public Sub LineIO(ByVal FFile As Integer, ByVal ReadOrWrite As String, ByVal VarName As String, ByRef VarVal As Double, ByRef DefaultVal As Double)
         'This sub is used to read or write lines from a text file.  You pass
@@ -147,7 +147,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Do
                         End If
@@ -190,7 +190,7 @@ Public Module ValretroFileIO
                             Exit Do
                         End If
                         ' This Single overload leaves DefaultVal in VarVal when the name is
-                        ' missing. The other overloads set 0 or False instead.
+                        ' missing, as the other overloads set it.
                         If EOF(FFile) Then
                             'It has been found that the property exists *1 time, *2 times
                             '*3 times, etc.  This number is returned into 'ReturnVal',
@@ -248,7 +248,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -297,7 +297,7 @@ Public Module ValretroFileIO
                             'in cases where there may be more than one of the same object
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -349,7 +349,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = False
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -400,7 +400,7 @@ Public Module ValretroFileIO
                             'in a section, and their identification number is not the
                             'standard record number shown graphically in the database.
 
-                            VarVal = 0
+                            VarVal = DefaultVal
                             FileIO_Error_Var = VarName
                             Exit Sub
                         End If
@@ -540,8 +540,9 @@ Public Module ValretroFileIO
                         If IsNumeric Then
                             ' Val reads a dot as the decimal separator and stops at the first
                             ' character it cannot parse. For example, "2.5" gives 2.5, "12abc"
-                            ' gives 12 and "" gives 0.
-                            tmp0 = Val(tmp0)
+                            ' gives 12 and "" gives 0. The comma that LineIO puts in under a
+                            ' comma culture is turned back into a dot first.
+                            tmp0 = Val(Replace(tmp0, ",", "."))
                         End If
                         'guardem les propietats en el arraylist
                         AL.Add(tmp0)
@@ -729,9 +730,9 @@ Public Module ValretroFileIO
 
                         'llegim la informació que hi ha al fitxer
                         Dim tmp As String = objStreamReader.ReadLine
-                        ' The line is split at every comma and only the first two parts are used.
-                        ' A value written as "a,b" in quotes reads back as a.
-                        Dim tmp1() As String = Split(tmp, ",")
+                        ' The line is split at its first comma only, so a value written as "a,b"
+                        ' in quotes reads back as a,b.
+                        Dim tmp1() As String = Split(tmp, ",", 2)
                         TempName = tmp1(0).Replace(ChrW(34), "")
                         If tmp1.Length > 1 Then
                             sVarVal = tmp1(1).Replace(ChrW(34), "")
@@ -756,9 +757,10 @@ Public Module ValretroFileIO
                                         VarVal = sVarVal
                                     Case ","
                                         ' For example, "2.5" becomes "2,5", so a culture-aware
-                                        ' conversion by the caller reads it as 2.5. This applies
-                                        ' to every non-Boolean value, text included.
-                                        sVarVal = sVarVal.Replace(".", ",") 'canviar els punts per comes, per permetre fitxers escrits en anglès
+                                        ' conversion by the caller reads it as 2.5. Only a value
+                                        ' that reads as a number is changed; other text, such as
+                                        ' a file name, keeps its dots.
+                                        If Double.TryParse(sVarVal, NumberStyles.Float, CultureInfo.InvariantCulture, Nothing) Then sVarVal = sVarVal.Replace(".", ",") 'canviar els punts per comes, per permetre fitxers escrits en anglès
                                         VarVal = sVarVal
                                 End Select
                             End If
